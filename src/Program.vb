@@ -1,0 +1,29 @@
+Imports Autofac
+Imports MainMenu.Configuration
+Imports Serilog
+
+Module Program
+    Private logger As ILogger
+
+    <STAThread>
+    Public Sub Main()
+        ' Disposing the scope at the end of Main disposes the components it resolved.
+        Using scope As ILifetimeScope = ContainerConfig.Configure().BeginLifetimeScope()
+            Dim app As IApp = scope.Resolve(Of IApp)
+            logger = app.BusinessLogic.Logger
+            Try
+                Application.EnableVisualStyles()
+                ' Set before Run because UserPermission builds its logger from this global.
+                TrendsGlobals.GlobalVars.Logger = logger
+                ' Set process-wide before Run so connections the app opens use TLS 1.2.
+                System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12
+                app.Run()
+            Catch ex As Exception
+                logger.Here().Information(ex, $"Closing abnormally. {ex.Message}")
+                MessageBox.Show(ex.Message, "Trends Error connecting")
+                Log.CloseAndFlush()
+                Application.Exit()
+            End Try
+        End Using
+    End Sub
+End Module
