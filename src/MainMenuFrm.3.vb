@@ -11,7 +11,6 @@ Partial Friend Class MainMenuFrm
     Inherits Form
 
 #Region "constants"
-    Private Const WM_SETHOTKEY As Integer = &H32
 #End Region
 
 #Region "Private Dim's"

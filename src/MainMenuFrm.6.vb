@@ -1,14 +1,14 @@
 Imports System.Net
-Imports ADPC.Trends.Business
-Imports ADPC.Trends.Data
-Imports ADPC.Trends.Data.TrendsGlobals
-Imports ADPC.Trends.Utils.Encryption
-Imports ADPC.Trends.Utils
-Imports ADPC.Trends.Winforms
+Imports CYBELIO.Trends.Business
+Imports CYBELIO.Trends.Data
+Imports CYBELIO.Trends.Data.TrendsGlobals
+Imports CYBELIO.Trends.Utils.Encryption
+Imports CYBELIO.Trends.Utils
+Imports CYBELIO.Trends.Winforms
 Imports C1.Win.C1Themes
 Imports System.Threading
 Imports System.ComponentModel
-Imports ADPC.WPF
+Imports CYBELIO.WPF
 Imports System.Reflection
 Imports System.Net.WebRequestMethods
 

@@ -1,8 +1,8 @@
 Imports System.IO
-Imports ADPC.BoldCode
+Imports CYBELIO.BoldCode
 Imports Serilog
-Imports ADPC.Trends.Business
-Imports ADPC.Trends.Data.TrendsGlobals
+Imports CYBELIO.Trends.Business
+Imports CYBELIO.Trends.Data.TrendsGlobals
 
 Partial Friend Class MainMenuFrm
     Inherits System.Windows.Forms.Form

@@ -46,8 +46,6 @@ Partial Class MainMenuFrm
     Friend WithEvents ctxLoginCYBELIO As ToolStripMenuItem
     Friend WithEvents C1ThemeController1 As C1.Win.C1Themes.C1ThemeController
 
-    Private Const WM_SETHOTKEY As Integer = 50
-    Private Const VK_F12 As Integer = 123
     Private Const SW_SHOW As Short = 5
     Private Const PROXY_PROCESS_NAME As String = "MainMenuProxy"
     Private _menuProxy As MainMenuProxy.MenuProxy
