@@ -332,7 +332,7 @@ Partial Friend Class MainMenuFrm
         End Try
     End Sub
 
-    Private Sub _menuProxy_ModuleClosed(ByRef moduleName As String)
+    Private Sub _menuProxy_ModuleClosed(ByRef moduleName As String) Handles menuProxy.ModuleClosed
         ' The button key is the DLL name without "Trends" and ".dll", so "TrendsAbc.dll" becomes
         ' "Abc". Names containing "journal" override "change" because that check runs second.
         Dim closedModuleName As String = moduleName.Replace("Trends", "").Replace(".dll", "")

@@ -147,10 +147,10 @@ Partial Class MainMenuFrm
         sSql.Append("	4 as 'Level', 'S' & SMNU_autoinc_key  as Code, 'B' & BMNU_autoinc_key as ParentCode, * ")
         sSql.Append("	FROM dba_Menu_Sub WHERE SMNU_autoinc_key NOT IN (16, 17) ")
 
-        Dim topMenuIds As Integer() = {}
-        Dim midMenuIds As Integer() = {}
-        Dim btmMenuIds As Integer() = {}
-        Dim subMenuIds As Integer() = {}
+        Dim topMenuIds As New List(Of Integer)
+        Dim midMenuIds As New List(Of Integer)
+        Dim btmMenuIds As New List(Of Integer)
+        Dim subMenuIds As New List(Of Integer)
 
         Using dr As DataTableReader = DataAccess.GetMenuDataTable(sSql.ToString(), Nothing, 30).CreateDataReader()
             sSql.Clear()

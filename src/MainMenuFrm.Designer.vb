@@ -48,7 +48,7 @@ Partial Class MainMenuFrm
 
     Private Const SW_SHOW As Short = 5
     Private Const PROXY_PROCESS_NAME As String = "MainMenuProxy"
-    Private _menuProxy As MainMenuProxy.MenuProxy
+    Private WithEvents menuProxy As New MainMenuProxy.MenuProxy
     Private businessLogic As IBusinessLogic
     Private logger As Serilog.ILogger
     Private IsFormLoaded As Boolean
