@@ -44,7 +44,7 @@ Partial Friend Class LogOnFrm
                 Exit Sub
             End If
             Me.txtC1Username.Text = "CYBELIO"
-            NewlyRegistered = FrmReg.EnterRegCode(Me, False)
+            NewlyRegistered = New FrmReg(businessLogic).EnterRegCode(Me, False)
             If NewlyRegistered = True Then
                 GlobalVars.GodMode = True
                 GlobalVars.UserGrpID = 0

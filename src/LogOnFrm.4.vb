@@ -136,7 +136,7 @@ Partial Friend Class LogOnFrm
     ''' </summary>
     Private Sub btnSettings_Click(eventSender As Object, eventArgs As EventArgs) Handles btnSettings.Click
         Hide()
-        DBSettingsFrm.SetDBSettings(True)
+        Call New DBSettingsFrm(businessLogic).SetDBSettings(True)
         Show()
 
     End Sub

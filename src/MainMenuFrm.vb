@@ -35,7 +35,7 @@ Partial Friend Class MainMenuFrm
 
     Private Property BoldCodeStamp As Date
 
-    Private Property InitSW As Boolean
+    Private ReadOnly Property MainMenuSettings As MainMenuSettings = Module1.MainMenuSettings
 
     Private Property LoadName As String
 
