@@ -92,8 +92,35 @@ Namespace CYBELIO.Trends.Data
             Return If(value, "").Replace("'", "''")
         End Function
 
+        ''' <summary>
+        ''' Loads the system's globals from the first SYS_INFO row: SysIdName, SysIdNum,
+        ''' SysFiscalYear, SysFriendlyName (and so the bar's caption) and the data key ADPCGUID,
+        ''' which is made and stored in SYSI_Guid the first time.
+        ''' </summary>
         Public Sub FillSystemVariablesADO() Implements IDataAccess.FillSystemVariablesADO
-            Throw New NotImplementedException()
+            Dim dt = GetDataTable("SELECT * FROM SYS_INFO", Nothing, 120)
+            If dt Is Nothing OrElse dt.Rows.Count = 0 Then
+                logger.Here().Warning("SYS_INFO has no row; system variables left as they were.")
+                Return
+            End If
+            Dim row = dt.Rows(0)
+            Dim text = Function(column As String) If(dt.Columns.Contains(column) AndAlso Not IsDBNull(row(column)), row(column).ToString().Trim(), "")
+
+            TrendsGlobals.GlobalVars.SysIdName = text("SYSI_name")
+            Integer.TryParse(text("SYSI_id_num"), TrendsGlobals.GlobalVars.SysIdNum)
+            Short.TryParse(text("SYSI_fisyr"), TrendsGlobals.GlobalVars.SysFiscalYear)
+            TrendsGlobals.GlobalVars.SysFriendlyName = text("SYSI_FriendlyName")
+
+            Dim key = text("SYSI_Guid")
+            If key = "" AndAlso dt.Columns.Contains("SYSI_Guid") Then
+                key = Guid.NewGuid().ToString()
+                Try
+                    ExecuteCommand("UPDATE SYS_INFO SET SYSI_Guid = @Guid WHERE SYSI_Guid IS NULL OR SYSI_Guid = ''", {"@Guid", key}, 120)
+                Catch ex As Exception
+                    key = ""
+                End Try
+            End If
+            TrendsGlobals.GlobalVars.ADPCGUID = key
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose

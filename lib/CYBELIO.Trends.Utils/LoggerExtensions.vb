@@ -1,15 +1,17 @@
 Imports System.Runtime.CompilerServices
 Imports Serilog
 
-Namespace CYBELIO.Trends.Utils
-    Public Module LoggerExtensions
-        ''' <summary>
-        ''' Adds the calling member and line (properties MemberName and LineNumber) to the events
-        ''' written through the returned logger.
-        ''' </summary>
-        <Extension()>
-        Public Function Here(logger As ILogger, <CallerMemberName> Optional memberName As String = "", <CallerLineNumber> Optional lineNumber As Integer = 0) As ILogger
-            Return logger.ForContext("MemberName", memberName).ForContext("LineNumber", lineNumber)
-        End Function
-    End Module
-End Namespace
+''' <summary>
+''' In the global namespace, so every file reaches it, also as LoggerExtensions.Here(logger) in
+''' files that import Serilog (whose own LoggerExtensions would otherwise win).
+''' </summary>
+Public Module LoggerExtensions
+    ''' <summary>
+    ''' Adds the calling member and line (properties MemberName and LineNumber) to the events
+    ''' written through the returned logger.
+    ''' </summary>
+    <Extension()>
+    Public Function Here(logger As ILogger, <CallerMemberName> Optional memberName As String = "", <CallerLineNumber> Optional lineNumber As Integer = 0) As ILogger
+        Return logger.ForContext("MemberName", memberName).ForContext("LineNumber", lineNumber)
+    End Function
+End Module
