@@ -271,10 +271,10 @@ Namespace C1.Win.C1FlexGrid
             End Set
         End Property
 
-        ''' <summary>The selected cells as one range; row -1 when nothing is selected.</summary>
+        ''' <summary>The selected visible cells as one range; row -1 when nothing is selected.</summary>
         Public ReadOnly Property Selection As CellRange
             Get
-                Dim cells = View.SelectedCells
+                Dim cells = View.SelectedCells.Cast(Of DataGridViewCell)().Where(Function(c) c.OwningColumn.Visible).ToList()
                 If cells.Count = 0 Then
                     Dim cur = View.CurrentCell
                     If cur Is Nothing Then Return New CellRange(-1, -1, -1, -1)

@@ -76,6 +76,7 @@ Namespace C1.Win.C1FlexGrid
         Private ReadOnly grid As C1FlexGrid
         Private ReadOnly list As New List(Of Column)
         Private _fixed As Integer = 1
+        Private Const FixedWidth As Integer = 22
 
         Friend Sub New(grid As C1FlexGrid)
             Me.grid = grid
@@ -110,7 +111,10 @@ Namespace C1.Win.C1FlexGrid
             Set(value As Integer)
                 _fixed = Math.Max(0, value)
                 For i = list.Count - 1 To 0 Step -1
-                    list(i).ViewColumn.Frozen = i < _fixed
+                    Dim col = list(i).ViewColumn
+                    ' A column that becomes fixed gets the narrow width of a row-marker column.
+                    If i < _fixed AndAlso Not col.Frozen Then col.Width = FixedWidth
+                    col.Frozen = i < _fixed
                 Next
             End Set
         End Property

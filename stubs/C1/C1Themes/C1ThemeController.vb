@@ -101,8 +101,8 @@ Namespace C1.Win.C1Themes
             Else
                 Dim isWindow = TypeOf c Is TextBoxBase OrElse TypeOf c Is ListBox OrElse TypeOf c Is ComboBox OrElse
                     TypeOf c Is UpDownBase OrElse TypeOf c Is ListView OrElse TypeOf c Is TreeView
-                If st.Back <> Color.Transparent Then c.BackColor = If(isWindow, s.Window, s.Back)
-                c.ForeColor = If(isWindow, s.WindowText, s.Fore)
+                If st.Back <> Color.Transparent Then SetBack(c, If(isWindow, s.Window, s.Back))
+                SetFore(c, If(isWindow, s.WindowText, s.Fore))
                 Dim g = TryCast(c, DataGridView)
                 If g IsNot Nothing Then
                     g.BackgroundColor = s.Window
@@ -120,6 +120,27 @@ Namespace C1.Win.C1Themes
             Next
         End Sub
 
+        ''' <summary>Sets and reads colours through ToolStrip's own properties, which Mono keeps apart from Control's.</summary>
+        Private Shared Sub SetBack(c As Control, value As Color)
+            Dim ts = TryCast(c, ToolStrip)
+            If ts IsNot Nothing Then ts.BackColor = value Else c.BackColor = value
+        End Sub
+
+        Private Shared Sub SetFore(c As Control, value As Color)
+            Dim ts = TryCast(c, ToolStrip)
+            If ts IsNot Nothing Then ts.ForeColor = value Else c.ForeColor = value
+        End Sub
+
+        Private Shared Function GetBack(c As Control) As Color
+            Dim ts = TryCast(c, ToolStrip)
+            Return If(ts IsNot Nothing, ts.BackColor, c.BackColor)
+        End Function
+
+        Private Shared Function GetFore(c As Control) As Color
+            Dim ts = TryCast(c, ToolStrip)
+            Return If(ts IsNot Nothing, ts.ForeColor, c.ForeColor)
+        End Function
+
         Private Class Scheme
             Public Back, Fore, Window, WindowText As Color
         End Class
@@ -131,9 +152,9 @@ Namespace C1.Win.C1Themes
             Public GridBack, CellBack, CellFore, HeadBack, HeadFore, RowHeadBack, RowHeadFore As Color
 
             Public Shared Function Capture(c As Control) As ColorState
-                Dim st As New ColorState With {.Back = c.BackColor, .Fore = c.ForeColor}
-                st.BackInherited = c.Parent IsNot Nothing AndAlso c.BackColor = c.Parent.BackColor
-                st.ForeInherited = c.Parent IsNot Nothing AndAlso c.ForeColor = c.Parent.ForeColor
+                Dim st As New ColorState With {.Back = GetBack(c), .Fore = GetFore(c)}
+                st.BackInherited = c.Parent IsNot Nothing AndAlso st.Back = GetBack(c.Parent)
+                st.ForeInherited = c.Parent IsNot Nothing AndAlso st.Fore = GetFore(c.Parent)
                 Dim b = TryCast(c, ButtonBase)
                 If b IsNot Nothing Then st.VisualStyleBack = b.UseVisualStyleBackColor
                 Dim g = TryCast(c, DataGridView)
@@ -151,8 +172,8 @@ Namespace C1.Win.C1Themes
             End Function
 
             Public Sub Restore(c As Control)
-                If BackInherited Then c.ResetBackColor() Else c.BackColor = Back
-                If ForeInherited Then c.ResetForeColor() Else c.ForeColor = Fore
+                If BackInherited Then c.ResetBackColor() Else SetBack(c, Back)
+                If ForeInherited Then c.ResetForeColor() Else SetFore(c, Fore)
                 Dim b = TryCast(c, ButtonBase)
                 If b IsNot Nothing AndAlso VisualStyleBack Then b.UseVisualStyleBackColor = True
                 Dim g = TryCast(c, DataGridView)
