@@ -12,8 +12,8 @@ Namespace CYBELIO.Trends.Utils
             End If
         End Sub
 
-        ''' <summary>True when value equals one of candidates.</summary>
-        <Extension()>
+        ''' <summary>True when value equals one of candidates. Not an extension: called unqualified inside a
+        ''' form it would otherwise bind to Me.</summary>
         Public Function EqualsAny(Of T)(value As T, ParamArray candidates As T()) As Boolean
             Return candidates.Contains(value)
         End Function
