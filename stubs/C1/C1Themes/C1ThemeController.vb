@@ -12,12 +12,13 @@ Namespace C1.Win.C1Themes
         Inherits Component
         Implements ISupportInitialize
 
-        ''' <summary>Themes whose icons are white in src/Themes.vb, i.e. the dark ones, by new and old name.</summary>
-        Private Shared ReadOnly DarkThemes As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
-            "CybelioBeige", "BeigeOne", "CybelioExpressionDark", "ExpressionDark", "CybelioExpressionLight", "ExpressionLight",
-            "CybelioGreenHouse", "GreenHouse", "CybelioBlack1", "Black1", "CybelioHighContrast", "HighContrast",
-            "CybelioDark5", "Office2010Black", "CybelioDark6", "Office2007Black", "CybelioShinyBlue", "ShinyBlue",
-            "CybelioDark2", "VS2013Dark", "CybelioDarkSolar", "DarkSolar", "CybelioDark3", "Dark3"}
+        ''' <summary>
+        ''' The dark themes (white icons in src/Themes.vb). A theme's name is its old name or a prefix
+        ''' followed by one of these, so a name is dark when it ends with one of them.
+        ''' </summary>
+        Private Shared ReadOnly DarkThemes As String() = {
+            "Beige", "BeigeOne", "ExpressionDark", "ExpressionLight", "GreenHouse", "Black1", "HighContrast",
+            "Dark2", "Dark3", "Dark5", "Dark6", "DarkSolar", "ShinyBlue", "Office2010Black", "Office2007Black", "VS2013Dark"}
 
         Private Shared ReadOnly LightScheme As New Scheme With {
             .Back = Color.FromArgb(240, 240, 240), .Fore = Color.FromArgb(30, 30, 30), .Window = Color.White, .WindowText = Color.Black}
@@ -89,7 +90,7 @@ Namespace C1.Win.C1Themes
             If control.IsDisposed Then Return
             Dim name = If(themeName = "(default)", _applicationTheme, themeName)
             Dim s As Scheme = Nothing
-            If name <> "" AndAlso name <> "(none)" Then s = If(DarkThemes.Contains(name), DarkScheme, LightScheme)
+            If name <> "" AndAlso name <> "(none)" Then s = If(DarkThemes.Any(Function(d) name.EndsWith(d, StringComparison.OrdinalIgnoreCase)), DarkScheme, LightScheme)
             Recolour(control, s)
         End Sub
 
