@@ -1,0 +1,64 @@
+' Stands in for Microsoft SQL Server: each catalog is one SQLite file DIR/<catalog>.db; the catalog views
+' (INFORMATION_SCHEMA, sys.objects, sys.tables, sys.columns, sys.types, sys.databases, sysobjects) are
+' temporary views over sqlite_master and pragma_table_info.
+
+Public Module Catalog
+
+    Public Function FileOf(name As String) As String
+        If name = "" OrElse name.IndexOfAny(Path.GetInvalidFileNameChars()) >= 0 OrElse name.StartsWith(".") Then
+            Throw New SqlError(911, $"Database '{name}' does not exist. Make sure that the name is entered correctly.")
+        End If
+        Return Path.Combine(Program.DataDir, name & ".db")
+    End Function
+
+    Public Function Databases() As List(Of String)
+        Return Directory.GetFiles(Program.DataDir, "*.db").Select(Function(f) Path.GetFileNameWithoutExtension(f)).OrderBy(Function(n) n).ToList()
+    End Function
+
+    Public Function Open(name As String) As SqliteConnection
+        Dim c As New SqliteConnection("Data Source=" & FileOf(name) & ";Version=3")
+        c.Open()
+        Using cmd = c.CreateCommand()
+            cmd.CommandText = "PRAGMA busy_timeout=30000;" & Views.Replace("@catalog", Translator.Literal(name))
+            cmd.ExecuteNonQuery()
+        End Using
+        Return c
+    End Function
+
+    Private Const UserTables As String = "FROM main.sqlite_master m WHERE m.type IN ('table','view') AND m.name NOT LIKE 'sqlite%'"
+
+    Private ReadOnly Views As String = $"
+CREATE TEMP VIEW information_schema_tables AS SELECT @catalog AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, m.name COLLATE NOCASE AS TABLE_NAME,
+  CASE m.type WHEN 'view' THEN 'VIEW' ELSE 'BASE TABLE' END COLLATE NOCASE AS TABLE_TYPE {UserTables};
+CREATE TEMP VIEW information_schema_columns AS SELECT @catalog AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, m.name COLLATE NOCASE AS TABLE_NAME,
+  p.name COLLATE NOCASE AS COLUMN_NAME, p.cid + 1 AS ORDINAL_POSITION, p.dflt_value AS COLUMN_DEFAULT,
+  CASE WHEN p.""notnull"" OR p.pk THEN 'NO' ELSE 'YES' END AS IS_NULLABLE, T_TYPENAME(p.type) COLLATE NOCASE AS DATA_TYPE,
+  T_TYPELEN(p.type) AS CHARACTER_MAXIMUM_LENGTH, T_TYPEPREC(p.type) AS NUMERIC_PRECISION, T_TYPESCALE(p.type) AS NUMERIC_SCALE
+  FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type IN ('table','view') AND m.name NOT LIKE 'sqlite%';
+CREATE TEMP VIEW information_schema_views AS SELECT @catalog AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, m.name COLLATE NOCASE AS TABLE_NAME, m.sql AS VIEW_DEFINITION {UserTables} AND m.type = 'view';
+CREATE TEMP VIEW information_schema_routines AS SELECT NULL AS SPECIFIC_CATALOG, NULL AS SPECIFIC_SCHEMA, NULL AS SPECIFIC_NAME,
+  NULL AS ROUTINE_CATALOG, NULL AS ROUTINE_SCHEMA, NULL AS ROUTINE_NAME, NULL AS ROUTINE_TYPE, NULL AS ROUTINE_DEFINITION WHERE 0;
+CREATE TEMP VIEW sys_objects AS SELECT m.rowid AS object_id, m.name COLLATE NOCASE AS name, 1 AS schema_id, 0 AS parent_object_id,
+  CASE m.type WHEN 'view' THEN 'V' ELSE 'U' END COLLATE NOCASE AS type, CASE m.type WHEN 'view' THEN 'VIEW' ELSE 'USER_TABLE' END AS type_desc,
+  NULL AS create_date, NULL AS modify_date, 0 AS is_ms_shipped {UserTables};
+CREATE TEMP VIEW sys_tables AS SELECT * FROM sys_objects WHERE type = 'U';
+CREATE TEMP VIEW sys_views AS SELECT * FROM sys_objects WHERE type = 'V';
+CREATE TEMP VIEW sysobjects_v AS SELECT object_id AS id, name, type AS xtype, type, 1 AS uid, 0 AS parent_obj, NULL AS crdate FROM sys_objects;
+CREATE TEMP VIEW sys_columns AS SELECT m.rowid AS object_id, p.name COLLATE NOCASE AS name, p.cid + 1 AS column_id,
+  T_TYPEID(p.type) AS system_type_id, T_TYPEID(p.type) AS user_type_id, T_TYPEMAXLEN(p.type) AS max_length,
+  ifnull(T_TYPEPREC(p.type), 0) AS precision, ifnull(T_TYPESCALE(p.type), 0) AS scale, CASE WHEN p.""notnull"" OR p.pk THEN 0 ELSE 1 END AS is_nullable,
+  CASE WHEN p.pk AND lower(p.type) = 'integer' THEN 1 ELSE 0 END AS is_identity
+  FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type IN ('table','view') AND m.name NOT LIKE 'sqlite%';
+CREATE TEMP VIEW sys_schemas AS SELECT 'dbo' AS name, 1 AS schema_id, 1 AS principal_id;
+CREATE TEMP VIEW sys_types AS SELECT column1 COLLATE NOCASE AS name, column2 AS system_type_id, column2 AS user_type_id, 4 AS schema_id,
+  column3 AS max_length, column4 AS precision, column5 AS scale, 1 AS is_nullable, 0 AS is_user_defined, 0 AS is_assembly_type, 0 AS is_table_type
+  FROM (VALUES ('image',34,16,0,0),('text',35,16,0,0),('uniqueidentifier',36,16,0,0),('date',40,3,10,0),('time',41,5,16,7),
+  ('datetime2',42,8,27,7),('datetimeoffset',43,10,34,7),('tinyint',48,1,3,0),('smallint',52,2,5,0),('int',56,4,10,0),
+  ('smalldatetime',58,4,16,0),('real',59,4,24,0),('money',60,8,19,4),('datetime',61,8,23,3),('float',62,8,53,0),
+  ('ntext',99,16,0,0),('bit',104,1,1,0),('decimal',106,17,38,38),('numeric',108,17,38,38),('smallmoney',122,4,10,4),
+  ('bigint',127,8,19,0),('varbinary',165,8000,0,0),('varchar',167,8000,0,0),('binary',173,8000,0,0),('char',175,8000,0,0),
+  ('timestamp',189,8,0,0),('nvarchar',231,8000,0,0),('sysname',231,256,0,0),('nchar',239,8000,0,0),('xml',241,-1,0,0));
+CREATE TEMP TABLE sys_databases (name TEXT COLLATE NOCASE, database_id INTEGER, state INTEGER DEFAULT 0, state_desc TEXT DEFAULT 'ONLINE', compatibility_level INTEGER DEFAULT 150, collation_name TEXT DEFAULT 'SQL_Latin1_General_CP1_CI_AS');
+"
+
+End Module
