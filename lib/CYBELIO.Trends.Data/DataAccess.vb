@@ -15,6 +15,8 @@ Namespace CYBELIO.Trends.Data
 
         Private ReadOnly logger As ILogger
         Private connection As SqlConnection
+        ' One statement at a time on the connection: the bar's timers and tasks share one instance.
+        Private ReadOnly gate As New Object
 
         Public Sub New(logger As ILogger)
             Me.logger = If(logger, Log.Logger).ForContext(Of DataAccess)()
@@ -48,11 +50,13 @@ Namespace CYBELIO.Trends.Data
         ''' <summary>Runs a query and returns its first result set, or Nothing when it fails.</summary>
         Public Function GetDataTable(sql As String, Optional sqlParameters As Object() = Nothing, Optional timeout As Integer = 30) As DataTable Implements IDataAccess.GetDataTable
             Try
-                Using cmd = OpenCommand(sql, sqlParameters, timeout), reader = cmd.ExecuteReader()
-                    Dim dt As New DataTable()
-                    dt.Load(reader)
-                    Return dt
-                End Using
+                SyncLock gate
+                    Using cmd = OpenCommand(sql, sqlParameters, timeout), reader = cmd.ExecuteReader()
+                        Dim dt As New DataTable()
+                        dt.Load(reader)
+                        Return dt
+                    End Using
+                End SyncLock
             Catch ex As Exception
                 logger.Here().Error(ex, "GetDataTable failed: {Sql}", sql)
                 Return Nothing
@@ -71,9 +75,11 @@ Namespace CYBELIO.Trends.Data
         ''' <summary>Runs a statement and returns the rows it affected. Failures are logged and rethrown.</summary>
         Public Function ExecuteCommand(sql As String, Optional sqlParameters As Object() = Nothing, Optional timeout As Integer = 30) As Integer Implements IDataAccess.ExecuteCommand
             Try
-                Using cmd = OpenCommand(sql, sqlParameters, timeout)
-                    Return cmd.ExecuteNonQuery()
-                End Using
+                SyncLock gate
+                    Using cmd = OpenCommand(sql, sqlParameters, timeout)
+                        Return cmd.ExecuteNonQuery()
+                    End Using
+                End SyncLock
             Catch ex As Exception
                 logger.Here().Error(ex, "ExecuteCommand failed: {Sql}", sql)
                 Throw
@@ -124,8 +130,10 @@ Namespace CYBELIO.Trends.Data
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
-            connection?.Dispose()
-            connection = Nothing
+            SyncLock gate
+                connection?.Dispose()
+                connection = Nothing
+            End SyncLock
         End Sub
     End Class
 End Namespace
