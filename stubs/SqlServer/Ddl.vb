@@ -245,7 +245,7 @@ Partial Public Class Session
         If ifExists Then k += 2
         For Each r In SplitTop(toks, k, toks.Count)
             Dim name = TableName(toks, r(0)).Item1
-            Dim found = Scalar("SELECT name FROM sqlite_master WHERE type = " & Translator.Literal(kind.ToLowerInvariant()) & " AND name = " & Translator.Literal(name) & " COLLATE NOCASE")
+            Dim found = Scalar("SELECT name FROM (SELECT type, name FROM sqlite_master UNION ALL SELECT type, name FROM sqlite_temp_master) WHERE type = " & Translator.Literal(kind.ToLowerInvariant()) & " AND name = " & Translator.Literal(name) & " COLLATE NOCASE")
             If SqlValues.IsNull(found) Then
                 If ifExists Then Continue For
                 Throw New SqlError(3701, $"Cannot drop the {kind.ToLowerInvariant()} '{name}', because it does not exist or you do not have permission.", 11)

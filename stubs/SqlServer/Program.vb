@@ -32,9 +32,11 @@ Public Module Program
         Directory.CreateDirectory(DataDir)
         SqlFunctions.RegisterAll()
 
+        ' A catalog is loaded only when its file did not exist at start; several files may go into one catalog.
+        Dim fresh = loads.Select(Function(l) l.Key).Distinct(StringComparer.OrdinalIgnoreCase).Where(Function(c) Not File.Exists(Catalog.FileOf(c))).ToList()
         For Each load In loads
             Dim dbFile = Catalog.FileOf(load.Key)
-            If File.Exists(dbFile) Then Continue For
+            If Not fresh.Contains(load.Key, StringComparer.OrdinalIgnoreCase) Then Continue For
             Try
                 LoadScript(load.Key, File.ReadAllText(load.Value))
                 Console.WriteLine($"loaded {load.Value} into {load.Key}")

@@ -37,8 +37,17 @@ Public Module Rewrites
         [alias] = If(k < b, toks(k).Text, table.Last().Text)
     End Sub
 
+    ''' <summary>Rewrites the UPDATE or DELETE of a statement, keeping a leading WITH (common table expressions).</summary>
     Public Function UpdateFrom(toks As List(Of Tok)) As List(Of Tok)
-        If toks(0).IsWord("DELETE") Then Return DeleteFrom(toks)
+        Dim at = Find(toks, {"UPDATE", "DELETE"}, 0, toks.Count)
+        If at < 0 Then Return toks
+        Dim body = toks.Skip(at).ToList()
+        Dim r = toks.Take(at).ToList()
+        r.AddRange(If(body(0).IsWord("DELETE"), DeleteFrom(body), UpdateBody(body)))
+        Return r
+    End Function
+
+    Private Function UpdateBody(toks As List(Of Tok)) As List(Of Tok)
         Dim n = toks.Count
         Dim setAt = Find(toks, {"SET"}, 1, n)
         If setAt < 0 Then Return toks

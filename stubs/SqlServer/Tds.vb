@@ -257,7 +257,7 @@ Public Class TdsReader
             Case &H1F : Return DBNull.Value
             Case &H30 : Return CLng(Byte1())
             Case &H32 : Return CLng(Byte1())
-            Case &H34 : Return CLng(CShort(ReadU16()))
+            Case &H34 : Return FixedInt(2)
             Case &H38 : Return CLng(Int())
             Case &H7F : Return FixedInt(8)
             Case &H3B : Return CDbl(BitConverter.ToSingle(Bytes(4), 0))
@@ -304,7 +304,7 @@ Public Class TdsReader
                 Dim time = TimeSpan.FromTicks(CLng(BitConverter.ToInt64(tb, 0) * Math.Pow(10, 7 - scale)))
                 If type = &H29 Then Return time.ToString("hh\:mm\:ss\.fff")
                 Dim d = DateFromDays(Bytes(3)) + time
-                If type = &H2B Then d = d.AddMinutes(CShort(ReadU16()))
+                If type = &H2B Then d = d.AddMinutes(FixedInt(2))
                 Return SqlValues.Format(d)
             Case &HA5, &HA7, &HAD, &HAF, &HE7, &HEF
                 Dim maxLen = ReadU16()
@@ -333,7 +333,7 @@ Public Class TdsReader
     Private Function FixedInt(len As Integer) As Long
         Select Case len
             Case 1 : Return Byte1()
-            Case 2 : Return CShort(ReadU16())
+            Case 2 : pos += 2 : Return BitConverter.ToInt16(buf, pos - 2)
             Case 4 : Return Int()
             Case Else : pos += 8 : Return BitConverter.ToInt64(buf, pos - 8)
         End Select
@@ -357,6 +357,6 @@ Public Class TdsReader
     End Function
 
     Private Shared Function DateFromDays(b As Byte()) As Date
-        Return New Date(1, 1, 1).AddDays(b(0) Or (b(1) << 8) Or (b(2) << 16))
+        Return New Date(1, 1, 1).AddDays(CInt(b(0)) Or (CInt(b(1)) << 8) Or (CInt(b(2)) << 16))
     End Function
 End Class

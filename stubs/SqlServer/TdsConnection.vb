@@ -35,8 +35,13 @@ Public Class TdsConnection
                                 Case 3 : ExecuteRpc(msg, w)
                                 Case 14 : TransactionRequest(msg, w)
                             End Select
-                        Catch ex As SqlError
-                            w.ErrorToken(ex.Number, ex.Message, ex.Severity)
+                        Catch ex As Exception
+                            Dim e = TryCast(ex, SqlError)
+                            If e Is Nothing Then
+                                Program.Log($"spid {spid}: {ex}")
+                                e = New SqlError(50000, ex.Message)
+                            End If
+                            w.ErrorToken(e.Number, e.Message, e.Severity)
                             w.Done(TokenWriter.DoneError, 0, 0, If(type = 3, TokenWriter.DoneProcToken, TokenWriter.DoneToken))
                         End Try
                         w.FinishDone()
