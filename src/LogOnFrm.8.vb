@@ -19,6 +19,7 @@ Partial Friend Class LogOnFrm
         txtC1Username.Text = userName
         LookupMFA()
         MFA_Method = 0
+        GlobalVars.CYBELIOLoggedInAsUser = True
         If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then txtC1Password.Text = dt.Rows(0)("Pass_Password").ToString
         btnOK_Click(btnC1Login, EventArgs.Empty)
     End Sub

@@ -3,6 +3,7 @@
 
 CREATE TABLE SYS_INFO (
     SYSI_id_num                 int NOT NULL,
+    SYSI_Guid                   varchar(36) NULL,
     SYSI_name                   varchar(60) NOT NULL DEFAULT '',
     SYSI_district               varchar(10) NOT NULL DEFAULT '',
     SYSI_addr1                  varchar(60) NULL,
@@ -145,7 +146,8 @@ CREATE TABLE Payr_info (
 )
 GO
 CREATE TABLE Tax_Limits (
-    TXLM_autoinc_key int IDENTITY(1,1) PRIMARY KEY
+    TXLM_autoinc_key int IDENTITY(1,1) PRIMARY KEY,
+    TXLM_year        int NOT NULL DEFAULT 0
 )
 GO
 CREATE TABLE license_info (
