@@ -27,6 +27,8 @@ Partial Public Class Session
     Private Shared tranIds As Long
     Private columnClasses As Dictionary(Of String, Translator.Cls)
     Private schemaVersion As Long = -1
+    ''' <summary>Cleared for each statement translated: the column cache is checked once per statement.</summary>
+    Public schemaChecked As Boolean
 
     Private Class ReturnSignal
         Inherits Exception
@@ -45,6 +47,7 @@ Partial Public Class Session
         db = c
         CatalogName = name
         schemaVersion = -1
+        columnClasses = Nothing
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -173,8 +176,13 @@ Partial Public Class Session
 
     ''' <summary>Whether a column of this name holds text (in any table of the catalog).</summary>
     Public Function ColumnClass(name As String) As Translator.Cls
-        Dim version = CLng(Scalar("PRAGMA schema_version"))
-        If version <> schemaVersion OrElse columnClasses Is Nothing Then
+        If Not schemaChecked Then
+            schemaChecked = True
+            Dim version = CLng(Scalar("PRAGMA schema_version"))
+            If version <> schemaVersion Then columnClasses = Nothing
+            schemaVersion = version
+        End If
+        If columnClasses Is Nothing Then
             columnClasses = New Dictionary(Of String, Translator.Cls)(StringComparer.OrdinalIgnoreCase)
             Using cmd = Command("SELECT p.name, p.type FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type IN ('table','view')", Nothing)
                 Using r = cmd.ExecuteReader()
@@ -186,7 +194,6 @@ Partial Public Class Session
                     End While
                 End Using
             End Using
-            schemaVersion = version
         End If
         Dim found As Translator.Cls
         Return If(columnClasses.TryGetValue(name, found), found, Translator.Cls.Unknown)

@@ -115,7 +115,7 @@ Public Class TokenWriter
     Public Sub ResultSet(columns As List(Of ResultColumn), rows As List(Of Object()))
         B(&H81) : U16(columns.Count)
         For Each c In columns
-            I32(0) : U16(1) : B(c.Type)
+            I32(0) : U16(&H9) : B(c.Type) ' nullable, updatability unknown (not read-only)
             Select Case c.Type
                 Case &H26, &H68, &H6D, &H6F : B(c.Size)
                 Case &H6A : B(17) : B(c.Precision) : B(c.Scale)

@@ -32,6 +32,7 @@ Public Class Translator
 
     Public Sub New(session As Session)
         s = session
+        s.schemaChecked = False
     End Sub
 
     ''' <summary>Translates a whole token list.</summary>
