@@ -104,6 +104,29 @@ Public Module Rewrites
     End Function
 
     Private Function DeleteFrom(toks As List(Of Tok)) As List(Of Tok)
+        If toks(1).IsWord("TOP") Then
+            ' DELETE TOP (n) FROM t WHERE ...: the first n matching rows by rowid.
+            Dim close = 2
+            If toks(2).IsOp("(") Then
+                Dim depth = 0
+                Do
+                    If toks(close).IsOp("(") Then depth += 1
+                    If toks(close).IsOp(")") Then depth -= 1
+                    close += 1
+                Loop While depth > 0
+                close -= 1
+            End If
+            Dim rest = toks.Skip(close + 1).ToList()
+            If rest(0).IsWord("FROM") Then rest.RemoveAt(0)
+            Dim nameEnd = 1
+            While nameEnd + 1 < rest.Count AndAlso rest(nameEnd).IsOp(".") : nameEnd += 2 : End While
+            Dim r0 As New List(Of Tok) From {toks(0), W("FROM")}
+            r0.AddRange(rest.Take(nameEnd))
+            r0.AddRange({W("WHERE"), W("rowid"), W("IN"), O("("), W("SELECT"), W("rowid"), W("FROM")})
+            r0.AddRange(rest)
+            r0.Add(W("LIMIT")) : r0.AddRange(Range(toks, 2, close + 1)) : r0.Add(O(")"))
+            Return r0
+        End If
         Dim n = toks.Count
         Dim k = If(toks(1).IsWord("FROM"), 2, 1)
         Dim targetEnd = k + 1

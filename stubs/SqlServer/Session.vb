@@ -33,6 +33,13 @@ Partial Public Class Session
     Private Class ReturnSignal
         Inherits Exception
     End Class
+    Private Class BreakSignal
+        Inherits Exception
+        Public ReadOnly IsContinue As Boolean
+        Public Sub New(isContinue As Boolean)
+            Me.IsContinue = isContinue
+        End Sub
+    End Class
 
     Public Sub New(catalogName As String, login As String, host As String, Optional spid As Integer = 0)
         Me.Login = login
@@ -92,6 +99,16 @@ Partial Public Class Session
                     Dim tr As New Translator(Me)
                     Dim cond = Scalar("SELECT CASE WHEN " & tr.Sql(st.Tokens) & " THEN 1 ELSE 0 END", tr)
                     RunList(If(Convert.ToInt64(cond) = 1, st.Body, st.Other), w)
+                Case "WHILE"
+                    Do
+                        Dim tr As New Translator(Me)
+                        If Convert.ToInt64(Scalar("SELECT CASE WHEN " & tr.Sql(st.Tokens) & " THEN 1 ELSE 0 END", tr)) <> 1 Then Exit Do
+                        Try
+                            RunList(st.Body, w)
+                        Catch ex As BreakSignal
+                            If Not ex.IsContinue Then Exit Do
+                        End Try
+                    Loop
                 Case "BLOCK"
                     RunList(st.Body, w)
                 Case "TRY"
@@ -109,6 +126,7 @@ Partial Public Class Session
     ' ---- SQLite access ----
 
     Private Function Command(sql As String, tr As Translator) As SqliteCommand
+        If sql.Contains("sys_databases") Then RefreshDatabases()
         Dim cmd = db.CreateCommand()
         cmd.CommandText = sql
         If tr IsNot Nothing Then
@@ -294,6 +312,7 @@ Partial Public Class Session
                 Dim value = Function(r As Integer()) Scalar("SELECT " & tr.Sql(toks, r(0), r(1)), tr)
                 Throw New SqlError(CInt(value(args(0))), SqlValues.ToText(value(args(1))))
             Case "RETURN" : Throw New ReturnSignal()
+            Case "BREAK", "CONTINUE" : Throw New BreakSignal(u0 = "CONTINUE")
             Case "DBCC", "CHECKPOINT", "GRANT", "DENY", "REVOKE" : NoEffect(toks, w)
             Case Else
                 Throw New SqlError(156, $"Incorrect syntax near the keyword '{toks(0).Text}'.", 15)

@@ -46,7 +46,7 @@ Public Module SqlText
     Private ReadOnly StartWords As New HashSet(Of String) From {
         "SELECT", "INSERT", "UPDATE", "DELETE", "CREATE", "ALTER", "DROP", "IF", "ELSE", "BEGIN", "DECLARE", "SET",
         "USE", "TRUNCATE", "EXEC", "EXECUTE", "PRINT", "RETURN", "WITH", "MERGE", "GRANT", "DENY", "REVOKE", "COMMIT",
-        "ROLLBACK", "SAVE", "RAISERROR", "THROW", "WHILE", "DBCC", "CHECKPOINT"}
+        "ROLLBACK", "SAVE", "RAISERROR", "THROW", "WHILE", "DBCC", "CHECKPOINT", "BREAK", "CONTINUE"}
 
     Public Function Tokenize(sql As String) As List(Of Tok)
         Dim r As New List(Of Tok)
@@ -123,7 +123,15 @@ Public Module SqlText
     End Function
 
     Public Function Parse(sql As String) As List(Of Stmt)
-        Dim p As New StmtParser(Tokenize(sql))
+        Dim tokens = Tokenize(sql)
+        ' Cursors and table variables are refused before anything in the batch runs.
+        For k = 0 To tokens.Count - 2
+            If tokens(k).Kind = TokKind.Var AndAlso tokens(k + 1).IsWord("CURSOR", "TABLE") AndAlso k > 0 AndAlso tokens(k - 1).IsWord("DECLARE", "AS") OrElse
+               tokens(k).Kind = TokKind.Word AndAlso tokens(k + 1).IsWord("CURSOR") AndAlso k > 0 AndAlso tokens(k - 1).IsWord("DECLARE") Then
+                Throw New SqlError(50000, $"DECLARE ... {tokens(k + 1).Text} is not supported by this server.")
+            End If
+        Next
+        Dim p As New StmtParser(tokens)
         Dim r As New List(Of Stmt)
         Do
             Dim s = p.Statement()
@@ -173,6 +181,19 @@ Public Module SqlText
                 Else
                     p = save
                 End If
+                Return s
+            End If
+            If w = "WHILE" Then
+                p += 1
+                Dim s As New Stmt With {.Kind = "WHILE", .Tokens = New List(Of Tok)}
+                Dim depth = 0
+                While p < t.Count
+                    If t(p).IsOp("(") Then depth += 1
+                    If t(p).IsOp(")") Then depth -= 1
+                    If depth = 0 AndAlso t(p).Kind = TokKind.Word AndAlso (StartWords.Contains(t(p).U) OrElse t(p).IsWord("BREAK", "CONTINUE")) Then Exit While
+                    s.Tokens.Add(t(p)) : p += 1
+                End While
+                s.Body.Add(Required())
                 Return s
             End If
             If w = "BEGIN" AndAlso U(p + 1) = "TRY" Then
@@ -242,7 +263,8 @@ Public Module SqlText
                             Dim prev = If(s.Tokens.Count > 0, s.Tokens.Last().U, "")
                             Dim goesOn = False
                             If w = "SELECT" AndAlso {"UNION", "ALL", "EXCEPT", "INTERSECT"}.Contains(prev) Then goesOn = True
-                            If w = "WITH" AndAlso p + 1 < t.Count AndAlso t(p + 1).IsOp("(") Then goesOn = True
+                            ' WITH starts a statement only as "WITH name AS (" or "WITH name (columns)"; else it is a hint or option
+                            If w = "WITH" AndAlso Not (p + 2 < t.Count AndAlso (t(p + 1).Kind = TokKind.Word OrElse t(p + 1).Kind = TokKind.Name) AndAlso (t(p + 2).IsWord("AS") OrElse t(p + 2).IsOp("("))) Then goesOn = True
                             If main = "WITH" AndAlso Not cteMain AndAlso {"SELECT", "INSERT", "UPDATE", "DELETE"}.Contains(w) Then
                                 cteMain = True : main = w : goesOn = True
                                 If w = "UPDATE" Then seenSet = False

@@ -137,7 +137,9 @@ Public Class Translator
                         If (u = "INFORMATION_SCHEMA" OrElse u = "SYS") AndAlso i + 2 < [end] Then
                             operand(u.ToLowerInvariant() & "_" & t(i + 2).Text.ToLowerInvariant(), Cls.Unknown)
                             If u = "SYS" AndAlso t(i + 2).U = "DATABASES" Then s.RefreshDatabases()
-                            i += 3 : Continue While
+                            ' table-valued functions such as sys.dm_db_index_physical_stats(...) are views here
+                            If i + 3 < [end] AndAlso t(i + 3).IsOp("(") Then i = MatchParen(i + 3, [end]) + 1 Else i += 3
+                            Continue While
                         End If
                         out.Add(If(tk.Kind = TokKind.Name, Quote(tk.Text), tk.Text)) : out.Add(".")
                         i += 2 : Continue While
@@ -306,6 +308,9 @@ Public Class Translator
                 Dim x = args()
                 Return $"(SELECT max_length FROM sys_columns WHERE object_id = (SELECT object_id FROM sys_objects WHERE name = T_OBJNAME({x(0)})) AND name = {x(1)})"
             Case "DB_NAME" : c = Cls.Str : Return Literal(s.CatalogName)
+            Case "DB_ID" : c = Cls.Num : Return $"(SELECT database_id FROM sys_databases WHERE name = {Literal(s.CatalogName)})"
+            Case "OBJECT_NAME" : c = Cls.Str : Return $"(SELECT name FROM sys_objects WHERE object_id = ({Expr(a, close)}))"
+            Case "OBJECT_SCHEMA_NAME" : c = Cls.Str : Return "'dbo'"
             Case "HOST_NAME" : c = Cls.Str : Return Literal(s.Host)
             Case "SUSER_SNAME", "SUSER_NAME", "SYSTEM_USER", "ORIGINAL_LOGIN" : c = Cls.Str : Return Literal(s.Login)
             Case "USER_NAME", "CURRENT_USER" : c = Cls.Str : Return "'dbo'"
@@ -315,7 +320,7 @@ Public Class Translator
                 Return ServerProperty(t(x(0)(0)).Text)
         End Select
         Dim name As String = Nothing
-        If Not Renamed.TryGetValue(u, name) Then name = written
+        If Not Renamed.TryGetValue(u, name) Then name = If(written.StartsWith("#"), Quote(written), written)
         If Keywords.Contains(u) OrElse Not (Renamed.ContainsKey(u) OrElse u = "IIF" OrElse u = "NULLIF" OrElse u = "REPLACE") Then
             ' keywords (IN, EXISTS, AS, OVER, VALUES ...) and plain functions: one inner expression
             Return name & "(" & Expr(a, close) & ")"
