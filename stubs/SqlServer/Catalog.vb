@@ -51,7 +51,8 @@ CREATE TEMP VIEW sys_columns AS SELECT m.rowid AS object_id, p.name COLLATE NOCA
   FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type IN ('table','view') AND m.name NOT LIKE 'sqlite%';
 CREATE TEMP VIEW sys_indexes AS SELECT t.rowid AS object_id, 1 AS index_id, 'PK_' || t.name AS name, 1 AS type, 'CLUSTERED' AS type_desc, 1 AS is_unique, 1 AS is_primary_key
   FROM main.sqlite_master t WHERE t.type = 'table' AND t.name NOT LIKE 'sqlite%'
-  UNION ALL SELECT t.rowid, 1 + ROW_NUMBER() OVER (PARTITION BY t.rowid ORDER BY i.rowid), i.name, 2, 'NONCLUSTERED', il.""unique"", 0
+  UNION ALL SELECT t.rowid, 1 + ROW_NUMBER() OVER (PARTITION BY t.rowid ORDER BY i.rowid),
+  CASE WHEN substr(i.name, 1, length(t.name) + 1) = t.name || '.' THEN substr(i.name, length(t.name) + 2) ELSE i.name END, 2, 'NONCLUSTERED', il.""unique"", 0
   FROM main.sqlite_master i JOIN main.sqlite_master t ON t.type = 'table' AND t.name = i.tbl_name JOIN pragma_index_list(t.name) il ON il.name = i.name WHERE i.type = 'index';
 CREATE TEMP VIEW sys_dm_db_index_physical_stats AS SELECT ix.object_id, ix.index_id, 1 AS partition_number, ix.type_desc AS index_type_desc,
   'IN_ROW_DATA' AS alloc_unit_type_desc, s.frag AS avg_fragmentation_in_percent, s.used AS avg_page_space_used_in_percent, s.pages AS page_count
@@ -59,7 +60,7 @@ CREATE TEMP VIEW sys_dm_db_index_physical_stats AS SELECT ix.object_id, ix.index
   JOIN (SELECT name, COUNT(*) AS pages, 100.0 * SUM(CASE WHEN prev IS NOT NULL AND pageno <> prev + 1 THEN 1 ELSE 0 END) / COUNT(*) AS frag,
         100.0 * SUM(pgsize - unused) / SUM(pgsize) AS used
         FROM (SELECT name, pageno, pgsize, unused, LAG(pageno) OVER (PARTITION BY name ORDER BY path) AS prev FROM dbstat WHERE pagetype = 'leaf') GROUP BY name) s
-  ON s.name = CASE WHEN ix.index_id = 1 THEN t.name ELSE ix.name END;
+  ON s.name = CASE WHEN ix.index_id = 1 THEN t.name ELSE ix.name END OR (ix.index_id > 1 AND s.name = t.name || '.' || ix.name);
 CREATE TEMP VIEW sys_schemas AS SELECT 'dbo' AS name, 1 AS schema_id, 1 AS principal_id;
 CREATE TEMP VIEW sys_types AS SELECT column1 COLLATE NOCASE AS name, column2 AS system_type_id, column2 AS user_type_id, 4 AS schema_id,
   column3 AS max_length, column4 AS precision, column5 AS scale, 1 AS is_nullable, 0 AS is_user_defined, 0 AS is_assembly_type, 0 AS is_table_type

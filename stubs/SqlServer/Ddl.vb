@@ -406,6 +406,7 @@ Partial Public Class Session
             End Using
         End Using
         Dim temp = name & "__rebuild"
+        Dim seq = Scalar("SELECT seq FROM sqlite_sequence WHERE name = " & Translator.Literal(name))
         Exec("SAVEPOINT rebuild")
         Try
             Exec($"CREATE TABLE {Translator.Quote(temp)} ({String.Join(", ", items)})")
@@ -417,6 +418,10 @@ Partial Public Class Session
             For Each indexSql In indexes
                 Exec(indexSql)
             Next
+            If Not SqlValues.IsNull(seq) Then
+                Exec("DELETE FROM sqlite_sequence WHERE name = " & Translator.Literal(name))
+                Exec($"INSERT INTO sqlite_sequence (name, seq) VALUES ({Translator.Literal(name)}, {seq})")
+            End If
             Exec("RELEASE rebuild")
         Catch
             Exec("ROLLBACK TO rebuild")

@@ -45,6 +45,7 @@ Public Module SqlValues
         If TypeOf v Is String Then Return CStr(v)
         If TypeOf v Is Date Then Return Format(CDate(v))
         If TypeOf v Is Boolean Then Return If(CBool(v), "1", "0")
+        If TypeOf v Is Guid Then Return v.ToString().ToUpperInvariant()
         If TypeOf v Is Byte() Then Return "0x" & BitConverter.ToString(CType(v, Byte())).Replace("-", "")
         Return Convert.ToString(v, Inv)
     End Function
