@@ -126,7 +126,7 @@ Partial Public Class Session
     ' ---- SQLite access ----
 
     Private Function Command(sql As String, tr As Translator) As SqliteCommand
-        If sql.Contains("sys_databases") Then RefreshDatabases()
+        If tr IsNot Nothing AndAlso sql.Contains("sys_databases") Then RefreshDatabases()
         Dim cmd = db.CreateCommand()
         cmd.CommandText = sql
         If tr IsNot Nothing Then
