@@ -1,0 +1,20 @@
+' Stand-in for Trends.exe, the launcher. The program warns "You Have Bypassed The Auto-Update
+' Feature!" unless the DB setting Trends/Settings/TrendsEXE is True when it starts, so this launcher
+' sets it, then starts MainMenu.exe from its own folder with the arguments it was handed.
+Imports CYBELIO.Trends.Data
+
+Module Program
+    Function Main(args As String()) As Integer
+        Report("Trends launcher started with: " & String.Join(" ", args))
+        modSettings.SaveSettingDB("Trends", "Settings", "TrendsEXE", "True")
+        Report("Setting TrendsEXE = True saved.")
+        Dim mainMenu = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MainMenu.exe")
+        If Not File.Exists(mainMenu) Then
+            Report($"Cannot start {mainMenu}: not found.")
+            Return 1
+        End If
+        Process.Start(New ProcessStartInfo(mainMenu, String.Join(" ", args.Select(Function(a) If(a.Contains(" "), """" & a & """", a)))) With {.UseShellExecute = False})
+        Report($"Started {mainMenu}.")
+        Return 0
+    End Function
+End Module
