@@ -31,7 +31,7 @@ Namespace UpdateClient.Services.Helpers
         Public Async Function GetCurrentBuildFromFile() As Task(Of BuildInfo)
             If Not IO.File.Exists(BuildFile) Then Return New BuildInfo
             Using reader As New IO.StreamReader(BuildFile)
-                Return New JavaScriptSerializer().Deserialize(Of BuildInfo)(Await reader.ReadToEndAsync())
+                Return New JavaScriptSerializer().Deserialize(Of BuildInfo)(Await reader.ReadToEndAsync().ConfigureAwait(False))
             End Using
         End Function
     End Class
@@ -54,9 +54,9 @@ Namespace UpdateClient.Services.Helpers
             For Each location In settings.UpdateLocations
                 Dim uri = $"{location.BaseUri.TrimEnd("/"c)}/api/builds/latest-mandatory?siteCode={settings.SiteCode}&institutionCode={settings.InstitutionCode}&productId={settings.ProductId}"
                 Try
-                    Using response = Await client.GetAsync(uri)
+                    Using response = Await client.GetAsync(uri).ConfigureAwait(False)
                         response.EnsureSuccessStatusCode()
-                        Return New JavaScriptSerializer().Deserialize(Of BuildInfo)(Await response.Content.ReadAsStringAsync())
+                        Return New JavaScriptSerializer().Deserialize(Of BuildInfo)(Await response.Content.ReadAsStringAsync().ConfigureAwait(False))
                     End Using
                 Catch ex As Exception
                     logger.Warning(ex, "Update service {Uri} did not answer", uri)
