@@ -79,7 +79,7 @@ Namespace CYBELIO.Trends.Common
             If startForm Is Nothing OrElse startForm.IsDisposed Then
                 Dim formName = If(String.IsNullOrEmpty(options.StartupForm), "frmMain", options.StartupForm)
                 startForm = New Form With {.Name = formName, .Text = Title, .StartPosition = FormStartPosition.CenterScreen,
-                                           .Size = New Size(900, 600), .ShowInTaskbar = False}
+                                           .Size = New Size(900, 600)}
                 BusinessLogic?.Logger?.Information("Module {Module} opens {Form}", Me.GetType().Name, formName)
             End If
             Dim ownerForm = TryCast(options.Owner, Form)
