@@ -87,9 +87,10 @@ Partial Class LogOnFrm
     Private Sub SetWinSysDir()
         Try
             TrendsGlobals.GlobalVars.WinSysDir = Environment.GetFolderPath(Environment.SpecialFolder.System)
-            ' Mid from the last position yields the final character, so "C:\Windows\System32"
-            ' becomes "C:\Windows\System32\" and a path that already ends in "\" is left alone.
-            If Mid(TrendsGlobals.GlobalVars.WinSysDir, TrendsGlobals.GlobalVars.WinSysDir.Length) <> "\" Then
+            ' Right yields the final character, so "C:\Windows\System32" becomes
+            ' "C:\Windows\System32\" and a path that already ends in "\" is left alone. Mono has
+            ' no system folder and gives "", which becomes "\".
+            If Strings.Right(TrendsGlobals.GlobalVars.WinSysDir, 1) <> "\" Then
                 TrendsGlobals.GlobalVars.WinSysDir = TrendsGlobals.GlobalVars.WinSysDir & "\"
             End If
             SaveSettingDB("Trends", "Settings", "WinSysPath", TrendsGlobals.GlobalVars.WinSysDir)

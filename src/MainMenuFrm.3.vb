@@ -507,7 +507,7 @@ Partial Friend Class MainMenuFrm
     Private Function BuildTrendsMenuLegacy() As Boolean
         Dim ApproverMenu As New TrendsMenuItems
         Dim ReviewerMenu As New TrendsMenuItems
-        Dim Scopecodes As Boolean
+        Dim Scopecodes As String
 
         Scopecodes = GlobalVars.IsUserRevApprv
 

@@ -94,7 +94,13 @@ Namespace CYBELIO.Trends.Data
             Return If(DataAccess, New DataAccess(Log))
         End Function
 
+        ''' <summary>No database is known before the first-run prompt has saved a server name.</summary>
+        Private Function NoServer() As Boolean
+            Return GetSettingXml("Trends", "Settings", "ServerName", "None") = "None"
+        End Function
+
         Public Function GetSettingDB(app As String, section As String, key As String, Optional defaultValue As String = "") As String
+            If NoServer() Then Return defaultValue
             Dim owned As Boolean
             Dim da = SettingsAccess(owned)
             Try
@@ -108,6 +114,7 @@ Namespace CYBELIO.Trends.Data
         End Function
 
         Public Sub SaveSettingDB(app As String, section As String, key As String, value As String)
+            If NoServer() Then Exit Sub
             Dim owned As Boolean
             Dim da = SettingsAccess(owned)
             Dim args As Object() = {"@Computer", Environment.MachineName, "@App", app, "@Section", section, "@Key", key, "@Value", If(value, "")}
