@@ -15,8 +15,10 @@ Public Module TestHost
     Private catalogs As Integer
     Public Property ServerPort As Integer
 
+    ''' <summary>The checkout: TRENDS_REPO, else the folder above the test assembly that holds src/.</summary>
     Public ReadOnly Property RepoRoot As String
         Get
+            If Environment.GetEnvironmentVariable("TRENDS_REPO") <> "" Then Return Environment.GetEnvironmentVariable("TRENDS_REPO")
             Dim dir = New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
             While Not File.Exists(Path.Combine(dir.FullName, "src", "Database", "Trends.sql"))
                 dir = dir.Parent
@@ -65,11 +67,17 @@ Public Module TestHost
         modSettings.DataAccess = bl.DataAccess
         modSettings.Logger = bl.Logger
         GlobalVars.Logger = bl.Logger
+        GlobalVars.WrkDir = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c) & "\"
         Dim schema = File.ReadAllText(Path.Combine(RepoRoot, "src", "Database", "Trends.sql"))
         For Each statement In Text.RegularExpressions.Regex.Split(schema, "^\s*GO\s*$", Text.RegularExpressions.RegexOptions.Multiline).Concat(rows)
             If statement.Trim <> "" Then bl.DataAccess.ExecuteCommand(statement)
         Next
         Return bl
+    End Function
+
+    ''' <summary>The example data that ships with the program: one system, the user demo/demo.</summary>
+    Public Function ExampleData() As String()
+        Return Text.RegularExpressions.Regex.Split(File.ReadAllText(Path.Combine(RepoRoot, "src", "Database", "Example.sql")), "^\s*GO\s*$", Text.RegularExpressions.RegexOptions.Multiline)
     End Function
 
     Public Function Scalar(bl As IBusinessLogic, sql As String) As Object
@@ -96,34 +104,48 @@ Public Module TestHost
     Public Function RunUi(action As Action, Optional handler As Action(Of Form) = Nothing, Optional seconds As Integer = 60) As List(Of String)
         Dim shown As New List(Of String)
         Dim failure As Exception = Nothing
+        Dim done As New ManualResetEvent(False)
         Dim t As New Thread(
             Sub()
                 Dim seen As New HashSet(Of Form)
-                Dim watch As New Timer With {.Interval = 100}
+                Dim watch As New System.Windows.Forms.Timer With {.Interval = 100}
+                Dim idleTicks = 0
                 AddHandler watch.Tick,
                     Sub()
+                        ' A program that has closed all its windows but still runs a loop is done.
+                        idleTicks = If(Application.OpenForms.Cast(Of Form).Any(Function(x) x.Visible), 0, idleTicks + 1)
+                        If idleTicks >= 30 Then done.Set()
                         For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso Not seen.Contains(x)).ToList()
                             seen.Add(f)
-                            If IsMessageBox(f) Then shown.Add(DialogText(f))
-                            handler?.Invoke(f)
-                            If IsMessageBox(f) AndAlso f.Visible Then f.DialogResult = DialogResult.OK
+                            shown.Add(If(IsMessageBox(f), DialogText(f), "[" & f.Name & "]"))
+                            ' Posted, so the timer is free to tick in the loops the handler starts.
+                            f.BeginInvoke(New MethodInvoker(
+                                Sub()
+                                    handler?.Invoke(f)
+                                    If IsMessageBox(f) AndAlso f.Visible Then f.DialogResult = DialogResult.OK
+                                End Sub))
                         Next
                     End Sub
                 watch.Start()
+                AddHandler Application.ThreadException, Sub(sender, e)
+                                                            failure = If(failure, e.Exception)
+                                                            Application.ExitThread()
+                                                        End Sub
                 Try
                     action()
                 Catch ex As Exception
-                    failure = ex
+                    failure = If(failure, ex)
                 Finally
                     watch.Stop()
                     For Each f In Application.OpenForms.Cast(Of Form).ToList()
                         f.Dispose()
                     Next
+                    done.Set()
                 End Try
-            End Sub)
+            End Sub) With {.IsBackground = True}
         t.SetApartmentState(ApartmentState.STA)
         t.Start()
-        If Not t.Join(seconds * 1000) Then Throw New TimeoutException("The UI did not finish: " & String.Join(" / ", shown))
+        If Not done.WaitOne(seconds * 1000) Then Throw New TimeoutException("The UI did not finish: " & String.Join(" / ", shown))
         If failure IsNot Nothing Then Throw New Exception("UI action failed", failure)
         Return shown
     End Function
