@@ -1,0 +1,113 @@
+Imports System.Reflection
+Imports System.Drawing
+
+''' <summary>The menu bar and the main menu (jobs 13-28), reached by signing in as the program starts.</summary>
+Public Class MenuBarTests
+
+    Private Const Support As String = "INSERT INTO passwrds (PASS_autoinc_key, PASS_name, PASS_password, EMPL_autoinc_key, PASS_grp_autoinc_key, PASS_acct_grp_autoinc_key, PASS_All_Acct_Codes, PASS_BackupConverter, PASS_UserBadLoginAttempts, PASS_UserLocked, MFA_Method) VALUES (32, 'support', 'support', 1, 0, 0, 0, 0, 0, 0, 0)"
+
+    ''' <summary>Signs in; when the bar shows, runs act on it, then closes it (Exit Trends). Other windows go to other.</summary>
+    Private Shared Function OnBar(bl As IBusinessLogic, user As String, act As Action(Of MainMenuFrm), Optional other As Action(Of Form) = Nothing) As List(Of String)
+        Return LoginTests.SignIn(bl, user, user, Sub(f)
+                                                     Dim bar = TryCast(f, MainMenuFrm)
+                                                     If bar Is Nothing Then
+                                                         other?.Invoke(f)
+                                                         Exit Sub
+                                                     End If
+                                                     act(bar)
+                                                     If Not bar.IsDisposed Then bar.Close()
+                                                 End Sub)
+    End Function
+
+    ''' <summary>Lets the UI thread run until the condition holds (or the time is up).</summary>
+    Private Shared Function Pump(cond As Func(Of Boolean), Optional seconds As Double = 5) As Boolean
+        Dim limit = Now.AddSeconds(seconds)
+        While Not cond() AndAlso Now < limit
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return cond()
+    End Function
+
+    Private Shared Function Member(Of T)(o As Object, name As String) As T
+        Dim f = o.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
+        If f IsNot Nothing Then Return CType(f.GetValue(o), T)
+        Return CType(o.GetType().GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(o), T)
+    End Function
+
+    Private Shared Function Menu(bar As MainMenuFrm) As IEnumerable(Of ToolStripMenuItem)
+        Dim all As New List(Of ToolStripMenuItem)
+        Dim walk As Action(Of ToolStripItemCollection) = Sub(items)
+                                                              For Each i In items.OfType(Of ToolStripMenuItem)
+                                                                  all.Add(i)
+                                                                  walk(i.DropDownItems)
+                                                              Next
+                                                          End Sub
+        walk(bar.MainContextMenuStrip.Items)
+        Return all
+    End Function
+
+    Private Shared Function Item(bar As MainMenuFrm, text As String) As ToolStripMenuItem
+        Return Menu(bar).FirstOrDefault(Function(m) m.Text.Replace("&", "") = text)
+    End Function
+
+    ''' <summary>A left click on a control, as the mouse gives it.</summary>
+    Private Shared Sub LeftClick(c As Control)
+        Dim args As New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
+        For Each name In {"OnMouseDown", "OnMouseUp"}
+            GetType(Control).GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c, {args})
+        Next
+    End Sub
+
+    Private Shared Function ModuleButtons(bar As MainMenuFrm) As List(Of String)
+        Return bar.OpenModulesFlowLayoutPanel.Controls.OfType(Of Button).Select(Function(b) b.Name).ToList()
+    End Function
+
+    Private Shared Function OpenForm(text As String) As Form
+        Return Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = text AndAlso f.Visible)
+    End Function
+
+    <Fact>
+    Public Sub BarShowsAtTheTopAndDropsTheMainMenu()
+        Dim bl = FreshCatalog(ExampleData())
+        Dim menuShown = False, restoredMenu = False, items As List(Of String) = Nothing, bounds As Rectangle
+        OnBar(bl, "demo", Sub(bar)
+                              Dim btnMain = Member(Of Button)(bar, "btnMain")
+                              bounds = bar.Bounds
+                              items = Menu(bar).Select(Function(m) m.Text).ToList()
+                              LeftClick(btnMain)
+                              menuShown = Pump(Function() bar.MainContextMenuStrip.Visible)
+                              bar.MainContextMenuStrip.Close()
+                              ' The taskbar entry is the minimised MenuBarFrm: restoring it drops the menu again.
+                              Dim helper = Application.OpenForms.OfType(Of MenuBarFrm).Single()
+                              helper.WindowState = FormWindowState.Normal
+                              ' Windows sends the restored window a resize; X without a window manager does not.
+                              GetType(Form).GetMethod("OnResize", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(helper, {EventArgs.Empty})
+                              restoredMenu = Pump(Function() btnMain.ContextMenuStrip IsNot Nothing AndAlso btnMain.ContextMenuStrip.Visible)
+                              btnMain.ContextMenuStrip?.Close()
+                          End Sub)
+        Dim area = Screen.PrimaryScreen.WorkingArea
+        Assert.Equal(area.Top, bounds.Top)
+        Assert.Equal(CInt(area.Width * 0.7), bounds.Width)
+        Assert.Equal((area.Width - bounds.Width) \ 2, bounds.Left)
+        Assert.True(menuShown, "left click on the Trends button")
+        Assert.True(restoredMenu, "taskbar restore")
+        ' No rights and nothing licensed: the modules stay out of the menu, the utilities stay in.
+        Assert.DoesNotContain("Applications", items)
+        Assert.DoesNotContain("Budgeting Setup", items)
+        Assert.Contains("Log Off", items)
+        Assert.Contains("About Trends", items)
+    End Sub
+
+    <Fact>
+    Public Sub Explore()
+        Dim bl = FreshCatalog(ExampleData().Concat({Support}).ToArray())
+        Dim shown = OnBar(bl, "support", Sub(bar)
+                                             Console.WriteLine($"bar {bar.Bounds} vis {bar.Visible} top {bar.TopMost}")
+                                             For Each m In Menu(bar)
+                                                 Console.WriteLine($"  {m.Text} {If(m.OwnerItem?.Text, "")}")
+                                             Next
+                                         End Sub)
+        Console.WriteLine(String.Join(" / ", shown))
+    End Sub
+End Class
