@@ -67,6 +67,7 @@ Friend Class SplashFrm
     Public Shared Sub ShowSplash(Optional ByVal AdjTop As Boolean = False)
 
         _AdjTop = AdjTop
+        _splashForm = Nothing
 
         _splashThread = New Thread(New ThreadStart(AddressOf _
                                               SplashFrm.DoShowSplash))
@@ -82,11 +83,17 @@ Friend Class SplashFrm
     ''' </summary>
     Public Shared Sub CloseSplash()
 
+        ' No splash is up when none was shown (the lockdown refusal) or it was already closed.
+        If _splashThread Is Nothing Then Exit Sub
+        ' The form is made on the splash thread, so wait until it exists there.
+        SpinWait.SpinUntil(Function() _splashForm IsNot Nothing AndAlso _splashForm.IsHandleCreated)
+
         'Close the splash form
         _splashForm.InvokeIfRequired(AddressOf _splashForm.Close)
 
         'Wait for the splash screen thread to end
         _splashThread.Join()
+        _splashThread = Nothing
 
     End Sub
 

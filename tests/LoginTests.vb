@@ -1,41 +1,119 @@
+Imports System.Reflection
+
 ''' <summary>The login screen (jobs 5-12), started as the program starts it (Module1.NewMain).</summary>
 Public Class LoginTests
+
+    ''' <summary>
+    ''' Starts the program (school 001) and hands its login form to act; every other window and box
+    ''' goes to other. The login form is closed when act returns.
+    ''' </summary>
+    Friend Shared Function OnLogin(bl As IBusinessLogic, act As Action(Of LogOnFrm), Optional other As Action(Of Form) = Nothing) As List(Of String)
+        modSettings.SaveSettingDB("Trends", "Settings", "School_ID", "001")
+        ' Mono keeps an exception of a BeginInvoke'd handler to itself, so it is carried out here.
+        Dim failure As Exception = Nothing
+        Dim shown = RunUi(Sub() Module1.NewMain(bl),
+                          Sub(f)
+                              Dim logOn = TryCast(f, LogOnFrm)
+                              If logOn Is Nothing Then
+                                  other?.Invoke(f)
+                                  Exit Sub
+                              End If
+                              Try
+                                  act(logOn)
+                              Catch ex As Exception
+                                  failure = ex
+                              Finally
+                                  If Not logOn.IsDisposed Then logOn.Close()
+                              End Try
+                          End Sub)
+        If failure IsNot Nothing Then Throw New Exception("The login form's action failed", failure)
+        Return shown
+    End Function
 
     ''' <summary>
     ''' Starts the program and signs in on its login form; then the handler sees every other
     ''' window and box that opens. The login form is closed when the sign-in returns.
     ''' </summary>
     Public Shared Function SignIn(bl As IBusinessLogic, user As String, password As String, Optional handler As Action(Of Form) = Nothing) As List(Of String)
-        modSettings.SaveSettingDB("Trends", "Settings", "School_ID", "001")
-        Return RunUi(Sub() Module1.NewMain(bl),
-                     Sub(f)
-                         Dim logOn = TryCast(f, LogOnFrm)
-                         If logOn Is Nothing Then
-                             handler?.Invoke(f)
-                             Exit Sub
-                         End If
-                         logOn.txtC1Username.Text = user
-                         logOn.txtC1Password.Text = password
-                         logOn.btnC1Login.PerformClick()
-                         logOn.Close()
-                     End Sub)
+        Return OnLogin(bl, Sub(logOn) Login(logOn, user, password), handler)
+    End Function
+
+    Private Shared Sub Login(logOn As LogOnFrm, user As String, password As String)
+        logOn.txtC1Username.Text = user
+        logOn.txtC1Password.Text = password
+        logOn.btnC1Login.PerformClick()
+    End Sub
+
+    ''' <summary>Lets the UI thread run until the condition holds (or the time is up).</summary>
+    Private Shared Function Pump(cond As Func(Of Boolean), Optional seconds As Double = 5) As Boolean
+        Dim limit = Now.AddSeconds(seconds)
+        While Not cond() AndAlso Now < limit
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return cond()
+    End Function
+
+    ''' <summary>Sets the user name and waits until the form has switched to that user's sign-in method.</summary>
+    Private Shared Sub EnterUser(logOn As LogOnFrm, user As String, switched As Func(Of Boolean))
+        logOn.txtC1Username.Text = user
+        logOn.txtC1Password.Select()
+        Assert.True(Pump(switched))
+    End Sub
+
+    Private Shared Function Attempts(bl As IBusinessLogic, user As String) As Integer
+        Return CInt(Scalar(bl, $"SELECT Pass_UserBadLoginAttempts FROM passwrds WHERE Pass_Name = '{user}'"))
+    End Function
+
+    Private Shared Function AddUser(key As Integer, name As String, Optional attempts As Integer = 0, Optional locked As Integer = 0, Optional mfa As Integer = 0, Optional phone As String = "", Optional secret As String = "") As String
+        Return "INSERT INTO passwrds (PASS_autoinc_key, PASS_name, PASS_password, EMPL_autoinc_key, PASS_grp_autoinc_key, PASS_acct_grp_autoinc_key, PASS_All_Acct_Codes, PASS_BackupConverter, PASS_UserBadLoginAttempts, PASS_UserLocked, MFA_Method, MFA_Phone, MFA_Secret) " &
+               $"VALUES ({key}, '{name}', '{name}', 1, 0, 0, 0, 0, {attempts}, {locked}, {mfa}, '{phone}', '{secret}')"
+    End Function
+
+    ''' <summary>Keeps what the program logs, each event as "message exception".</summary>
+    Friend Class LogRecorder
+        Implements Serilog.Core.ILogEventSink
+        Public ReadOnly Lines As New List(Of String)
+        Public Sub Emit(e As Serilog.Events.LogEvent) Implements Serilog.Core.ILogEventSink.Emit
+            SyncLock Lines
+                Lines.Add(e.RenderMessage() & " " & e.Exception?.Message)
+            End SyncLock
+        End Sub
+    End Class
+
+    ''' <summary>The business layer of the catalog with a logger that writes to the recorder.</summary>
+    Friend Shared Function Recorded(bl As IBusinessLogic, recorder As LogRecorder) As IBusinessLogic
+        Return New BusinessLogic(New Serilog.LoggerConfiguration().WriteTo.Sink(recorder).CreateLogger(), bl.DataAccess)
     End Function
 
     <Fact>
     Public Sub SignInOpensTheMenuBar()
-        Dim bl = FreshCatalog(ExampleData())
+        Dim log As New LogRecorder
+        Dim bl = Recorded(FreshCatalog(ExampleData()), log)
+        bl.DataAccess.ExecuteCommand("UPDATE EMPL_Private SET EMPV_birth_date = @Birth", {"@Birth", Today.AddYears(-40)})
+        bl.DataAccess.ExecuteCommand("UPDATE passwrds SET Pass_UserBadLoginAttempts = 3")
         Dim barShown = False
         Dim statusRows As Object = Nothing
-        SignIn(bl, "demo", "demo", Sub(f)
-                                       If TypeOf f Is MainMenuFrm Then
-                                           barShown = True
-                                           statusRows = Scalar(bl, "SELECT COUNT(*) FROM User_Status")
-                                           f.Close()
-                                       End If
-                                   End Sub)
+        Dim shown = SignIn(bl, "demo", "demo", Sub(f)
+                                                   If TypeOf f Is MainMenuFrm Then
+                                                       barShown = True
+                                                       statusRows = Scalar(bl, "SELECT COUNT(*) FROM User_Status WHERE Pass_Autoinc_Key = 1")
+                                                       f.Close()
+                                                   End If
+                                               End Sub)
         Assert.True(barShown)
+        Assert.Contains(shown, Function(t) t.StartsWith("Happy Birthday"))
         Assert.Equal(1, CInt(statusRows))
         Assert.Equal(0, CInt(Scalar(bl, "SELECT COUNT(*) FROM User_Status")))
+        Assert.Equal(0, Attempts(bl, "demo"))
+        Assert.Equal("demo", GlobalVars.UserName)
+        Assert.Equal(1, GlobalVars.UserID)
+        ' The post-login licence check has no licence archive here: it fails and logs.
+        Assert.Contains("An issue occurred checking license file. Schol001.cmp", String.Join(vbLf, log.Lines))
+        ' The next start remembers the user name.
+        Dim remembered = ""
+        OnLogin(bl, Sub(logOn) remembered = logOn.txtC1Username.Text)
+        Assert.Equal("demo", remembered)
     End Sub
 
     <Fact>
@@ -43,6 +121,33 @@ Public Class LoginTests
         Dim bl = FreshCatalog(ExampleData())
         Dim shown = SignIn(bl, "demo", "wrong")
         Assert.Contains(shown, Function(t) t.Contains("Incorrect Password"))
-        Assert.Equal(1, CInt(Scalar(bl, "SELECT Pass_UserBadLoginAttempts FROM passwrds WHERE Pass_Name = 'demo'")))
+        Assert.Equal(1, Attempts(bl, "demo"))
+    End Sub
+
+    <Fact>
+    Public Sub LockedUnknownAndBlankUsersAndALockdownAreRefused()
+        Dim log As New LogRecorder
+        Dim bl = Recorded(FreshCatalog(ExampleData().Concat({AddUser(2, "tried", attempts:=10), AddUser(3, "barred", locked:=2)}).ToArray()), log)
+        Dim barShown = False
+        Dim shown = OnLogin(bl, Sub(logOn)
+                                    Login(logOn, "tried", "tried")
+                                    Login(logOn, "barred", "barred")
+                                    Login(logOn, "nobody", "x")
+                                    ' The login button stays off while the user name is blank; Enter in the password box still signs in.
+                                    logOn.txtC1Username.Text = ""
+                                    logOn.GetType().GetMethod("txtC1Password_KeyPress", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(logOn, {logOn.txtC1Password, New KeyPressEventArgs(ChrW(13))})
+                                    ' Lockdown requested through SYS_INFO (e.g. a restore under way).
+                                    bl.DataAccess.ExecuteCommand("UPDATE SYS_INFO SET SYSI_CmdMod_Update = 12")
+                                    Login(logOn, "demo", "demo")
+                                End Sub, Sub(f) barShown = barShown Or TypeOf f Is MainMenuFrm)
+        Dim boxes = shown.Where(Function(t) t.StartsWith("Trends")).ToList()
+        Assert.Contains("exceeding the number of allowed login attempts", boxes(boxes.Count - 5))
+        Assert.Contains("locked out by your school user admin", boxes(boxes.Count - 4))
+        Assert.Contains("The User Name nobody Cannot Be Found", boxes(boxes.Count - 3))
+        Assert.Contains("A Valid User Name Must Be Entered", boxes(boxes.Count - 2))
+        Assert.Contains("Access To Trends Has Been Denied", boxes(boxes.Count - 1))
+        Assert.False(barShown)
+        Assert.Equal(1, CInt(Scalar(bl, "SELECT Pass_UserLocked FROM passwrds WHERE Pass_Name = 'tried'")))
+        Assert.Equal(2, CInt(Scalar(bl, "SELECT Pass_UserLocked FROM passwrds WHERE Pass_Name = 'barred'")))
     End Sub
 End Class
