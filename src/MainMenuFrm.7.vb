@@ -341,8 +341,7 @@ Partial Class MainMenuFrm
 
                                         Cursor.Current = Cursors.WaitCursor
 
-                                        Dim sqlForm As New SQLFrm(businessLogic)
-                                        sqlForm.Show(Me)
+                                        ShowSqlTool()
 
                                         Cursor.Current = Cursors.Default
                                         Exit Sub
@@ -531,5 +530,14 @@ Partial Class MainMenuFrm
     End Sub
 #End Region
 
+    ''' <summary>
+    ''' Opens the SQL tool. Kept out of MenuItemClick, so the menu still runs where the tool's WPF
+    ''' host cannot load.
+    ''' </summary>
+    <MethodImpl(MethodImplOptions.NoInlining)>
+    Private Sub ShowSqlTool()
+        Dim sqlForm As New SQLFrm(businessLogic)
+        sqlForm.Show(Me)
+    End Sub
 
 End Class

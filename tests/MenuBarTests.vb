@@ -8,15 +8,22 @@ Public Class MenuBarTests
 
     ''' <summary>Signs in; when the bar shows, runs act on it, then closes it (Exit Trends). Other windows go to other.</summary>
     Private Shared Function OnBar(bl As IBusinessLogic, user As String, act As Action(Of MainMenuFrm), Optional other As Action(Of Form) = Nothing) As List(Of String)
-        Return LoginTests.SignIn(bl, user, user, Sub(f)
-                                                     Dim bar = TryCast(f, MainMenuFrm)
-                                                     If bar Is Nothing Then
-                                                         other?.Invoke(f)
-                                                         Exit Sub
-                                                     End If
-                                                     act(bar)
-                                                     If Not bar.IsDisposed Then bar.Close()
-                                                 End Sub)
+        Dim failure As Exception = Nothing
+        Dim shown = LoginTests.SignIn(bl, user, user, Sub(f)
+                                                          Dim bar = TryCast(f, MainMenuFrm)
+                                                          If bar Is Nothing Then
+                                                              other?.Invoke(f)
+                                                              Exit Sub
+                                                          End If
+                                                          Try
+                                                              act(bar)
+                                                          Catch ex As Exception
+                                                              failure = ex
+                                                          End Try
+                                                          If Not bar.IsDisposed Then bar.Close()
+                                                      End Sub)
+        If failure IsNot Nothing Then Throw New Exception("On the bar", failure)
+        Return shown
     End Function
 
     ''' <summary>Lets the UI thread run until the condition holds (or the time is up).</summary>
@@ -97,6 +104,38 @@ Public Class MenuBarTests
         Assert.DoesNotContain("Budgeting Setup", items)
         Assert.Contains("Log Off", items)
         Assert.Contains("About Trends", items)
+    End Sub
+
+    <Fact>
+    Public Sub SupportAdminOpensTogglesAndClosesADotNetModule()
+        ' The menu row of Budgeting Setup (B18) asks for no funds.
+        Dim bl = FreshCatalog(ExampleData().Concat({Support, "INSERT INTO dba_Menu_Btm (MMNU_autoinc_key, BMNU_autoinc_key, BMNU_descr, BMNU_action_name_one, BMNU_FundsReq) VALUES (7, 18, 'Budgeting Setup', 'TrendsBudget.dll', 0)"}).ToArray())
+        Dim buttons As List(Of String) = Nothing, statusRows = 0, toggles As New List(Of Boolean), after As List(Of String) = Nothing
+        Dim shown = OnBar(bl, "support", Sub(bar)
+                                             Item(bar, "Budgeting Setup").PerformClick()
+                                             Pump(Function() OpenForm("Budgeting Setup") IsNot Nothing)
+                                             Dim window = OpenForm("Budgeting Setup")
+                                             buttons = ModuleButtons(bar)
+                                             statusRows = CInt(Scalar(bl, "SELECT COUNT(*) FROM User_Status WHERE BMNU_autoinc_key = 18"))
+                                             Dim button = bar.OpenModulesFlowLayoutPanel.Controls.OfType(Of Button).Single()
+                                             ' The bar keeps the shown module as its AcceptButton (X without a window manager keeps no minimised state).
+                                             button.PerformClick()
+                                             toggles.Add(bar.AcceptButton Is button AndAlso window.WindowState = FormWindowState.Normal)
+                                             button.PerformClick()
+                                             toggles.Add(bar.AcceptButton Is Nothing)
+                                             window.Close()
+                                             Pump(Function() ModuleButtons(bar).Count = 0)
+                                             after = ModuleButtons(bar)
+                                         End Sub)
+        Assert.Equal({"Budget"}, buttons)
+        Assert.Equal(1, statusRows)
+        Assert.Equal({True, True}, toggles)
+        Assert.Empty(after)
+        Assert.Equal(0, CInt(Scalar(bl, "SELECT COUNT(*) FROM User_Status WHERE BMNU_autoinc_key = 18")))
+        ' DoAction hands the module the support administrator's access level.
+        Assert.Equal("10", modSettings.GetSettingDB("Trends", "Settings", "AccessLvl", ""))
+        Assert.Contains("[SplashFrm]", shown)
+        Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(f) f.Name = "SplashFrm")
     End Sub
 
     <Fact>

@@ -5,7 +5,7 @@ Namespace CYBELIO.Trends.Utils
         ''' <summary>Runs the action on the control's thread, directly when already there (or no handle exists yet).</summary>
         <Extension()>
         Public Sub InvokeIfRequired(control As Control, action As MethodInvoker)
-            If control.InvokeRequired Then
+            If control.IsHandleCreated AndAlso control.InvokeRequired Then
                 control.Invoke(action)
             Else
                 action()
