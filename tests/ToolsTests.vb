@@ -93,4 +93,99 @@ Public Class ToolsTests
         Assert.Contains("not supported", ex.Message)
         Assert.Equal("Example Public Schools", Scalar(bl, "SELECT SYSI_name FROM SYS_INFO"))
     End Sub
+    ''' <summary>Clicks an item of the bar's menu by its text.</summary>
+    Friend Shared Sub ClickMenu(bar As MainMenuFrm, text As String)
+        Using helper As New MenuStripHelper()
+            helper.GetAllToolStripMenuItems(bar.MainContextMenuStrip).First(Function(i) i.Text = text).PerformClick()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Signs in, clicks the named item of the bar's menu and hands the windows it opens to the
+    ''' handler; then Exit Trends.
+    ''' </summary>
+    Public Shared Function FromMenu(bl As IBusinessLogic, user As String, item As String, handler As Action(Of Form)) As List(Of String)
+        Return LoginTests.SignIn(bl, user, user, Sub(f)
+                                                     If TypeOf f Is MainMenuFrm Then
+                                                         ClickMenu(CType(f, MainMenuFrm), item)
+                                                     ElseIf Not TypeOf f Is MenuBarFrm AndAlso Not IsMessageBox(f) AndAlso Not TypeOf f Is SplashFrm Then
+                                                         Try
+                                                             handler(f)
+                                                         Finally
+                                                             f.Close()
+                                                             Application.OpenForms("MainMenuFrm")?.Close()
+                                                         End Try
+                                                     End If
+                                                 End Sub)
+    End Function
+
+    Private Shared Function GridRows(grid As C1.Win.C1FlexGrid.C1FlexGrid) As List(Of String)
+        Return Enumerable.Range(1, grid.Rows.Count - 1).Select(Function(r) $"{grid(r, 2)}@{grid(r, 3)}").ToList()
+    End Function
+
+    ''' <summary>
+    ''' Job 30: User Status lists the signed-in users, cleans records older than a day and gives a
+    ''' ticked user's session the log-off code (45) that user's bar reads.
+    ''' </summary>
+    <Fact>
+    Public Sub UserStatusListsCleansAndLogsOff()
+        Dim bl = FreshCatalog(ExampleData().Concat({
+            "INSERT INTO Menu_Access (PASS_autoinc_key, MNAC_bmnu_autoinckey, MNAC_access) VALUES (1, 1, 1)",
+            "INSERT INTO passwrds (PASS_name, PASS_password, EMPL_autoinc_key) VALUES ('pat', 'pat', 1)",
+            "INSERT INTO User_Status (PASS_autoinc_key, USER_Logged_In, USER_Computer_Name, USER_login) VALUES (2, 1, 'PC2', getdate())",
+            "INSERT INTO User_Status (PASS_autoinc_key, USER_Logged_In, USER_Computer_Name, USER_login) VALUES (2, 1, 'OLDPC', DATEADD(day, -2, getdate()))"}).ToArray())
+        Dim lists As New List(Of List(Of String))
+        Dim patCode As Object = Nothing
+        Dim shown = FromMenu(bl, "demo", "User Status",
+                             Sub(f)
+                                 Dim status = CType(f, FrmUserStatus)
+                                 lists.Add(GridRows(status.dgUserStatus))
+                                 status.btnCleanStat.PerformClick()
+                                 lists.Add(GridRows(status.dgUserStatus))
+                                 status.dgUserStatus(lists(1).IndexOf("2@PC2") + 1, 0) = True
+                                 status.btnLogOff.PerformClick()
+                                 lists.Add(GridRows(status.dgUserStatus))
+                                 patCode = Scalar(bl, "SELECT USER_Logged_In FROM User_Status WHERE PASS_autoinc_key = 2")
+                             End Sub)
+        Dim demo = "1@" & Environment.MachineName
+        Assert.Equal({demo, "2@OLDPC", "2@PC2"}.OrderBy(Function(r) r.Substring(2)), lists(0))
+        Assert.Equal({demo, "2@PC2"}.OrderBy(Function(r) r.Substring(2)), lists(1))
+        Assert.Equal({demo}, lists(2))
+        Assert.Equal(45, CInt(patCode))
+        Assert.Contains(shown, Function(t) t.Contains("older than a day have been removed"))
+        Assert.Contains(shown, Function(t) t.Contains("All selected are being logged out"))
+    End Sub
+
+    Private Shared Function Budget(year As Integer, fund As String, object5 As String, amount As Integer, req As Integer, enc As Integer, war As Integer) As String
+        Return $"INSERT INTO budg_info (SYSI_id_num, BUDG_year, DMV2_number, DMV5_number, BUDG_amount, BUDG_reqamt, BUDG_encamt, BUDG_waramt) VALUES (1, {year}, '{fund}', '{object5}', {amount}, {req}, {enc}, {war})"
+    End Function
+
+    ''' <summary>
+    ''' Job 31: the Superintendent screen opens on the latest year with all funds, shows the four
+    ''' totals and the balance, and its meters follow the chosen fund (green: share used; red: the
+    ''' budget's share of an overspent amount); unticking AP leaves the payroll objects (100-299).
+    ''' </summary>
+    <Fact>
+    Public Sub SuperintendentScreenTotalsAndMeters()
+        Dim bl = FreshCatalog(ExampleData().Concat({Support,
+            Budget(2026, "11", "300", 500, 0, 0, 0),
+            Budget(2027, "11", "300", 1000, 100, 200, 300),
+            Budget(2027, "11", "150", 200, 0, 0, 0),
+            Budget(2027, "21", "300", 100, 50, 50, 50)}).ToArray())
+        Dim seen As New List(Of String)
+        FromMenu(bl, "support", "Superintendent Screen",
+                 Sub(f)
+                     Dim super = CType(f, SuperFrm)
+                     Dim read = Sub() seen.Add($"{super.cboBudgetYear.Text}/{super.cboFund.Text}: {super.Label6.Text} {super.Label8.Text} {super.Label9.Text} {super.Label10.Text} = {super.Label11.Text} green {super.GreenProgress.FloodPercent} red {super.RedProgress.FloodPercent}")
+                     read()
+                     super.cboFund.SelectedIndex = 2
+                     read()
+                     super.cboFund.SelectedIndex = 1
+                     super.chkIncludeAP.Checked = False
+                     read()
+                 End Sub)
+        Assert.Equal({"2027/All: 1,300.00 150.00 250.00 350.00 = 550.00 green 58 red 0",
+                      "2027/21: 100.00 50.00 50.00 50.00 = -50.00 green 100 red 67",
+                      "2027/11: 200.00 0.00 0.00 0.00 = 200.00 green 100 red 0"}, seen)
+    End Sub
 End Class

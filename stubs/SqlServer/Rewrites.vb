@@ -1,5 +1,6 @@
 ' Stands in for Microsoft SQL Server: T-SQL UPDATE ... FROM and DELETE alias FROM ... rewritten into the forms
 ' SQLite runs (UPDATE table AS alias ... FROM ... WHERE join-condition; DELETE ... WHERE rowid IN (...)).
+' A bare ORDER BY name is resolved to the select list's qualified column, as SQL Server resolves it.
 
 Public Module Rewrites
 
@@ -150,6 +151,31 @@ Public Module Rewrites
         r.Add(W("SELECT")) : r.Add(New Tok(TokKind.Name, target)) : r.Add(O(".")) : r.Add(W("rowid"))
         r.AddRange(Range(toks, fromAt, n))
         r.Add(O(")"))
+        Return r
+    End Function
+
+    ''' <summary>
+    ''' SQL Server reads a bare name in ORDER BY as the select list's column first: one that a
+    ''' qualified column of the list carries (SELECT t.col ... ORDER BY col) is written t.col, which
+    ''' SQLite would otherwise find ambiguous when both joined tables hold col.
+    ''' </summary>
+    Public Function OrderByNames(toks As List(Of Tok)) As List(Of Tok)
+        Dim fromAt = Find(toks, {"FROM"}, 1, toks.Count)
+        Dim orderAt = Find(toks, {"ORDER"}, 1, toks.Count)
+        If fromAt < 0 OrElse orderAt < fromAt Then Return toks
+        Dim qualified As New Dictionary(Of String, List(Of Tok))(StringComparer.OrdinalIgnoreCase)
+        Dim a = If(toks(1).IsWord("DISTINCT", "ALL"), 2, 1)
+        While a < fromAt
+            Dim b = Find(toks, {","}, a, fromAt)
+            If b < 0 Then b = fromAt
+            If b - a = 3 AndAlso toks(a + 1).IsOp(".") Then qualified(toks(a + 2).Text) = Range(toks, a, b).ToList()
+            a = b + 1
+        End While
+        Dim r = toks.Take(orderAt).ToList()
+        For k = orderAt To toks.Count - 1
+            Dim bare = toks(k).U <> "" AndAlso Not toks(k - 1).IsOp(".") AndAlso Not (k + 1 < toks.Count AndAlso toks(k + 1).IsOp("."))
+            If bare AndAlso qualified.ContainsKey(toks(k).Text) Then r.AddRange(qualified(toks(k).Text)) Else r.Add(toks(k))
+        Next
         Return r
     End Function
 

@@ -349,6 +349,7 @@ Partial Public Class Session
             Return
         End If
         If first = "UPDATE" OrElse first = "DELETE" Then toks = Rewrites.UpdateFrom(toks)
+        If toks(0).IsWord("SELECT") Then toks = Rewrites.OrderByNames(toks)
         If toks(0).IsWord("INSERT") AndAlso Not toks(1).IsWord("INTO") Then
             toks = New List(Of Tok)(toks)
             toks.Insert(1, New Tok(TokKind.Word, "INTO"))
