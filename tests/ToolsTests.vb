@@ -105,18 +105,24 @@ Public Class ToolsTests
     ''' handler; then Exit Trends.
     ''' </summary>
     Public Shared Function FromMenu(bl As IBusinessLogic, user As String, item As String, handler As Action(Of Form)) As List(Of String)
-        Return LoginTests.SignIn(bl, user, user, Sub(f)
-                                                     If TypeOf f Is MainMenuFrm Then
-                                                         ClickMenu(CType(f, MainMenuFrm), item)
-                                                     ElseIf Not TypeOf f Is MenuBarFrm AndAlso Not IsMessageBox(f) AndAlso Not TypeOf f Is SplashFrm Then
-                                                         Try
-                                                             handler(f)
-                                                         Finally
-                                                             f.Close()
-                                                             Application.OpenForms("MainMenuFrm")?.Close()
-                                                         End Try
-                                                     End If
-                                                 End Sub)
+        ' Mono keeps an exception of a BeginInvoke'd handler to itself, so it is carried out here.
+        Dim failure As Exception = Nothing
+        Dim shown = LoginTests.SignIn(bl, user, user, Sub(f)
+                                                          If TypeOf f Is MainMenuFrm Then
+                                                              ClickMenu(CType(f, MainMenuFrm), item)
+                                                          ElseIf Not TypeOf f Is MenuBarFrm AndAlso Not IsMessageBox(f) AndAlso Not TypeOf f Is SplashFrm Then
+                                                              Try
+                                                                  handler(f)
+                                                              Catch ex As Exception
+                                                                  failure = ex
+                                                              Finally
+                                                                  f.Close()
+                                                                  Application.OpenForms("MainMenuFrm")?.Close()
+                                                              End Try
+                                                          End If
+                                                      End Sub)
+        If failure IsNot Nothing Then Throw New Exception("The tool's handler failed", failure)
+        Return shown
     End Function
 
     Private Shared Function GridRows(grid As C1.Win.C1FlexGrid.C1FlexGrid) As List(Of String)
@@ -181,7 +187,7 @@ Public Class ToolsTests
                      super.cboFund.SelectedIndex = 2
                      read()
                      super.cboFund.SelectedIndex = 1
-                     super.chkIncludeAP.Checked = False
+                     super.chkIncludeAP.CheckState = CheckState.Unchecked
                      read()
                  End Sub)
         Assert.Equal({"2027/All: 1,300.00 150.00 250.00 350.00 = 550.00 green 58 red 0",

@@ -284,7 +284,10 @@ Public Class Translator
                 If asAt < 0 Then Throw New SqlError(102, $"Incorrect syntax near '{written}'.")
                 Dim typeName = TypeText(asAt + 1, close)
                 c = TypeClass(typeName)
-                Return $"T_{If(u = "CAST", "CONVERT", "TRYCONVERT")}({Literal(typeName)}, {Expr(a, asAt)})"
+                Dim converted = $"T_{If(u = "CAST", "CONVERT", "TRYCONVERT")}({Literal(typeName)}, {Expr(a, asAt)})"
+                ' An integer result keeps INTEGER affinity, so a compared string parameter is read as a
+                ' number, as SQL Server converts nvarchar to int.
+                Return If({"int", "integer", "bigint", "smallint", "tinyint"}.Contains(BaseType(typeName)), $"CAST({converted} AS INTEGER)", converted)
             Case "ISNULL", "COALESCE"
                 Dim r = SplitArgs(a, close)
                 Dim texts As New List(Of String)
