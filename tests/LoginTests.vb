@@ -11,7 +11,13 @@ Public Class LoginTests
         modSettings.SaveSettingDB("Trends", "Settings", "School_ID", "001")
         ' Mono keeps an exception of a BeginInvoke'd handler to itself, so it is carried out here.
         Dim failure As Exception = Nothing
-        Dim shown = RunUi(Sub() Module1.NewMain(bl),
+        Dim shown = RunUi(Sub()
+                              Try
+                                  Module1.NewMain(bl)
+                              Catch ex As Threading.ThreadAbortException
+                                  Threading.Thread.ResetAbort()
+                              End Try
+                          End Sub,
                           Sub(f)
                               Dim logOn = TryCast(f, LogOnFrm)
                               If logOn Is Nothing Then
@@ -24,11 +30,24 @@ Public Class LoginTests
                                   failure = ex
                               Finally
                                   If Not logOn.IsDisposed Then logOn.Close()
+                                  EndRunLoop()
                               End Try
                           End Sub)
         If failure IsNot Nothing Then Throw New Exception("The login form's action failed", failure)
         Return shown
     End Function
+
+    ''' <summary>
+    ''' Under Mono, Application.Run ends on the quit message that closing its form posts; a DoEvents
+    ''' after the close (btnOK_Click) can take that message, and a later quit goes to the closed form's
+    ''' window. A loop left so would take the next test's windows: it is ended a second after the login
+    ''' form's action, and OnLogin's action then returns.
+    ''' </summary>
+    Private Shared Sub EndRunLoop()
+        Dim ui = Threading.Thread.CurrentThread
+        Dim last As New Timer With {.Interval = 1000, .Enabled = True}
+        AddHandler last.Tick, Sub() ui.Abort()
+    End Sub
 
     ''' <summary>
     ''' Starts the program and signs in on its login form; then the handler sees every other
@@ -110,6 +129,9 @@ Public Class LoginTests
         Assert.Equal(1, GlobalVars.UserID)
         ' The post-login licence check has no licence archive here: it fails and logs.
         Assert.Contains("An issue occurred checking license file. Schol001.cmp", String.Join(vbLf, log.Lines))
+        ' With no SFTP host set, the download of the missing update client fails at once and is logged.
+        Assert.Contains("No SFTP host is set", String.Join(vbLf, log.Lines))
+        Assert.False(File.Exists(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "UpdateClient.exe")))
         ' The next start remembers the user name.
         Dim remembered = ""
         OnLogin(bl, Sub(logOn) remembered = logOn.txtC1Username.Text)
@@ -149,5 +171,99 @@ Public Class LoginTests
         Assert.False(barShown)
         Assert.Equal(1, CInt(Scalar(bl, "SELECT Pass_UserLocked FROM passwrds WHERE Pass_Name = 'tried'")))
         Assert.Equal(2, CInt(Scalar(bl, "SELECT Pass_UserLocked FROM passwrds WHERE Pass_Name = 'barred'")))
+    End Sub
+
+    ''' <summary>RFC 6238 code of a base32 secret for now, as an authenticator app shows it.</summary>
+    Private Shared Function AppCode(secret As String) As String
+        Dim bits = String.Concat(secret.Select(Function(c) Convert.ToString("ABCDEFGHIJKLMNOPQRSTUVWXYZ234567".IndexOf(c), 2).PadLeft(5, "0"c)))
+        Dim key = Enumerable.Range(0, bits.Length \ 8).Select(Function(i) Convert.ToByte(bits.Substring(i * 8, 8), 2)).ToArray()
+        Dim counter = BitConverter.GetBytes(DateTimeOffset.UtcNow.ToUnixTimeSeconds() \ 30)
+        Array.Reverse(counter)
+        Dim hash = New Security.Cryptography.HMACSHA1(key).ComputeHash(counter)
+        Dim at = hash(19) And 15
+        Dim value = (CInt(hash(at) And &H7F) << 24) Or (CInt(hash(at + 1)) << 16) Or (CInt(hash(at + 2)) << 8) Or hash(at + 3)
+        Return (value Mod 1000000).ToString("000000")
+    End Function
+
+    <Fact>
+    Public Sub TextMessageUserSignsInWithTheCodeSent()
+        Dim bl = FreshCatalog(ExampleData().Concat({AddUser(2, "texter", mfa:=1, phone:="5550100123")}).ToArray())
+        Dim port = FreePort()
+        Dim sms = Path.Combine(Path.GetTempPath(), $"sms-{port}.log")
+        Dim gateway = StartStandIn("stubs/SmsGateway/bin/Debug/net48/SmsGateway.exe", $"{port} ""{sms}""")
+        modSettings.SaveSettingXml("Trends", "Settings", "SMSGateway", $"http://127.0.0.1:{port}/")
+        Dim barShown = False, countdown As New List(Of String)
+        Try
+            Dim shown = OnLogin(bl, Sub(logOn)
+                                        EnterUser(logOn, "texter", Function() logOn.btnSendSMSVerification.Visible)
+                                        Assert.Equal("Phone ending 0123", logOn.lblSMSInfo.Text)
+                                        ' A code typed before one was sent is refused.
+                                        logOn.txtC1Password.Text = "123456"
+                                        logOn.btnSendSMSVerification.PerformClick()
+                                        Assert.False(logOn.btnSendSMSVerification.Enabled)
+                                        countdown.Add(logOn.lbltimer.Text)
+                                        Pump(Function() logOn.lbltimer.Text <> "60")
+                                        countdown.Add(logOn.lbltimer.Text)
+                                        ' The rest of the minute, shortened: the button comes back when the count ends.
+                                        GetType(LogOnFrm).GetField("smsButtonTimerCounter", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(logOn, 1)
+                                        Assert.True(Pump(Function() logOn.btnSendSMSVerification.Enabled AndAlso Not logOn.lbltimer.Visible))
+                                        logOn.txtC1Password.Text = ""
+                                        Dim line = File.ReadAllLines(sms).Single()
+                                        Assert.StartsWith("5550100123" & vbTab, line)
+                                        logOn.txtC1Password.Text = line.Substring(line.Length - 6)
+                                    End Sub, Sub(f)
+                                                 If TypeOf f Is MainMenuFrm Then
+                                                     barShown = True
+                                                     f.Close()
+                                                 End If
+                                             End Sub)
+            Assert.Contains(shown, Function(t) t.Contains("You need to send yourself a code"))
+            Assert.Equal({"60", "59"}, countdown)
+            Assert.True(barShown)
+            Assert.Equal("texter", GlobalVars.UserName)
+        Finally
+            gateway.Kill()
+            File.Delete(sms)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SendCodeWithoutTheGatewaySaysSo()
+        Dim bl = FreshCatalog(ExampleData().Concat({AddUser(2, "texter", mfa:=1, phone:="5550100123")}).ToArray())
+        modSettings.SaveSettingXml("Trends", "Settings", "SMSGateway", $"http://127.0.0.1:{FreePort()}/")
+        Dim states As New List(Of Boolean)
+        Dim shown = OnLogin(bl, Sub(logOn)
+                                    EnterUser(logOn, "texter", Function() logOn.btnSendSMSVerification.Visible)
+                                    ' No gateway listens: the send fails, says so and keeps the button.
+                                    logOn.btnSendSMSVerification.PerformClick()
+                                    states.Add(logOn.btnSendSMSVerification.Enabled)
+                                End Sub)
+        Assert.Contains(shown, Function(t) t.Contains("The text message could not be sent"))
+        Assert.Equal({True}, states)
+    End Sub
+
+    <Fact>
+    Public Sub AppCodeUserSignsInWithTheCodeOfTheirSecret()
+        Const Secret = "JBSWY3DPEHPK3PXP"
+        Dim bl = FreshCatalog(ExampleData().Concat({AddUser(2, "appuser", mfa:=3, secret:=Secret)}).ToArray())
+        Dim barShown = False, counted = 0
+        Dim shown = OnLogin(bl, Sub(logOn)
+                                    EnterUser(logOn, "appuser", Function() logOn.pbTOTPSecure.Visible)
+                                    Assert.Equal(6, logOn.txtC1Password.MaxLength)
+                                    ' The sixth digit signs in.
+                                    Dim code = AppCode(Secret)
+                                    logOn.txtC1Password.Text = ((CInt(code) + 500000) Mod 1000000).ToString("000000")
+                                    counted = Attempts(bl, "appuser")
+                                    logOn.txtC1Password.Text = code
+                                End Sub, Sub(f)
+                                             If TypeOf f Is MainMenuFrm Then
+                                                 barShown = True
+                                                 f.Close()
+                                             End If
+                                         End Sub)
+        Assert.Contains(shown, Function(t) t.Contains("Incorrect TOTP APP Code"))
+        Assert.Equal(1, counted)
+        Assert.True(barShown)
+        Assert.Equal("appuser", GlobalVars.UserName)
     End Sub
 End Class

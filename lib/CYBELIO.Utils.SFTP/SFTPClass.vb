@@ -34,7 +34,7 @@ Namespace CYBELIO.Utils.SFTP
         ''' <param name="installGuid">The installation's id, logged with the system number.</param>
         ''' <param name="logProgress">Also log each transfer's byte count as it goes.</param>
         Public Sub New(login As LoginAs, directory As FTPDirectory, sysIdNum As Integer, installGuid As String, logProgress As Boolean)
-            host = GetSettingXml("Trends", "SFTP", "Host", "127.0.0.1")
+            host = GetSettingXml("Trends", "SFTP", "Host", "")
             port = CInt(Val(GetSettingXml("Trends", "SFTP", "Port", "22")))
             user = GetSettingXml("Trends", "SFTP", login.ToString() & "User", "")
             password = GetSettingXml("Trends", "SFTP", login.ToString() & "Password", "")
@@ -55,6 +55,7 @@ Namespace CYBELIO.Utils.SFTP
         End Function
 
         Private Function Connect() As SftpClient
+            If host = "" Then Throw New InvalidOperationException("No SFTP host is set (XML setting Trends/SFTP/Host).")
             Dim client As New SftpClient(host, port, user, password)
             client.Connect()
             Return client
