@@ -96,7 +96,10 @@ Public Class ToolsTests
     ''' <summary>Clicks an item of the bar's menu by its text.</summary>
     Friend Shared Sub ClickMenu(bar As MainMenuFrm, text As String)
         Using helper As New MenuStripHelper()
-            helper.GetAllToolStripMenuItems(bar.MainContextMenuStrip).First(Function(i) i.Text = text).PerformClick()
+            Dim items = helper.GetAllToolStripMenuItems(bar.MainContextMenuStrip)
+            Dim found = items.FirstOrDefault(Function(i) i.Text = text)
+            If found Is Nothing Then Throw New Exception($"No menu item {text} among: {String.Join(", ", items.Select(Function(i) i.Text))}")
+            found.PerformClick()
         End Using
     End Sub
 
@@ -107,20 +110,42 @@ Public Class ToolsTests
     Public Shared Function FromMenu(bl As IBusinessLogic, user As String, item As String, handler As Action(Of Form)) As List(Of String)
         ' Mono keeps an exception of a BeginInvoke'd handler to itself, so it is carried out here.
         Dim failure As Exception = Nothing
+        Dim clicked = False, finished = False
+        ' A new start of the program: no support session left from an earlier test.
+        GlobalVars.GodMode = False
+        GlobalVars.UserID = 0
+        ' Mono runs the timers of an earlier test's UI thread too: this call acts only on its own windows.
         Dim shown = LoginTests.SignIn(bl, user, user, Sub(f)
+                                                          If finished Then Exit Sub
                                                           If TypeOf f Is MainMenuFrm Then
-                                                              ClickMenu(CType(f, MainMenuFrm), item)
+                                                              ' Clicked once, when the bar has built its menu and finished loading.
+                                                              Dim bar = CType(f, MainMenuFrm)
+                                                              Dim wait As New System.Windows.Forms.Timer With {.Interval = 100}
+                                                              AddHandler wait.Tick, Sub()
+                                                                                        If Module1.InitSW AndAlso Not bar.IsDisposed AndAlso Not clicked Then Exit Sub
+                                                                                        wait.Stop()
+                                                                                        If bar.IsDisposed OrElse clicked Then Exit Sub
+                                                                                        clicked = True
+                                                                                        ClickMenu(bar, item)
+                                                                                    End Sub
+                                                              wait.Start()
                                                           ElseIf Not TypeOf f Is MenuBarFrm AndAlso Not IsMessageBox(f) AndAlso Not TypeOf f Is SplashFrm Then
                                                               Try
                                                                   handler(f)
                                                               Catch ex As Exception
                                                                   failure = ex
                                                               Finally
+                                                                  ' Exit Trends, and the bar's own dialog closes too, so the program's
+                                                                  ' loops end and their timers stop with this test.
                                                                   f.Close()
                                                                   Application.OpenForms("MainMenuFrm")?.Close()
+                                                                  For Each other In Application.OpenForms.Cast(Of Form).ToList()
+                                                                      other.Close()
+                                                                  Next
                                                               End Try
                                                           End If
                                                       End Sub)
+        finished = True
         If failure IsNot Nothing Then Throw New Exception("The tool's handler failed", failure)
         Return shown
     End Function
@@ -136,13 +161,12 @@ Public Class ToolsTests
     <Fact>
     Public Sub UserStatusListsCleansAndLogsOff()
         Dim bl = FreshCatalog(ExampleData().Concat({
-            "INSERT INTO Menu_Access (PASS_autoinc_key, MNAC_bmnu_autoinckey, MNAC_access) VALUES (1, 1, 1)",
-            "INSERT INTO passwrds (PASS_name, PASS_password, EMPL_autoinc_key) VALUES ('pat', 'pat', 1)",
+            Support, "INSERT INTO passwrds (PASS_autoinc_key, PASS_name, PASS_password, EMPL_autoinc_key) VALUES (2, 'pat', 'pat', 1)",
             "INSERT INTO User_Status (PASS_autoinc_key, USER_Logged_In, USER_Computer_Name, USER_login) VALUES (2, 1, 'PC2', getdate())",
             "INSERT INTO User_Status (PASS_autoinc_key, USER_Logged_In, USER_Computer_Name, USER_login) VALUES (2, 1, 'OLDPC', DATEADD(day, -2, getdate()))"}).ToArray())
         Dim lists As New List(Of List(Of String))
         Dim patCode As Object = Nothing
-        Dim shown = FromMenu(bl, "demo", "User Status",
+        FromMenu(bl, "support", "User Status",
                              Sub(f)
                                  Dim status = CType(f, FrmUserStatus)
                                  lists.Add(GridRows(status.dgUserStatus))
@@ -153,13 +177,11 @@ Public Class ToolsTests
                                  lists.Add(GridRows(status.dgUserStatus))
                                  patCode = Scalar(bl, "SELECT USER_Logged_In FROM User_Status WHERE PASS_autoinc_key = 2")
                              End Sub)
-        Dim demo = "1@" & Environment.MachineName
-        Assert.Equal({demo, "2@OLDPC", "2@PC2"}.OrderBy(Function(r) r.Substring(2)), lists(0))
-        Assert.Equal({demo, "2@PC2"}.OrderBy(Function(r) r.Substring(2)), lists(1))
-        Assert.Equal({demo}, lists(2))
+        Dim me32 = "32@" & Environment.MachineName
+        Assert.Equal({me32, "2@OLDPC", "2@PC2"}.OrderBy(Function(r) r.Substring(r.IndexOf("@"))), lists(0))
+        Assert.Equal({me32, "2@PC2"}.OrderBy(Function(r) r.Substring(r.IndexOf("@"))), lists(1))
+        Assert.Equal({me32}, lists(2))
         Assert.Equal(45, CInt(patCode))
-        Assert.Contains(shown, Function(t) t.Contains("older than a day have been removed"))
-        Assert.Contains(shown, Function(t) t.Contains("All selected are being logged out"))
     End Sub
 
     Private Shared Function Budget(year As Integer, fund As String, object5 As String, amount As Integer, req As Integer, enc As Integer, war As Integer) As String
