@@ -338,16 +338,10 @@ Partial Friend Class MainMenuFrm
         Dim closedModuleName As String = moduleName.Replace("Trends", "").Replace(".dll", "")
         If closedModuleName.ToLower.Contains("change") Then closedModuleName = "OCAScodes~Change"
         If closedModuleName.ToLower.Contains("journal") Then closedModuleName = "OCAScodes~Journal"
-        For Each but As Button In OpenModulesFlowLayoutPanel.Controls.OfType(Of Button).Where(Function(x) x.Text.Contains("Return"))
-            If Not but.Text.Contains("New") Then
-                ' The removal goes through InvokeIfRequired so it runs on the panel's thread. It
-                ' runs once per matching "Return" button, and after the first pass RemoveByKey
-                ' finds nothing.
-                OpenModulesFlowLayoutPanel.InvokeIfRequired(CType(Sub()
-                                                                      OpenModulesFlowLayoutPanel.Controls.RemoveByKey(closedModuleName)
-                                                                  End Sub, MethodInvoker))
-            End If
-        Next
+        ' The removal goes through InvokeIfRequired so it runs on the panel's thread.
+        OpenModulesFlowLayoutPanel.InvokeIfRequired(CType(Sub()
+                                                              OpenModulesFlowLayoutPanel.Controls.RemoveByKey(closedModuleName)
+                                                          End Sub, MethodInvoker))
         ' The status row is cleared even when no button was removed.
         updateUserStatus(moduleName, False)
     End Sub

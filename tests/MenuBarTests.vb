@@ -138,15 +138,47 @@ Public Class MenuBarTests
         Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(f) f.Name = "SplashFrm")
     End Sub
 
+    Private Shared Function BtmRow(key As Integer, mid As Integer, dll As String, funds As Integer) As String
+        Return $"INSERT INTO dba_Menu_Btm (MMNU_autoinc_key, BMNU_autoinc_key, BMNU_action_name_one, BMNU_FundsReq) VALUES ({mid}, {key}, '{dll}', {funds})"
+    End Function
+
     <Fact>
-    Public Sub Explore()
-        Dim bl = FreshCatalog(ExampleData().Concat({Support}).ToArray())
-        Dim shown = OnBar(bl, "support", Sub(bar)
-                                             Console.WriteLine($"bar {bar.Bounds} vis {bar.Visible} top {bar.TopMost}")
-                                             For Each m In Menu(bar)
-                                                 Console.WriteLine($"  {m.Text} {If(m.OwnerItem?.Text, "")}")
-                                             Next
-                                         End Sub)
-        Console.WriteLine(String.Join(" / ", shown))
+    Public Sub LegacyModuleOpensThroughTheProxyAndItsClosingDropsTheButton()
+        Dim bl = FreshCatalog(ExampleData().Concat({Support, BtmRow(1, 1, "TrendsChecks.dll", 0)}).ToArray())
+        Dim buttons As List(Of String) = Nothing, after As List(Of String) = Nothing
+        OnBar(bl, "support", Sub(bar)
+                                 Item(bar, "Checks").PerformClick()
+                                 Pump(Function() OpenForm("Trends Checks") IsNot Nothing)
+                                 buttons = ModuleButtons(bar)
+                                 OpenForm("Trends Checks").Close()
+                                 Pump(Function() ModuleButtons(bar).Count = 0, 2)
+                                 after = ModuleButtons(bar)
+                             End Sub)
+        Assert.Equal({"Checks"}, buttons)
+        Assert.Empty(after)
+        Assert.Equal(0, CInt(Scalar(bl, "SELECT COUNT(*) FROM User_Status WHERE BMNU_autoinc_key = 1")))
     End Sub
+
+    <Fact>
+    Public Sub ModulesAreRefusedWithoutFundsDuringPayrollAndOnOldServers()
+        ' Budgeting Setup has no menu row, so it asks for funds; the support administrator has none here.
+        Dim bl = FreshCatalog(ExampleData().Concat({Support, BtmRow(60, 2, "TrendsNewPayrollAuth.dll", 0), "UPDATE Payr_info SET PRIN_in_progress = 1"}).ToArray())
+        Dim buttons As List(Of String) = Nothing
+        Dim shown = OnBar(bl, "support", Sub(bar)
+                                             GlobalVars.ActualSQLEngineVersion = "2008"
+                                             Item(bar, "Budgeting Setup").PerformClick()
+                                             GlobalVars.ActualSQLEngineVersion = "2019"
+                                             Item(bar, "Budgeting Setup").PerformClick()
+                                             ' Payroll shows once MFA is set up; a theme change rebuilds the menu.
+                                             GlobalVars.UserMFASetup = True
+                                             GlobalVars.ThemeName = Themes.AvailableThemes.First(Function(t) t.ThemeName <> GlobalVars.ThemeName).ThemeName
+                                             Item(bar, "Payroll Authorization").PerformClick()
+                                             buttons = ModuleButtons(bar)
+                                         End Sub)
+        Assert.True(shown.Any(Function(t) t.Contains("You Currently Have No Funds Assigned")), String.Join(" / ", shown))
+        Assert.True(shown.Any(Function(t) t.Contains("A user is in payroll processing")), String.Join(" / ", shown))
+        Assert.True(shown.Any(Function(t) t.Contains("Your server needs upgraded")), String.Join(" / ", shown))
+        Assert.Empty(buttons)
+    End Sub
+
 End Class
