@@ -104,10 +104,21 @@ Public Class ToolsTests
     End Sub
 
     ''' <summary>
-    ''' Signs in, clicks the named item of the bar's menu and hands the windows it opens to the
-    ''' handler; then Exit Trends.
+    ''' Exit Trends, and the bar's own dialog closes too, so the program's loops end and their
+    ''' timers stop with the test.
     ''' </summary>
-    Public Shared Function FromMenu(bl As IBusinessLogic, user As String, item As String, handler As Action(Of Form)) As List(Of String)
+    Private Shared Sub CloseAll()
+        Application.OpenForms("MainMenuFrm")?.Close()
+        For Each other In Application.OpenForms.Cast(Of Form).ToList()
+            other.Close()
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Signs in, clicks the named item of the bar's menu and hands the window it opens to the
+    ''' handler (or waits for a message box holding endingBox); then Exit Trends.
+    ''' </summary>
+    Public Shared Function FromMenu(bl As IBusinessLogic, user As String, item As String, handler As Action(Of Form), Optional endingBox As String = Nothing) As List(Of String)
         ' Mono keeps an exception of a BeginInvoke'd handler to itself, so it is carried out here.
         Dim failure As Exception = Nothing
         Dim clicked = False, finished = False
@@ -129,19 +140,24 @@ Public Class ToolsTests
                                                                                         ClickMenu(bar, item)
                                                                                     End Sub
                                                               wait.Start()
-                                                          ElseIf Not TypeOf f Is MenuBarFrm AndAlso Not IsMessageBox(f) AndAlso Not TypeOf f Is SplashFrm Then
+                                                          ElseIf IsMessageBox(f) Then
+                                                              If Not clicked OrElse endingBox Is Nothing OrElse Not DialogText(f).Contains(endingBox) Then Exit Sub
+                                                              ' Answered; the program finishes its step, then Exit Trends.
+                                                              f.DialogResult = DialogResult.OK
+                                                              Dim later As New System.Windows.Forms.Timer With {.Interval = 500}
+                                                              AddHandler later.Tick, Sub()
+                                                                                         later.Stop()
+                                                                                         If Not finished Then CloseAll()
+                                                                                     End Sub
+                                                              later.Start()
+                                                          ElseIf Not TypeOf f Is MenuBarFrm AndAlso Not TypeOf f Is SplashFrm Then
                                                               Try
                                                                   handler(f)
                                                               Catch ex As Exception
                                                                   failure = ex
                                                               Finally
-                                                                  ' Exit Trends, and the bar's own dialog closes too, so the program's
-                                                                  ' loops end and their timers stop with this test.
                                                                   f.Close()
-                                                                  Application.OpenForms("MainMenuFrm")?.Close()
-                                                                  For Each other In Application.OpenForms.Cast(Of Form).ToList()
-                                                                      other.Close()
-                                                                  Next
+                                                                  CloseAll()
                                                               End Try
                                                           End If
                                                       End Sub)
