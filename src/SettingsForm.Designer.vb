@@ -634,7 +634,6 @@ Partial Class SettingsForm
         'udFont
         '
         Me.udFont.CausesValidation = False
-        Me.udFont.DataBindings.Add(New System.Windows.Forms.Binding("Value", Me.MainMenuSettingsBindingSource, "FlashIncrement", True))
         Me.udFont.Enabled = False
         Me.udFont.Location = New System.Drawing.Point(254, 30)
         Me.udFont.Margin = New System.Windows.Forms.Padding(2, 1, 2, 1)

@@ -8,20 +8,30 @@ Public Class MenuBarTests
 
     ''' <summary>Signs in; when the bar shows, runs act on it, then closes it (Exit Trends). Other windows go to other.</summary>
     Private Shared Function OnBar(bl As IBusinessLogic, user As String, act As Action(Of MainMenuFrm), Optional other As Action(Of Form) = Nothing) As List(Of String)
-        Dim failure As Exception = Nothing
-        Dim shown = LoginTests.SignIn(bl, user, user, Sub(f)
-                                                          Dim bar = TryCast(f, MainMenuFrm)
-                                                          If bar Is Nothing Then
-                                                              other?.Invoke(f)
-                                                              Exit Sub
-                                                          End If
-                                                          Try
-                                                              act(bar)
-                                                          Catch ex As Exception
-                                                              failure = ex
-                                                          End Try
-                                                          If Not bar.IsDisposed Then bar.Close()
-                                                      End Sub)
+        Dim failure As Exception = Nothing, signedIn = False
+        Dim shown = LoginTests.OnLogin(bl, Sub(logOn)
+                                               If signedIn Then
+                                                   other?.Invoke(logOn)
+                                                   Exit Sub
+                                               End If
+                                               signedIn = True
+                                               logOn.txtC1Username.Text = user
+                                               logOn.txtC1Password.Text = user
+                                               logOn.btnC1Login.PerformClick()
+                                           End Sub,
+                                       Sub(f)
+                                           Dim bar = TryCast(f, MainMenuFrm)
+                                           If bar Is Nothing Then
+                                               other?.Invoke(f)
+                                               Exit Sub
+                                           End If
+                                           Try
+                                               act(bar)
+                                           Catch ex As Exception
+                                               failure = ex
+                                           End Try
+                                           If Not bar.IsDisposed Then bar.Close()
+                                       End Sub)
         If failure IsNot Nothing Then Throw New Exception("On the bar", failure)
         Return shown
     End Function
@@ -179,6 +189,140 @@ Public Class MenuBarTests
         Assert.True(shown.Any(Function(t) t.Contains("A user is in payroll processing")), String.Join(" / ", shown))
         Assert.True(shown.Any(Function(t) t.Contains("Your server needs upgraded")), String.Join(" / ", shown))
         Assert.Empty(buttons)
+    End Sub
+
+    <Fact>
+    Public Sub CustomizedBarFadesHidesAndStaysBelowOtherWindows()
+        Dim bl = FreshCatalog(ExampleData())
+        Dim topMost = True, faded = 1.0, height = 0, themeSaved = ""
+        OnBar(bl, "demo", Sub(bar)
+                              Item(bar, "Customize Trends Bar").PerformClick()
+                              topMost = bar.TopMost
+                              ' The pointer left the bar long ago: the fade and hide timer takes the bar down.
+                              Module1.MainMenuSettings.MouseLastSeen = Date.Now.AddMinutes(-1)
+                              Pump(Function() bar.Opacity <= 0.5 AndAlso bar.Height <= 3)
+                              faded = bar.Opacity
+                              height = bar.Height
+                          End Sub,
+                          Sub(f)
+                              Dim settings = TryCast(f, SettingsForm)
+                              If settings Is Nothing Then Exit Sub
+                              settings.chkAutoFade.Checked = True
+                              settings.FadeMinOpacity.Value = 50
+                              settings.FadeDelayUpDown.Value = settings.FadeDelayUpDown.Minimum
+                              settings.FadeSpeedUpDown.Value = settings.FadeSpeedUpDown.Maximum
+                              settings.chkAutoHide.Checked = True
+                              settings.HideSpeedUpDown.Value = settings.HideSpeedUpDown.Maximum
+                              settings.chkAlwaysOnTop.Checked = False
+                              settings.cboTheme.SelectedIndex = (settings.cboTheme.SelectedIndex + 1) Mod settings.cboTheme.Items.Count
+                              themeSaved = CType(settings.cboTheme.SelectedItem, Themes.Theme).ThemeName
+                              settings.btnOk.PerformClick()
+                          End Sub)
+        Assert.False(topMost)
+        Assert.Equal(0.5, faded, 2)
+        Assert.Equal(3, height)
+        Assert.Equal("True", modSettings.GetSettingDB("Trends", "MenuSettings", "DoFade", ""))
+        Assert.Equal("True", modSettings.GetSettingDB("Trends", "MenuSettings", "DoHide", ""))
+        Assert.Equal("False", modSettings.GetSettingDB("Trends", "MenuSettings", "AlwaysOnTop", ""))
+        Assert.Equal(themeSaved, modSettings.GetSettingDB("Trends", "Settings", "ThemeName", ""))
+    End Sub
+
+    <Fact>
+    Public Sub PendingRequisitionReviewLightsTheBell()
+        ' demo reviews requisition 1 of school 1, which nobody has approved yet.
+        Dim bl = FreshCatalog(ExampleData().Concat({
+            "INSERT INTO APRV_Names (PASS_autoinc_key, APRV_Level) VALUES (1, 'R')",
+            "INSERT INTO req_info (SYSI_id_num, APRQ_reqnum, APRQ_status) VALUES (1, 1, 'O')",
+            "INSERT INTO Req_Aprv (APRQ_autoinc_key, APRV_autoinc_key, RQAP_approved) VALUES (1, 1, 0)"}).ToArray())
+        Dim lit = False, pending = False
+        OnBar(bl, "demo", Sub(bar)
+                              bar.timerMisc.Interval = 100
+                              lit = Pump(Function() bar.btnNotificationButton.Visible AndAlso bar.timerNotificationFlash.Enabled)
+                              pending = bar.mnuPendRev.Available
+                          End Sub)
+        Assert.True(lit)
+        Assert.True(pending)
+    End Sub
+
+    <Fact>
+    Public Sub LockdownWarnsAndRemoteLogOffEndsTheProgram()
+        Dim bl = FreshCatalog(ExampleData().Concat({"UPDATE SYS_INFO SET SYSI_CmdMod_Update = 10"}).ToArray())
+        Dim ended = False
+        Dim shown = OnBar(bl, "demo", Sub(bar)
+                                          bar.timerLockout.Interval = 100
+                                          Pump(Function() modSettings.GetSettingDB("Trends", "Settings", "SystemLockDown", "False") = "True")
+                                          ' The administrator logs demo off (User_Status 45).
+                                          bl.DataAccess.ExecuteCommand("UPDATE User_Status SET USER_Logged_In = 45")
+                                          ended = Pump(Function() bar.IsDisposed OrElse Not bar.Visible, 10)
+                                      End Sub,
+                          Sub(f) If IsMessageBox(f) Then CType(Application.OpenForms("MainMenuFrm"), MainMenuFrm).timerLockout.Interval = 100)
+        Assert.True(shown.Any(Function(t) t.Contains("System Lockdown Is about To go into affect")), String.Join(" / ", shown))
+        Assert.True(shown.Any(Function(t) t.Contains("Trends will now shut down")), String.Join(" / ", shown))
+        Assert.True(ended)
+    End Sub
+
+    <Fact>
+    Public Sub AboutUpdateHelpAndUtilityScreens()
+        Dim bl = FreshCatalog(ExampleData())
+        Dim chm = Path.Combine(GlobalVars.WrkDir, "Trends2000.chm")
+        File.WriteAllText(chm, "")
+        Dim about As String = "", forms As New List(Of String)
+        Dim shown As List(Of String)
+        Try
+            shown = OnBar(bl, "demo", Sub(bar)
+                                          ' The help file went missing after the menu was built.
+                                          File.Delete(chm)
+                                          Item(bar, "Trends Help").PerformClick()
+                                          Item(bar, "About Trends").PerformClick()
+                                          Item(bar, "Trends Update").PerformClick()
+                                          Item(bar, "Setup Multi Factor Authentication").PerformClick()
+                                          Item(bar, "Export Screen")?.PerformClick()
+                                      End Sub,
+                              Sub(f)
+                                  forms.Add(f.GetType().Name)
+                                  Dim a = TryCast(f, AboutFrm)
+                                  If a IsNot Nothing Then about = String.Join("|", a.lblSchoolName.Text, a.lblSchoolID.Text, a.lblLastUpdate.Text, a.lblNightlyBackup.Text, a.lblOffsiteBackup.Text)
+                                  If Not IsMessageBox(f) Then f.Close()
+                              End Sub)
+        Finally
+            File.Delete(chm)
+        End Try
+        Assert.True(shown.Any(Function(t) t.Contains("File does not exist in directory")), String.Join(" / ", shown))
+        Assert.Equal("EXAMPLE PUBLIC SCHOOLS|School Number: 1|Dec 01, 2026 06:00 AM|Dec 13, 2026 11:00 PM|Dec 06, 2026 10:00 PM", about)
+        ' UpdateClient.exe is not beside the test runner: the update says so, and the update time is stamped.
+        Assert.True(shown.Where(Function(t) t.StartsWith("Trends Update | ")).Count() >= 2, String.Join(" / ", shown))
+        Assert.True(CDate(Scalar(bl, "SELECT SYSI_Last_FTP_Update FROM SYS_INFO")) > Now.AddMinutes(-5))
+        Assert.Contains("frmMFASetup", forms)
+    End Sub
+
+    <Fact>
+    Public Sub ExitRemovesTheSessionAndEmptiesTrendsTemp()
+        Dim bl = FreshCatalog(ExampleData())
+        Dim temp = Path.Combine(GlobalVars.WrkDir, "TrendsTemp")
+        Directory.CreateDirectory(temp)
+        File.WriteAllText(Path.Combine(temp, "report.tmp"), "x")
+        Dim rows = 0
+        Dim shown = OnBar(bl, "demo", Sub(bar)
+                                          rows = CInt(Scalar(bl, "SELECT COUNT(*) FROM User_Status"))
+                                          Item(bar, "Exit Trends").PerformClick()
+                                      End Sub)
+        Assert.Equal(1, rows)
+        Assert.Equal(0, CInt(Scalar(bl, "SELECT COUNT(*) FROM User_Status")))
+        Assert.Empty(Directory.GetFiles(temp))
+    End Sub
+
+    <Fact>
+    Public Sub LogOffReturnsToTheLoginForm()
+        Dim bl = FreshCatalog(ExampleData())
+        Dim userAtLogin = -1
+        OnBar(bl, "demo", Sub(bar) Item(bar, "Log Off").PerformClick(),
+              Sub(f)
+                  If TypeOf f Is LogOnFrm Then
+                      userAtLogin = GlobalVars.UserID
+                      f.Close()
+                  End If
+              End Sub)
+        Assert.Equal(0, userAtLogin)
     End Sub
 
 End Class
