@@ -86,10 +86,10 @@ Friend Class SplashFrm
         ' No splash is up when none was shown (the lockdown refusal) or it was already closed.
         If _splashThread Is Nothing Then Exit Sub
         ' The form is made on the splash thread, so wait until it exists there.
-        SpinWait.SpinUntil(Function() _splashForm IsNot Nothing AndAlso _splashForm.IsHandleCreated)
+        SpinWait.SpinUntil(Function() (_splashForm IsNot Nothing AndAlso _splashForm.IsHandleCreated) OrElse Not _splashThread.IsAlive)
 
-        'Close the splash form
-        _splashForm.InvokeIfRequired(AddressOf _splashForm.Close)
+        'Close the splash form (a splash thread that already ended has none left)
+        If _splashThread.IsAlive Then _splashForm.InvokeIfRequired(AddressOf _splashForm.Close)
 
         'Wait for the splash screen thread to end
         _splashThread.Join()

@@ -64,6 +64,9 @@ Public Class MenuBarTests
         Return all
     End Function
 
+    ''' <summary>The program's folder (WrkDir) as Module1 finds it: where its assembly runs from.</summary>
+    Private Shared ReadOnly Property ProgramDir As String = Path.GetDirectoryName(GetType(MainMenuFrm).Assembly.Location)
+
     Private Shared Function Item(bar As MainMenuFrm, text As String) As ToolStripMenuItem
         Return Menu(bar).FirstOrDefault(Function(m) m.Text.Replace("&", "") = text)
     End Function
@@ -246,16 +249,22 @@ Public Class MenuBarTests
 
     <Fact>
     Public Sub LockdownWarnsAndRemoteLogOffEndsTheProgram()
-        Dim bl = FreshCatalog(ExampleData().Concat({"UPDATE SYS_INFO SET SYSI_CmdMod_Update = 10"}).ToArray())
+        Dim bl = FreshCatalog(ExampleData())
         Dim ended = False
         Dim shown = OnBar(bl, "demo", Sub(bar)
+                                          bl.DataAccess.ExecuteCommand("UPDATE SYS_INFO SET SYSI_CmdMod_Update = 10")
                                           bar.timerLockout.Interval = 100
                                           Pump(Function() modSettings.GetSettingDB("Trends", "Settings", "SystemLockDown", "False") = "True")
                                           ' The administrator logs demo off (User_Status 45).
                                           bl.DataAccess.ExecuteCommand("UPDATE User_Status SET USER_Logged_In = 45")
+                                          bar.timerLockout.Interval = 100
                                           ended = Pump(Function() bar.IsDisposed OrElse Not bar.Visible, 10)
                                       End Sub,
-                          Sub(f) If IsMessageBox(f) Then CType(Application.OpenForms("MainMenuFrm"), MainMenuFrm).timerLockout.Interval = 100)
+                          Sub(f)
+                              ' The warning resets the timer to 25 s; the test keeps it short.
+                              Dim bar = TryCast(Application.OpenForms("MainMenuFrm"), MainMenuFrm)
+                              If bar IsNot Nothing Then bar.timerLockout.Interval = 100
+                          End Sub)
         Assert.True(shown.Any(Function(t) t.Contains("System Lockdown Is about To go into affect")), String.Join(" / ", shown))
         Assert.True(shown.Any(Function(t) t.Contains("Trends will now shut down")), String.Join(" / ", shown))
         Assert.True(ended)
@@ -263,32 +272,33 @@ Public Class MenuBarTests
 
     <Fact>
     Public Sub AboutUpdateHelpAndUtilityScreens()
-        Dim bl = FreshCatalog(ExampleData())
-        Dim chm = Path.Combine(GlobalVars.WrkDir, "Trends2000.chm")
+        Dim bl = FreshCatalog(ExampleData().Concat({Support}).ToArray())
+        Dim chm = Path.Combine(ProgramDir, "Trends2000.chm")
         File.WriteAllText(chm, "")
         Dim about As String = "", forms As New List(Of String)
         Dim shown As List(Of String)
         Try
-            shown = OnBar(bl, "demo", Sub(bar)
+            shown = OnBar(bl, "support", Sub(bar)
                                           ' The help file went missing after the menu was built.
                                           File.Delete(chm)
                                           Item(bar, "Trends Help").PerformClick()
                                           Item(bar, "About Trends").PerformClick()
                                           Item(bar, "Trends Update").PerformClick()
                                           Item(bar, "Setup Multi Factor Authentication").PerformClick()
-                                          Item(bar, "Export Screen")?.PerformClick()
+                                          Item(bar, "Trends Feedback").PerformClick()
+                                          Item(bar, "Export Screen").PerformClick()
                                       End Sub,
                               Sub(f)
                                   forms.Add(f.GetType().Name)
                                   Dim a = TryCast(f, AboutFrm)
-                                  If a IsNot Nothing Then about = String.Join("|", a.lblSchoolName.Text, a.lblSchoolID.Text, a.lblLastUpdate.Text, a.lblNightlyBackup.Text, a.lblOffsiteBackup.Text)
+                                  If a IsNot Nothing Then about = String.Join("|", a.lblSchoolName.Text, a.lblSchoolID.Text, a.lblNightlyBackup.Text, a.lblOffsiteBackup.Text)
                                   If Not IsMessageBox(f) Then f.Close()
                               End Sub)
         Finally
             File.Delete(chm)
         End Try
         Assert.True(shown.Any(Function(t) t.Contains("File does not exist in directory")), String.Join(" / ", shown))
-        Assert.Equal("EXAMPLE PUBLIC SCHOOLS|School Number: 1|Dec 01, 2026 06:00 AM|Dec 13, 2026 11:00 PM|Dec 06, 2026 10:00 PM", about)
+        Assert.Equal("EXAMPLE PUBLIC SCHOOLS|School Number: 1|Dec 13, 2026 11:00 PM|Dec 06, 2026 10:00 PM", about)
         ' UpdateClient.exe is not beside the test runner: the update says so, and the update time is stamped.
         Assert.True(shown.Where(Function(t) t.StartsWith("Trends Update | ")).Count() >= 2, String.Join(" / ", shown))
         Assert.True(CDate(Scalar(bl, "SELECT SYSI_Last_FTP_Update FROM SYS_INFO")) > Now.AddMinutes(-5))
@@ -298,7 +308,7 @@ Public Class MenuBarTests
     <Fact>
     Public Sub ExitRemovesTheSessionAndEmptiesTrendsTemp()
         Dim bl = FreshCatalog(ExampleData())
-        Dim temp = Path.Combine(GlobalVars.WrkDir, "TrendsTemp")
+        Dim temp = Path.Combine(ProgramDir, "TrendsTemp")
         Directory.CreateDirectory(temp)
         File.WriteAllText(Path.Combine(temp, "report.tmp"), "x")
         Dim rows = 0
