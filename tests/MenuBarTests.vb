@@ -335,4 +335,29 @@ Public Class MenuBarTests
         Assert.Equal(0, userAtLogin)
     End Sub
 
+    Private Shared Function Texts(items As ToolStripItemCollection) As List(Of String)
+        Return items.OfType(Of ToolStripMenuItem).SelectMany(Function(m) {m.Text}.Concat(Texts(m.DropDownItems))).ToList()
+    End Function
+
+    <Fact>
+    Public Sub MenuFollowsRightsLicencesAndTheMfaGate()
+        ' demo holds rights on Accounts Payable > Checks only; Checks is not licensed.
+        FreshCatalog(ExampleData().Concat({"INSERT INTO Menu_Access (PASS_autoinc_key, MNAC_tmnu_autoinckey, MNAC_mmnu_autoinckey, MNAC_bmnu_autoinckey, MNAC_access) VALUES (1, 4, 1, 1, 6)"}).ToArray())
+        GlobalVars.UserID = 1
+        GlobalVars.UserGrpID = 0
+        Dim rights = Texts(MenuBuilder.GetTrendsMenu(Nothing).Items)
+        GlobalVars.InstMFAMandatory = True
+        Dim mfaMissing = Texts(MenuBuilder.GetTrendsMenu(Nothing).Items)
+        GlobalVars.InstMFAMandatory = False
+        GlobalVars.UserID = 32
+        Dim support = Texts(MenuBuilder.GetTrendsMenu(Nothing).Items)
+        Assert.Contains("Accounts Payable", rights)
+        Assert.DoesNotContain("Checks", rights)
+        Assert.DoesNotContain("Reports", rights)
+        Assert.DoesNotContain("Applications", mfaMissing)
+        Assert.Contains("Log Off", mfaMissing)
+        Assert.Contains("Checks", support)
+        Assert.Contains("Budgeting Setup", support)
+    End Sub
+
 End Class
