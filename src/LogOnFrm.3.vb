@@ -44,7 +44,9 @@ Partial Friend Class LogOnFrm
                 Exit Sub
             End If
             Me.txtC1Username.Text = "CYBELIO"
-            NewlyRegistered = New FrmReg(businessLogic).EnterRegCode(Me, False)
+            Using regForm As New FrmReg(businessLogic)
+                NewlyRegistered = regForm.EnterRegCode(Me, False)
+            End Using
             If NewlyRegistered = True Then
                 GlobalVars.GodMode = True
                 GlobalVars.UserGrpID = 0

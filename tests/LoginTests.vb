@@ -4,24 +4,34 @@ Imports System.Reflection
 Public Class LoginTests
 
     ''' <summary>
-    ''' Starts the program (school 001) and hands its login form to act; every other window and box
-    ''' goes to other. The login form is closed when act returns.
+    ''' Starts the program (school 001), or runs the login form start makes, and hands the login form to
+    ''' act; every other window and box goes to other. The login form is closed when act returns.
+    ''' With no act the form is left to itself, and the run ends after the menu bar has been shown.
     ''' </summary>
-    Friend Shared Function OnLogin(bl As IBusinessLogic, act As Action(Of LogOnFrm), Optional other As Action(Of Form) = Nothing) As List(Of String)
+    Friend Shared Function OnLogin(bl As IBusinessLogic, act As Action(Of LogOnFrm), Optional other As Action(Of Form) = Nothing, Optional start As Func(Of LogOnFrm) = Nothing) As List(Of String)
         modSettings.SaveSettingDB("Trends", "Settings", "School_ID", "001")
         ' Mono keeps an exception of a BeginInvoke'd handler to itself, so it is carried out here.
         Dim failure As Exception = Nothing
         Dim shown = RunUi(Sub()
                               Try
-                                  Module1.NewMain(bl)
+                                  If start Is Nothing Then
+                                      Module1.NewMain(bl)
+                                  Else
+                                      ' Mono fires no timer while the main form loads: the program's own login
+                                      ' forms open from a main window that is up (the bar, here a stand-in).
+                                      Dim main As New Form
+                                      AddHandler main.Shown, Sub() main.BeginInvoke(New MethodInvoker(Sub() start().Show()))
+                                      Application.Run(main)
+                                  End If
                               Catch ex As Threading.ThreadAbortException
                                   Threading.Thread.ResetAbort()
                               End Try
                           End Sub,
                           Sub(f)
                               Dim logOn = TryCast(f, LogOnFrm)
-                              If logOn Is Nothing Then
+                              If logOn Is Nothing OrElse act Is Nothing Then
                                   other?.Invoke(f)
+                                  If act Is Nothing AndAlso TypeOf f Is MainMenuFrm Then EndRunLoop()
                                   Exit Sub
                               End If
                               Try
@@ -265,5 +275,143 @@ Public Class LoginTests
         Assert.Equal(1, counted)
         Assert.True(barShown)
         Assert.Equal("appuser", GlobalVars.UserName)
+    End Sub
+
+    <Fact>
+    Public Sub SupportLoginAsksForAnUnlockCodeAndRefusesAWrongOne()
+        Dim bl = FreshCatalog(ExampleData())
+        Dim challenges As New List(Of String), stillOpen = False, barShown = False
+        Dim shown = OnLogin(bl, Sub(logOn)
+                                    ' Six digits are taken for an authenticator code, and refused.
+                                    Login(logOn, "CYBELIO", "123456")
+                                    Login(logOn, "cybelio", "x")
+                                End Sub, Sub(f)
+                                             Dim reg = TryCast(f, FrmReg)
+                                             If reg IsNot Nothing Then
+                                                 challenges.Add(reg.txtOverride.Text)
+                                                 ' The challenge follows the clock's seconds.
+                                                 Threading.Thread.Sleep(1100)
+                                                 reg.btnRefresh.PerformClick()
+                                                 challenges.Add(reg.txtOverride.Text)
+                                                 reg.txtUnlock.Text = "12345"
+                                                 reg.btnOK.PerformClick()
+                                                 stillOpen = reg.Visible
+                                                 reg.btnCancel.PerformClick()
+                                             End If
+                                             barShown = barShown Or TypeOf f Is MainMenuFrm
+                                         End Sub)
+        Assert.Contains(shown, Function(t) t.Contains("You Have Entered An Incorrect Code"))
+        Assert.Contains(shown, Function(t) t.Contains("You Have Entered An Invalid Override Code"))
+        Assert.Equal(2, challenges.Distinct().Count())
+        Assert.True(stillOpen)
+        Assert.False(barShown)
+        Assert.False(GlobalVars.GodMode)
+    End Sub
+
+    <Fact>
+    Public Sub TesterLoginSignsInAsTheSelectedUser()
+        Dim bl = FreshCatalog(ExampleData().Concat({AddUser(2, "clerk")}).ToArray())
+        ' "Login With Selected User" is offered on the bar of a program already signed in.
+        SignIn(bl, "demo", "demo", Sub(f) If TypeOf f Is MainMenuFrm Then f.Close())
+        Dim barShown = False
+        Try
+            OnLogin(bl, Nothing, Sub(f)
+                                     If TypeOf f Is MainMenuFrm Then
+                                         barShown = True
+                                         f.Close()
+                                     End If
+                                 End Sub, Function() New LogOnFrm(bl, "clerk"))
+            Assert.True(barShown)
+            Assert.Equal("clerk", GlobalVars.UserName)
+            Assert.True(GlobalVars.CYBELIOLoggedInAsUser)
+        Finally
+            GlobalVars.CYBELIOLoggedInAsUser = False
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EscapeSignsInAgainAsThePreviousUserWhenReturningToTheLogin()
+        Dim bl = FreshCatalog(ExampleData())
+        Dim closeBar = Sub(f As Form) If TypeOf f Is MainMenuFrm Then f.Close()
+        SignIn(bl, "demo", "demo", closeBar)
+        Dim statusRows = 0
+        Module1.InitSW = True
+        OnLogin(bl, Sub(logOn)
+                        logOn.txtC1Username.Text = "someone"
+                        logOn.txtC1Password.Text = ""
+                        logOn.CancelButton.PerformClick()
+                    End Sub, Sub(f)
+                                 If TypeOf f Is MainMenuFrm Then statusRows = CInt(Scalar(bl, "SELECT COUNT(*) FROM User_Status WHERE Pass_Autoinc_Key = 1"))
+                                 closeBar(f)
+                             End Sub, Function() New LogOnFrm(bl))
+        Assert.Equal(1, statusRows)
+        Assert.Equal("demo", GlobalVars.UserName)
+        Assert.False(Module1.InitSW)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsSavesTheDatabaseHostAndExitEndsTheProgram()
+        Dim bl = FreshCatalog(ExampleData())
+        Dim host = ""
+        Dim shown = OnLogin(bl, Sub(logOn)
+                                    logOn.btnSettings.PerformClick()
+                                    logOn.btnExit.PerformClick()
+                                End Sub, Sub(f)
+                                             Dim db = TryCast(f, DBSettingsFrm)
+                                             If db Is Nothing Then Exit Sub
+                                             host = db.txtServerName.Text
+                                             db.txtServerName.Text = "127.0.0.2,1433"
+                                             db.btnOK.PerformClick()
+                                         End Sub)
+        Assert.Equal("127.0.0.1," & ServerPort, host)
+        Assert.Equal("127.0.0.2,1433", modSettings.GetSettingXml("Trends", "Settings", "ServerName"))
+        Assert.Equal({"[LogOnFrm]", "[DBSettingsFrm]"}, shown.Skip(1))
+    End Sub
+
+    <Fact>
+    Public Sub ChangeLoginPasswordChecksTheCurrentOneAndSavesTheNew()
+        Dim bl = FreshCatalog(ExampleData())
+        Dim shown = SignIn(bl, "demo", "demo", Sub(f)
+                                                   Dim bar = TryCast(f, MainMenuFrm)
+                                                   If bar IsNot Nothing Then
+                                                       MenuItems(bar.MainContextMenuStrip.Items).First(Function(i) i.Text = "Change Login Password").PerformClick()
+                                                       bar.Close()
+                                                   End If
+                                                   Dim change = TryCast(f, ChgLoginPassFrm)
+                                                   If change IsNot Nothing Then
+                                                       change.txtCurrentPassword.Text = "guess"
+                                                       change.btnOkCurrent.PerformClick()
+                                                       change.txtCurrentPassword.Text = "demo"
+                                                       change.btnOkCurrent.PerformClick()
+                                                       change.txtNewPassword.Text = "s3cret"
+                                                       change.txtNewPassword2.Text = "s3cret"
+                                                       change.btnSaveNew.PerformClick()
+                                                   End If
+                                               End Sub)
+        Assert.Contains(shown, Function(t) t.Contains("The Password Entered Is Incorrect"))
+        Assert.Contains(shown, Function(t) t.Contains("Password saved!"))
+        Assert.Equal("s3cret", Scalar(bl, "SELECT Pass_Password FROM passwrds WHERE Pass_Name = 'demo'"))
+    End Sub
+
+    Private Shared Function MenuItems(items As ToolStripItemCollection) As IEnumerable(Of ToolStripMenuItem)
+        Return items.OfType(Of ToolStripMenuItem).SelectMany(Function(i) {i}.Concat(MenuItems(i.DropDownItems)))
+    End Function
+
+    <Fact>
+    Public Sub TheLoginFormTakesTheSavedTheme()
+        Dim bl = FreshCatalog(ExampleData())
+        modSettings.SaveSettingDB("Trends", "Settings", "ThemeName", "CybelioExpressionDark")
+        Dim theme = "", back As Drawing.Color
+        Try
+            OnLogin(bl, Sub(logOn)
+                            theme = C1.Win.C1Themes.C1ThemeController.ApplicationTheme
+                            back = logOn.BackColor
+                        End Sub)
+        Finally
+            GlobalVars.ThemeName = "CybelioMacBlue"
+            C1.Win.C1Themes.C1ThemeController.ApplicationTheme = "CybelioMacBlue"
+        End Try
+        Assert.Equal("CybelioExpressionDark", theme)
+        Assert.Equal(Drawing.Color.FromArgb(45, 45, 48), back)
     End Sub
 End Class
