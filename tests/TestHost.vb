@@ -112,6 +112,11 @@ Public Module TestHost
                 Dim idleTicks = 0
                 AddHandler watch.Tick,
                     Sub()
+                        ' Once this run is over its leftover loop must not answer later runs' windows.
+                        If done.WaitOne(0) Then
+                            watch.Stop()
+                            Exit Sub
+                        End If
                         ' A program that has closed all its windows but still runs a loop is done.
                         idleTicks = If(Application.OpenForms.Cast(Of Form).Any(Function(x) x.Visible), 0, idleTicks + 1)
                         If idleTicks >= 30 Then done.Set()
