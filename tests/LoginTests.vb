@@ -142,10 +142,16 @@ Public Class LoginTests
         ' With no SFTP host set, the download of the missing update client fails at once and is logged.
         Assert.Contains("No SFTP host is set", String.Join(vbLf, log.Lines))
         Assert.False(File.Exists(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "UpdateClient.exe")))
-        ' The next start remembers the user name.
-        Dim remembered = ""
-        OnLogin(bl, Sub(logOn) remembered = logOn.txtC1Username.Text)
+        ' The next start remembers the user name; on a cloud install the server settings are not offered.
+        modSettings.SaveSettingXml("Trends", "Settings", "IsOnCloud", "True")
+        Dim remembered = "", settingsOffered = True
+        shown = OnLogin(bl, Sub(logOn)
+                                remembered = logOn.txtC1Username.Text
+                                settingsOffered = logOn.btnSettings.Visible
+                            End Sub)
         Assert.Equal("demo", remembered)
+        Assert.False(settingsOffered)
+        Assert.DoesNotContain(shown, Function(t) t.Contains("Bypassed The Auto-Update"))
     End Sub
 
     <Fact>
