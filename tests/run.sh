@@ -1,15 +1,26 @@
 #!/usr/bin/env bash
-# Builds everything, then runs the tests under Mono in a virtual X display and prints
-# "N passed, N failed" from the runner's XML results.
+# Builds everything, then runs each test in a Mono process of its own (the program keeps its state
+# in shared globals and may end its process) inside one virtual X display, and prints
+# "N passed, N failed".
 set -uo pipefail
 cd "$(dirname "$0")/.."
 dotnet build MainMenu.sln -nologo -v q -clp:ErrorsOnly || exit 1
-packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
-results=$(mktemp --suffix=.xml)
-MONO_IOMAP=all timeout 1800 xvfb-run -a mono "$packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe" \
-    tests/bin/Debug/net48/MainMenu.Tests.dll -parallel none -noshadow -xml "$results"
-count() { grep -o -m1 "<assembly [^>]* $1=\"[0-9]*\"" "$results" | sed -E 's/.*"([0-9]+)"$/\1/'; }
-passed=$(count passed); failed=$(count failed); errors=$(count errors)
-[ -n "$passed" ] || { echo "0 passed, 1 failed"; exit 1; }
-echo "$passed passed, $((failed + ${errors:-0})) failed"
-[ "$((failed + ${errors:-0}))" -eq 0 ] && [ "$passed" -gt 0 ]
+export RUNNER="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe"
+export MONO_IOMAP=all
+xvfb-run -a bash -c '
+passed=0; failed=0
+for file in tests/*Tests.vb; do
+    class=$(sed -n "s/^Public Class \([A-Za-z]*\).*/\1/p" "$file" | head -1)
+    for method in $(grep -A1 "<Fact" "$file" | sed -n "s/.*Public Sub \([A-Za-z0-9_]*\).*/\1/p"); do
+        results=$(mktemp --suffix=.xml)
+        timeout 300 mono "$RUNNER" tests/bin/Debug/net48/MainMenu.Tests.dll -parallel none -noshadow \
+            -method "MainMenu.Tests.$class.$method" -xml "$results" > "$results.log" 2>&1
+        if grep -q "passed=\"1\"" "$results" 2>/dev/null; then
+            passed=$((passed + 1)); echo "PASS $class.$method"
+        else
+            failed=$((failed + 1)); echo "FAIL $class.$method"; grep -v "^\s*at " "$results.log" | tail -15
+        fi
+    done
+done
+echo "$passed passed, $failed failed"
+[ "$failed" -eq 0 ] && [ "$passed" -gt 0 ]'
