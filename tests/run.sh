@@ -15,7 +15,10 @@ for file in tests/*Tests.vb; do
         results=$(mktemp --suffix=.xml)
         timeout 300 mono "$RUNNER" tests/bin/Debug/net48/MainMenu.Tests.dll -parallel none -noshadow \
             -method "MainMenu.Tests.$class.$method" -xml "$results" > "$results.log" 2>&1
-        if grep -q "passed=\"1\"" "$results" 2>/dev/null; then
+        # Mono may end the runner before it writes the XML (domain finalization timeout); the
+        # console still reports every failure as it happens.
+        if grep -q "passed=\"1\"" "$results" 2>/dev/null || { [ ! -s "$results" ] && \
+                grep -q "Finished: *MainMenu.Tests" "$results.log" && ! grep -q "\[FAIL\]" "$results.log"; }; then
             passed=$((passed + 1)); echo "PASS $class.$method"
         else
             failed=$((failed + 1)); echo "FAIL $class.$method"; grep -v "^\s*at " "$results.log" | tail -15
