@@ -74,7 +74,7 @@ Public Class LoginTests
     End Sub
 
     ''' <summary>Lets the UI thread run until the condition holds (or the time is up).</summary>
-    Private Shared Function Pump(cond As Func(Of Boolean), Optional seconds As Double = 5) As Boolean
+    Public Shared Function Pump(cond As Func(Of Boolean), Optional seconds As Double = 5) As Boolean
         Dim limit = Now.AddSeconds(seconds)
         While Not cond() AndAlso Now < limit
             Application.DoEvents()

@@ -36,16 +36,6 @@ Public Class MenuBarTests
         Return shown
     End Function
 
-    ''' <summary>Lets the UI thread run until the condition holds (or the time is up).</summary>
-    Private Shared Function Pump(cond As Func(Of Boolean), Optional seconds As Double = 5) As Boolean
-        Dim limit = Now.AddSeconds(seconds)
-        While Not cond() AndAlso Now < limit
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
-        Return cond()
-    End Function
-
     Private Shared Function Member(Of T)(o As Object, name As String) As T
         Dim f = o.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
         If f IsNot Nothing Then Return CType(f.GetValue(o), T)
@@ -96,14 +86,14 @@ Public Class MenuBarTests
                               bounds = bar.Bounds
                               items = Menu(bar).Select(Function(m) m.Text).ToList()
                               LeftClick(btnMain)
-                              menuShown = Pump(Function() bar.MainContextMenuStrip.Visible)
+                              menuShown = LoginTests.Pump(Function() bar.MainContextMenuStrip.Visible)
                               bar.MainContextMenuStrip.Close()
                               ' The taskbar entry is the minimised MenuBarFrm: restoring it drops the menu again.
                               Dim helper = Application.OpenForms.OfType(Of MenuBarFrm).Single()
                               helper.WindowState = FormWindowState.Normal
                               ' Windows sends the restored window a resize; X without a window manager does not.
                               GetType(Form).GetMethod("OnResize", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(helper, {EventArgs.Empty})
-                              restoredMenu = Pump(Function() btnMain.ContextMenuStrip IsNot Nothing AndAlso btnMain.ContextMenuStrip.Visible)
+                              restoredMenu = LoginTests.Pump(Function() btnMain.ContextMenuStrip IsNot Nothing AndAlso btnMain.ContextMenuStrip.Visible)
                               btnMain.ContextMenuStrip?.Close()
                           End Sub)
         Dim area = Screen.PrimaryScreen.WorkingArea
@@ -126,7 +116,7 @@ Public Class MenuBarTests
         Dim buttons As List(Of String) = Nothing, statusRows = 0, toggles As New List(Of Boolean), after As List(Of String) = Nothing
         Dim shown = OnBar(bl, "support", Sub(bar)
                                              Item(bar, "Budgeting Setup").PerformClick()
-                                             Pump(Function() OpenForm("Budgeting Setup") IsNot Nothing)
+                                             LoginTests.Pump(Function() OpenForm("Budgeting Setup") IsNot Nothing)
                                              Dim window = OpenForm("Budgeting Setup")
                                              buttons = ModuleButtons(bar)
                                              statusRows = CInt(Scalar(bl, "SELECT COUNT(*) FROM User_Status WHERE BMNU_autoinc_key = 18"))
@@ -137,7 +127,7 @@ Public Class MenuBarTests
                                              button.PerformClick()
                                              toggles.Add(bar.AcceptButton Is Nothing)
                                              window.Close()
-                                             Pump(Function() ModuleButtons(bar).Count = 0)
+                                             LoginTests.Pump(Function() ModuleButtons(bar).Count = 0)
                                              after = ModuleButtons(bar)
                                          End Sub)
         Assert.Equal({"Budget"}, buttons)
@@ -161,10 +151,10 @@ Public Class MenuBarTests
         Dim buttons As List(Of String) = Nothing, after As List(Of String) = Nothing
         OnBar(bl, "support", Sub(bar)
                                  Item(bar, "Checks").PerformClick()
-                                 Pump(Function() OpenForm("Trends Checks") IsNot Nothing)
+                                 LoginTests.Pump(Function() OpenForm("Trends Checks") IsNot Nothing)
                                  buttons = ModuleButtons(bar)
                                  OpenForm("Trends Checks").Close()
-                                 Pump(Function() ModuleButtons(bar).Count = 0, 2)
+                                 LoginTests.Pump(Function() ModuleButtons(bar).Count = 0, 2)
                                  after = ModuleButtons(bar)
                              End Sub)
         Assert.Equal({"Checks"}, buttons)
@@ -203,7 +193,7 @@ Public Class MenuBarTests
                               topMost = bar.TopMost
                               ' The pointer left the bar long ago: the fade and hide timer takes the bar down.
                               Module1.MainMenuSettings.MouseLastSeen = Date.Now.AddMinutes(-1)
-                              Pump(Function() bar.Opacity <= 0.5 AndAlso bar.Height <= 3)
+                              LoginTests.Pump(Function() bar.Opacity <= 0.5 AndAlso bar.Height <= 3)
                               faded = bar.Opacity
                               height = bar.Height
                           End Sub,
@@ -240,7 +230,7 @@ Public Class MenuBarTests
         Dim lit = False, pending = False
         OnBar(bl, "demo", Sub(bar)
                               bar.timerMisc.Interval = 100
-                              lit = Pump(Function() bar.btnNotificationButton.Visible AndAlso bar.timerNotificationFlash.Enabled)
+                              lit = LoginTests.Pump(Function() bar.btnNotificationButton.Visible AndAlso bar.timerNotificationFlash.Enabled)
                               pending = bar.mnuPendRev.Available
                           End Sub)
         Assert.True(lit)
@@ -254,11 +244,11 @@ Public Class MenuBarTests
         Dim shown = OnBar(bl, "demo", Sub(bar)
                                           bl.DataAccess.ExecuteCommand("UPDATE SYS_INFO SET SYSI_CmdMod_Update = 10")
                                           bar.timerLockout.Interval = 100
-                                          Pump(Function() modSettings.GetSettingDB("Trends", "Settings", "SystemLockDown", "False") = "True")
+                                          LoginTests.Pump(Function() modSettings.GetSettingDB("Trends", "Settings", "SystemLockDown", "False") = "True")
                                           ' The administrator logs demo off (User_Status 45).
                                           bl.DataAccess.ExecuteCommand("UPDATE User_Status SET USER_Logged_In = 45")
                                           bar.timerLockout.Interval = 100
-                                          ended = Pump(Function() bar.IsDisposed OrElse Not bar.Visible, 10)
+                                          ended = LoginTests.Pump(Function() bar.IsDisposed OrElse Not bar.Visible, 10)
                                       End Sub,
                           Sub(f)
                               ' The warning resets the timer to 25 s; the test keeps it short.
