@@ -56,6 +56,8 @@ Friend Class CYBELIOBackupfrm
             Dim aForm As New LogOnFrm(businessLogic)
             aForm.Show()
         ElseIf l_closeRestart = 2 Then
+            ' Application.Exit raises Closing on every open form, this one too (Mono does not skip it).
+            RemoveHandler Me.Closing, AddressOf LocalBackupFrm_Closing
             Application.Exit()
         End If
     End Sub
@@ -118,6 +120,7 @@ Friend Class CYBELIOBackupfrm
 
     Private Sub serviceRequestFinished()
         bgwCheckProgress.CancelAsync()
+        If BackupType = 1 Then updateLastOffsiteTime()
 
         MsgBox("Backup Completed!", vbInformation, "Trends Backup")
         FormEvent(Me, True)

@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 
-''' <summary>Backups (job 32): CYBELIOBackupfrm and CybelioBackupService with the backup service stand-in.</summary>
+''' <summary>Backups, restore and updates (job 32): CYBELIOBackupfrm, CybelioBackupService and UpdateClass with their stand-ins.</summary>
 Public Class BackupTests
     Private Const Support As String = "INSERT INTO passwrds (PASS_autoinc_key, PASS_name, PASS_password, EMPL_autoinc_key) VALUES (32, 'support', 'support', 1)"
 
@@ -60,18 +60,14 @@ Public Class BackupTests
     End Sub
 
     ''' <summary>
-    ''' Job 32: Perform Local Backup sends a workstation request to the running service, shows its
-    ''' progress, says "Backup Completed!" and a copy of the catalog's file is in the backup folder.
+    ''' Signs in as support with the backup service running, clicks the menu item, starts the
+    ''' backup and returns the progress and label the form showed until it closed.
     ''' </summary>
-    <Fact>
-    Public Sub LocalBackupFromTheMenu()
-        Dim bl = FreshCatalog(ExampleData().Concat({Support}).ToArray())
+    Private Shared Function BackupFromMenu(bl As IBusinessLogic, item As String, backupDir As String) As List(Of String)
         RegisterWithService(bl)
-        Dim backupDir = Path.Combine(DataDir, "backup-local")
         Dim progress As New List(Of String)
-        Dim shown As List(Of String) = Nothing
         WithService(backupDir, Sub()
-                                   shown = ToolsTests.FromMenu(bl, "support", "Perform Local Backup",
+                                   ToolsTests.FromMenu(bl, "support", item,
                                        Sub(f)
                                            Dim backup = CType(f, CYBELIOBackupfrm)
                                            Dim label = Find(Of Label)(backup, "lblProgress")
@@ -82,11 +78,41 @@ Public Class BackupTests
                                                                End Sub)
                                        End Sub)
                                End Sub)
+        Return progress
+    End Function
+
+    Private Shared Function LastRequestType(bl As IBusinessLogic) As Integer
+        Return CInt(ServiceScalar(bl, "SELECT rqid_type FROM Requests WHERE req_autoinc_key = (SELECT MAX(req_autoinc_key) FROM Requests)"))
+    End Function
+
+    ''' <summary>
+    ''' Job 32: Perform Local Backup sends a workstation request to the running service, shows its
+    ''' progress, says "Backup Completed!" and a copy of the catalog's file is in the backup folder.
+    ''' </summary>
+    <Fact>
+    Public Sub LocalBackupFromTheMenu()
+        Dim bl = FreshCatalog(ExampleData().Concat({Support}).ToArray())
+        Dim backupDir = Path.Combine(DataDir, "backup-local")
+        Dim progress = BackupFromMenu(bl, "Perform Local Backup", backupDir)
         Assert.Contains("100 Request Finished.", progress)
         Assert.True(progress.Count >= 2, String.Join(" / ", progress))
         Dim catalog = modSettings.GetSettingXml("Trends", "Settings", "WorkingDB", "")
         Assert.Single(Directory.GetFiles(backupDir, catalog & "_*.db"))
-        Assert.Equal(1003, CInt(ServiceScalar(bl, "SELECT rqid_type FROM Requests WHERE req_autoinc_key = (SELECT MAX(req_autoinc_key) FROM Requests)")))
+        Assert.Equal(1003, LastRequestType(bl))
+    End Sub
+
+    ''' <summary>
+    ''' Job 32: Send Offsite Backup sends an offsite request, the service's copy goes to its offsite
+    ''' folder and the system's last offsite time (shown by About) is stamped.
+    ''' </summary>
+    <Fact>
+    Public Sub OffsiteBackupFromTheMenu()
+        Dim bl = FreshCatalog(ExampleData().Concat({Support}).ToArray())
+        Dim backupDir = Path.Combine(DataDir, "backup-offsite")
+        Assert.Contains("100 Request Finished.", BackupFromMenu(bl, "Send Offsite Backup", backupDir))
+        Assert.Single(Directory.GetFiles(Path.Combine(backupDir, "offsite")))
+        Assert.Equal(1002, LastRequestType(bl))
+        Assert.Equal(Today, CDate(Scalar(bl, "SELECT SYSI_last_offsite FROM SYS_INFO")).Date)
     End Sub
 
     ''' <summary>
@@ -103,5 +129,112 @@ Public Class BackupTests
         GC.WaitForPendingFinalizers()
         Assert.Contains(shown, Function(t) t.Contains("CYBELIO Backup service is not running."))
         Assert.Equal(0, CInt(ServiceScalar(bl, "SELECT COUNT(*) FROM Requests r JOIN CATALOGS c ON c.CAT_AUTOINC_KEY = r.cat_autoinc_key WHERE c.CAT_NAME = '" & modSettings.GetSettingXml("Trends", "Settings", "WorkingDB", "") & "'")))
+    End Sub
+
+    ''' <summary>
+    ''' Runs the action with a program stand-in in the program's folder, then takes it away; returns
+    ''' the log the stand-in wrote when the program started it.
+    ''' </summary>
+    Private Shared Function WithStandIn(project As String, program As String, action As Action) As String
+        Dim bin = AppDomain.CurrentDomain.BaseDirectory
+        Dim exe = Path.Combine(Application.StartupPath, program & ".exe")
+        File.Copy(Path.Combine(RepoRoot, "stubs", "Programs", project, "bin", "Debug", "net48", program & ".exe"), exe, True)
+        Dim logs = StartTests.StartLogs(bin, program)
+        Try
+            Array.ForEach(logs, AddressOf File.Delete)
+            action()
+            Dim limit = Now.AddSeconds(15)
+            While Not logs.Any(AddressOf File.Exists) AndAlso Now < limit
+                Threading.Thread.Sleep(100)
+            End While
+            Return String.Join(vbLf, logs.Where(AddressOf File.Exists).Select(AddressOf File.ReadAllText))
+        Finally
+            File.Delete(exe)
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Job 32: Restore Database starts the service client with the server, the catalog and the
+    ''' system left locked, and the program ends. As the program ends its process, the menu is
+    ''' clicked in a child run of this test.
+    ''' </summary>
+    <Fact>
+    Public Sub RestoreDatabaseStartsTheServerClient()
+        If Environment.GetEnvironmentVariable("TRENDS_RESTORE_CHILD") = "" Then
+            Dim info As New ProcessStartInfo("mono", $"""{Environment.GetCommandLineArgs()(0)}"" ""{GetType(BackupTests).Assembly.Location}"" -parallel none -noshadow -method MainMenu.Tests.BackupTests.RestoreDatabaseStartsTheServerClient") With {.UseShellExecute = False}
+            info.EnvironmentVariables("TRENDS_RESTORE_CHILD") = "1"
+            Dim log = WithStandIn("ServerClient", "CYBELIO Server Client", Sub()
+                                                                              Using child = Process.Start(info)
+                                                                                  Assert.True(child.WaitForExit(180000))
+                                                                                  Assert.Equal(0, child.ExitCode)
+                                                                              End Using
+                                                                          End Sub)
+            Assert.Matches("Asked to restore database 'T1' on '127\.0\.0\.1,\d+' for product 3; system stays locked; local install\.", log)
+            Return
+        End If
+        Dim bl = FreshCatalog(ExampleData().Concat({Support}).ToArray())
+        RegisterWithService(bl)
+        ToolsTests.FromMenu(bl, "support", "Restore Database", Sub(f) Return)
+        Throw New Exception("The program did not end after starting the service client.")
+    End Sub
+
+    ''' <summary>
+    ''' The restore request of the support unlock code (ImmediateAction 6, set here as FrmReg sets it
+    ''' for an accepted code): the sign-in locks the system down, counts down to the lockdown, sends
+    ''' an offsite backup and ends the program when it is done.
+    ''' </summary>
+    <Fact>
+    Public Sub RestoreRequestCountsDownToLockdownThenBacksUp()
+        Dim bl = FreshCatalog(ExampleData())
+        RegisterWithService(bl)
+        modSettings.SaveSettingDB("Trends", "Settings", "School_ID", "001")
+        Dim backupDir = Path.Combine(DataDir, "backup-lockout")
+        Dim countdown As New List(Of String)
+        Dim shown As List(Of String) = Nothing
+        WithService(backupDir, Sub() shown = RunUi(Sub() Module1.NewMain(bl),
+                                                   Sub(f)
+                                                       Dim logOn = TryCast(f, LogOnFrm)
+                                                       If logOn IsNot Nothing Then
+                                                           GlobalVars.ImmediateAction = TrendsAction.INTENTIONALRESTORE
+                                                           logOn.txtC1Username.Text = "demo"
+                                                           logOn.txtC1Password.Text = "demo"
+                                                           logOn.btnC1Login.PerformClick()
+                                                       ElseIf TypeOf f Is CYBELIOBackupfrm Then
+                                                           Dim sample As New Timer With {.Interval = 200, .Enabled = True}
+                                                           AddHandler sample.Tick, Sub() If Not f.IsDisposed Then countdown.Add($"{Find(Of Label)(f, "lblLockoutTimer").Text} {Scalar(bl, "SELECT SYSI_CmdMod_Update FROM SYS_INFO")}")
+                                                       End If
+                                                   End Sub, 150))
+        Assert.Contains("30 seconds until Lockdown 10", countdown)
+        Assert.Contains(shown, Function(t) t.Contains("Backup Completed!"))
+        Assert.Single(Directory.GetFiles(Path.Combine(backupDir, "offsite")))
+        Assert.True(CBool(modSettings.GetSettingDB("Trends", "Settings", "SystemLockDown", "False")))
+    End Sub
+
+    ''' <summary>
+    ''' Job 32: Trends Update starts the update client beside the program with the product and the
+    ''' school, stamps the last update time and closes the program.
+    ''' </summary>
+    <Fact>
+    Public Sub TrendsUpdateStartsTheUpdateClient()
+        Dim bl = FreshCatalog(ExampleData().Concat({Support}).ToArray())
+        ' Updated yesterday: the sign-in itself starts no update.
+        bl.DataAccess.ExecuteCommand("UPDATE SYS_INFO SET SYSI_Last_FTP_Update = @Yesterday", {"@Yesterday", Today.AddDays(-1)})
+        Dim log = WithStandIn("UpdateClient", "UpdateClient", Sub() ToolsTests.FromMenu(bl, "support", "Trends Update", Sub(f) Return))
+        Assert.Contains("Asked to update product 3 for institution 1, shared folder", log)
+        Assert.Equal(Today, CDate(Scalar(bl, "SELECT SYSI_Last_FTP_Update FROM SYS_INFO")).Date)
+    End Sub
+
+    ''' <summary>
+    ''' Job 32: a query script for this product and school left in the program's folder is applied
+    ''' at the next sign-in, then deleted.
+    ''' </summary>
+    <Fact>
+    Public Sub QueryScriptIsAppliedAtSignIn()
+        Dim bl = FreshCatalog(ExampleData())
+        Dim script = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Query_Prod-3_Inst-1_0001.txt")
+        File.WriteAllText(script, "UPDATE SYS_INFO SET SYSI_city = 'Scripted'")
+        LoginTests.SignIn(bl, "demo", "demo", Sub(f) If TypeOf f Is MainMenuFrm Then f.Close())
+        Assert.Equal("Scripted", Scalar(bl, "SELECT SYSI_city FROM SYS_INFO"))
+        Assert.False(File.Exists(script))
     End Sub
 End Class

@@ -73,8 +73,8 @@ Public Class StartTests
         End Try
     End Sub
 
-    Private Shared Function StartLogs(bin As String) As String()
-        Return {Path.Combine(bin, "Trends.log"), Path.Combine(Path.GetDirectoryName(bin.TrimEnd("/"c)), "Trends.log")}
+    Friend Shared Function StartLogs(bin As String, Optional program As String = "Trends") As String()
+        Return {Path.Combine(bin, program & ".log"), Path.Combine(Path.GetDirectoryName(bin.TrimEnd("/"c)), program & ".log")}
     End Function
 
     ''' <summary>Starts the program with school 001 set; the login form, if it comes, is closed.</summary>

@@ -5,7 +5,9 @@
 set -uo pipefail
 cd "$(dirname "$0")/.."
 dotnet build MainMenu.sln -nologo -v q -clp:ErrorsOnly || exit 1
-export RUNNER="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe"
+# The runner runs from the tests' folder, so that folder is the program's (Application.StartupPath).
+cp "$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')"/xunit.runner.console/2.9.3/tools/net472/* tests/bin/Debug/net48/
+export RUNNER=tests/bin/Debug/net48/xunit.console.exe
 export MONO_IOMAP=all
 xvfb-run -a bash -c '
 passed=0; failed=0
