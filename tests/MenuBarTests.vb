@@ -295,6 +295,26 @@ Public Class MenuBarTests
         Assert.Contains("frmMFASetup", forms)
     End Sub
 
+    ''' <summary>
+    ''' Job 24: the support administrator's crown lists the other users with their roles, after the
+    ''' CYBELIO Admin row, for "Login With Selected User".
+    ''' </summary>
+    <Fact>
+    Public Sub CrownListsTheUsersWithTheirRoles()
+        Dim bl = FreshCatalog(ExampleData().Concat({Support,
+            "INSERT INTO passwrds (PASS_autoinc_key, PASS_name, PASS_password, EMPL_autoinc_key) VALUES (2, 'clerk', 'clerk', 1)",
+            "INSERT INTO APRV_Names (PASS_autoinc_key, APRV_Level) VALUES (2, 'A')"}).ToArray())
+        Dim users As List(Of String) = Nothing, crownShown = False
+        OnBar(bl, "support", Sub(bar)
+                                 LeftClick(bar.btnNotificationButton)
+                                 crownShown = Member(Of ContextMenuStrip)(bar, "ctxCYBELIO").Visible
+                                 users = Member(Of ToolStripComboBox)(bar, "cboUsers").Items.Cast(Of String).ToList()
+                             End Sub)
+        Assert.True(crownShown)
+        Assert.Equal("CYBELIO Admin", users(0))
+        Assert.Equal({"CLERK (Name: USER, DEMO) -APRV", "DEMO (Name: USER, DEMO)"}, users.Skip(1).OrderBy(Function(u) u))
+    End Sub
+
     <Fact>
     Public Sub ExitRemovesTheSessionAndEmptiesTrendsTemp()
         Dim bl = FreshCatalog(ExampleData())

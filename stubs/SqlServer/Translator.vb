@@ -57,6 +57,19 @@ Public Class Translator
         End Get
     End Property
 
+    ''' <summary>The END that closes the CASE at index k, or -1 when it is not within [k, end).</summary>
+    Private Function MatchCase(k As Integer, [end] As Integer) As Integer
+        Dim depth = 0
+        For j = k To [end] - 1
+            If t(j).IsWord("CASE") Then depth += 1
+            If t(j).IsWord("END") Then
+                depth -= 1
+                If depth = 0 Then Return j
+            End If
+        Next
+        Return -1
+    End Function
+
     Private Function MatchParen(open As Integer, [end] As Integer) As Integer
         Dim depth = 0
         For k = open To [end] - 1
@@ -178,6 +191,13 @@ Public Class Translator
                         End If
                         If u = "CURRENT_TIMESTAMP" Then operand(NowExpr, Cls.Num) : i += 1 : Continue While
                         If u = "SYSOBJECTS" Then operand("sysobjects_v", Cls.Unknown) : i += 1 : Continue While
+                        ' CASE ... END is one operand, of the class of its last result (so + beside it can concatenate).
+                        Dim caseEnd = If(u = "CASE", MatchCase(i, [end]), -1)
+                        If caseEnd > 0 Then
+                            Dim inner = Expr(i + 1, caseEnd)
+                            operand("CASE " & inner & " END", lastClass)
+                            i = caseEnd + 1 : Continue While
+                        End If
                         If Keywords.Contains(u) Then
                             out.Add(tk.Text) : cur = Cls.Unknown : pendingPlus = -1 : operandBefore = False
                             i += 1 : Continue While
@@ -212,6 +232,8 @@ Public Class Translator
                         operand("(" & inner & ")", lastClass)
                         i = close + 1 : Continue While
                     End If
+                    ' A unary + after a binary one (a + + b) changes nothing.
+                    If tk.Text = "+" AndAlso Not operandBefore AndAlso pendingPlus >= 0 Then i += 1 : Continue While
                     If tk.Text = "+" AndAlso operandBefore Then
                         leftClass = cur : pendingPlus = out.Count : out.Add("+") : operandBefore = False
                     Else
