@@ -59,27 +59,26 @@ Public Class Translator
 
     ''' <summary>The END that closes the CASE at index k, or -1 when it is not within [k, end).</summary>
     Private Function MatchCase(k As Integer, [end] As Integer) As Integer
+        Return Closing(k, [end], Function(x) x.IsWord("CASE"), Function(x) x.IsWord("END"))
+    End Function
+
+    Private Function MatchParen(open As Integer, [end] As Integer) As Integer
+        Dim close = Closing(open, [end], Function(x) x.IsOp("("), Function(x) x.IsOp(")"))
+        If close < 0 Then Throw New SqlError(102, "Incorrect syntax: missing ')'.")
+        Return close
+    End Function
+
+    ''' <summary>The token that closes the one opened at index k, or -1 when it is not within [k, end).</summary>
+    Private Function Closing(k As Integer, [end] As Integer, opens As Func(Of Tok, Boolean), closes As Func(Of Tok, Boolean)) As Integer
         Dim depth = 0
         For j = k To [end] - 1
-            If t(j).IsWord("CASE") Then depth += 1
-            If t(j).IsWord("END") Then
+            If opens(t(j)) Then depth += 1
+            If closes(t(j)) Then
                 depth -= 1
                 If depth = 0 Then Return j
             End If
         Next
         Return -1
-    End Function
-
-    Private Function MatchParen(open As Integer, [end] As Integer) As Integer
-        Dim depth = 0
-        For k = open To [end] - 1
-            If t(k).IsOp("(") Then depth += 1
-            If t(k).IsOp(")") Then
-                depth -= 1
-                If depth = 0 Then Return k
-            End If
-        Next
-        Throw New SqlError(102, "Incorrect syntax: missing ')'.")
     End Function
 
     ''' <summary>Top-level comma-separated ranges within [start, end).</summary>
