@@ -260,6 +260,48 @@ Public Class MenuBarTests
         Assert.True(ended)
     End Sub
 
+    ''' <summary>
+    ''' Job 23: on every third tick of the bar's timer, the oldest unsent check register is written to
+    ''' the warrant file, uploaded by SFTP (the local sshd, as the account .ci/run makes) and flagged
+    ''' sent.
+    ''' </summary>
+    <Fact>
+    Public Sub TreasuryWarrantFileIsUploadedBySftp()
+        Dim remote = Path.Combine(Path.GetTempPath(), "trends-sftp-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(remote)
+        Process.Start("chmod", $"777 ""{remote}""").WaitForExit()
+        Dim port = FreePort()
+        Dim sshd = Process.Start(New ProcessStartInfo("/usr/sbin/sshd", $"-D -e -p {port} -o ListenAddress=127.0.0.1 -o PidFile=none -o PasswordAuthentication=yes") With {.UseShellExecute = False, .RedirectStandardError = True})
+        Try
+            Dim bl = FreshCatalog(ExampleData().Concat({
+                "UPDATE SYS_INFO SET SYSI_Treasury_Sw = 1",
+                "INSERT INTO passwrds (PASS_autoinc_key, PASS_name, PASS_password, EMPL_autoinc_key) VALUES (5, 'treas', 'treas', 1)",
+                "INSERT INTO Menu_Access (PASS_autoinc_key, MNAC_bmnu_autoinckey, MNAC_access) VALUES (5, 1, 1)",
+                "INSERT INTO Menu_Access (PASS_autoinc_key, MNAC_bmnu_autoinckey, MNAC_access) VALUES (5, 60, 1)",
+                "INSERT INTO acct_trans (SYSI_id_num, ACTR_year, ACTR_id_num) VALUES (1, 2027, '11-1000')",
+                "INSERT INTO Chk_Reg (CKRG_Common, CKRG_fund, CKRG_datetime) VALUES (123, '11', '2026-12-10')",
+                "INSERT INTO Checks (CHKS_fisyr, CHKS_fund, CHKS_number, CHKS_date, CHKS_amount, CHKS_payee_name, CHKS_printed_on_rpt) VALUES (2027, '11', 5001, '2026-12-10', 250, 'ACME SUPPLY', 123)",
+                "INSERT INTO Chks_DETL (CHKS_autoinc_key, CKDT_encnum, CKDT_amount, CKDT_acct_classification) VALUES (1, '42', 250, 1)"}).ToArray())
+            Dim settings As New Dictionary(Of String, String) From {{"Host", "127.0.0.1"}, {"Port", CStr(port)}, {"BatchWarrantsUser", "trends-sftp"}, {"BatchWarrantsPassword", "trends-sftp"}, {"TestDir", remote}}
+            For Each setting In settings
+                modSettings.SaveSettingXml("Trends", "SFTP", setting.Key, setting.Value)
+            Next
+            Dim flag As Object = Nothing
+            OnBar(bl, "treas", Sub(bar)
+                                   bar.timerMisc.Interval = 100
+                                   LoginTests.Pump(Function()
+                                                       flag = Scalar(bl, "SELECT CKRG_Treas_Ftp_Sw FROM Chk_Reg")
+                                                       Return CInt(flag) = 2
+                                                   End Function, 30)
+                               End Sub)
+            Assert.Equal(2, CInt(flag))
+            Assert.StartsWith("3ACME SUPPLY", File.ReadAllLines(Path.Combine(remote, "warrfle_001_00123.txt")).Single())
+        Finally
+            sshd.Kill()
+            Directory.Delete(remote, True)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub AboutUpdateHelpAndUtilityScreens()
         Dim bl = FreshCatalog(ExampleData().Concat({Support}).ToArray())

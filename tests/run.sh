@@ -17,6 +17,8 @@ for file in tests/*Tests.vb; do
         results=$(mktemp --suffix=.xml)
         timeout 300 mono "$RUNNER" tests/bin/Debug/net48/MainMenu.Tests.dll -parallel none -noshadow \
             -method "MainMenu.Tests.$class.$method" -xml "$results" > "$results.log" 2>&1
+        # The stand-ins a test started (its data folder is named after its process) end with it.
+        pkill -f "[t]rends-tests-" || true
         # Mono may end the runner before it writes the XML (domain finalization timeout); the
         # console still reports every failure as it happens.
         if grep -q "passed=\"1\"" "$results" 2>/dev/null || { [ ! -s "$results" ] && \
