@@ -17,7 +17,7 @@ mono stubs/SqlServer/bin/Debug/net48/SqlServer.exe --port 14330 --data "$data" \
 until (echo > /dev/tcp/127.0.0.1/14330) 2>/dev/null; do sleep 0.2; done
 mono stubs/BackupService/bin/Debug/net48/BackupService.exe --server 127.0.0.1,14330 --data "$data" --backup "$data/backup" &
 mono stubs/SmsGateway/bin/Debug/net48/SmsGateway.exe 14350 "$data/sms.log" &
-for p in Trends UpdateClient ServerClient; do cp stubs/Programs/$p/bin/Debug/net48/*.exe "$bin/"; done
+for p in Trends UpdateClient ServerClient Explorer; do cp stubs/Programs/$p/bin/Debug/net48/*.exe "$bin/"; done
 [ -f "$bin/Trends.settings.xml" ] || cat > "$bin/Trends.settings.xml" <<XML
 <Settings><App name="Trends"><Section name="Settings"><Key name="SMSGateway">http://127.0.0.1:14350/</Key></Section></App></Settings>
 XML

@@ -135,7 +135,7 @@ Public Class BackupTests
     ''' Runs the action with a program stand-in in the program's folder, then takes it away; returns
     ''' the log the stand-in wrote when the program started it.
     ''' </summary>
-    Private Shared Function WithStandIn(project As String, program As String, action As Action) As String
+    Friend Shared Function WithStandIn(project As String, program As String, action As Action) As String
         Dim bin = AppDomain.CurrentDomain.BaseDirectory
         Dim exe = Path.Combine(Application.StartupPath, program & ".exe")
         File.Copy(Path.Combine(RepoRoot, "stubs", "Programs", project, "bin", "Debug", "net48", program & ".exe"), exe, True)

@@ -302,6 +302,25 @@ Public Class MenuBarTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Job 18: File Locations shows the Trends, CYBELIO and treasury folders in Explorer (the
+    ''' stand-in, found as on Windows in the folder the program starts in), making them if missing.
+    ''' </summary>
+    <Fact>
+    Public Sub FileLocationsShowTheFoldersInExplorer()
+        Dim bl = FreshCatalog(ExampleData().Concat({Support}).ToArray())
+        Environment.CurrentDirectory = ProgramDir
+        Dim log = Path.Combine(ProgramDir, "explorer.log")
+        Dim shown = Function() If(File.Exists(log), System.Text.RegularExpressions.Regex.Matches(File.ReadAllText(log), "Showing folder '([^']*)'").Cast(Of System.Text.RegularExpressions.Match).Select(Function(m) m.Groups(1).Value).ToList(), New List(Of String))
+        BackupTests.WithStandIn("Explorer", "explorer", Sub() OnBar(bl, "support", Sub(bar)
+                                                                                        For Each entry In {"Trends Files", "CYBELIO Files", "Warrant (Treasury Files)"}
+                                                                                            Item(bar, entry).PerformClick()
+                                                                                        Next
+                                                                                        LoginTests.Pump(Function() shown().Count = 3, 15)
+                                                                                    End Sub))
+        Assert.Equal(3, shown().Distinct().Count())
+    End Sub
+
     <Fact>
     Public Sub AboutUpdateHelpAndUtilityScreens()
         Dim bl = FreshCatalog(ExampleData().Concat({Support}).ToArray())

@@ -49,6 +49,8 @@ Public Module TestHost
         If server IsNot Nothing Then Exit Sub
         ServerPort = FreePort()
         Dim data = Path.Combine(Path.GetTempPath(), "trends-tests-" & Process.GetCurrentProcess().Id)
+        ' A folder left by an earlier process of the same id holds that run's catalogs.
+        If Directory.Exists(data) Then Directory.Delete(data, True)
         Directory.CreateDirectory(data)
         server = StartStandIn("stubs/SqlServer/bin/Debug/net48/SqlServer.exe", $"--port {ServerPort} --data ""{data}""")
     End Sub
@@ -151,7 +153,8 @@ Public Module TestHost
         t.SetApartmentState(ApartmentState.STA)
         t.Start()
         If Not done.WaitOne(seconds * 1000) Then Throw New TimeoutException("The UI did not finish: " & String.Join(" / ", shown))
-        If failure IsNot Nothing Then Throw New Exception("UI action failed", failure)
+        ' Mono's runner shows no stack of an inner exception: the message carries it.
+        If failure IsNot Nothing Then Throw New Exception("UI action failed: " & failure.ToString(), failure)
         Return shown
     End Function
 

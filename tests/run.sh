@@ -15,7 +15,7 @@ for file in tests/*Tests.vb; do
     class=$(sed -n "s/^Public Class \([A-Za-z]*\).*/\1/p" "$file" | head -1)
     for method in $(grep -A1 "<Fact" "$file" | sed -n "s/.*Public Sub \([A-Za-z0-9_]*\).*/\1/p"); do
         results=$(mktemp --suffix=.xml)
-        timeout 300 mono "$RUNNER" tests/bin/Debug/net48/MainMenu.Tests.dll -parallel none -noshadow \
+        timeout 150 mono "$RUNNER" tests/bin/Debug/net48/MainMenu.Tests.dll -parallel none -noshadow \
             -method "MainMenu.Tests.$class.$method" -xml "$results" > "$results.log" 2>&1
         # The stand-ins a test started (its data folder is named after its process) end with it.
         pkill -f "[t]rends-tests-" || true
