@@ -313,10 +313,12 @@ Public Class MenuBarTests
         Dim log = Path.Combine(ProgramDir, "explorer.log")
         Dim shown = Function() If(File.Exists(log), System.Text.RegularExpressions.Regex.Matches(File.ReadAllText(log), "Showing folder '([^']*)'").Cast(Of System.Text.RegularExpressions.Match).Select(Function(m) m.Groups(1).Value).ToList(), New List(Of String))
         BackupTests.WithStandIn("Explorer", "explorer", Sub() OnBar(bl, "support", Sub(bar)
+                                                                                        ' One at a time: the stand-ins all append to one log.
                                                                                         For Each entry In {"Trends Files", "CYBELIO Files", "Warrant (Treasury Files)"}
+                                                                                            Dim before = shown().Count
                                                                                             Item(bar, entry).PerformClick()
+                                                                                            LoginTests.Pump(Function() shown().Count > before, 15)
                                                                                         Next
-                                                                                        LoginTests.Pump(Function() shown().Count = 3, 15)
                                                                                     End Sub))
         Assert.Equal(3, shown().Distinct().Count())
     End Sub

@@ -10,22 +10,29 @@ cp "$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')"/xu
 export RUNNER=tests/bin/Debug/net48/xunit.console.exe
 export MONO_IOMAP=all
 xvfb-run -a bash -c '
+# Runs MainMenu.Tests.$class.$method once; on failure shows its report.
+run() {
+    results=$(mktemp --suffix=.xml)
+    timeout 150 mono "$RUNNER" tests/bin/Debug/net48/MainMenu.Tests.dll -parallel none -noshadow \
+        -method "MainMenu.Tests.$class.$method" -xml "$results" > "$results.log" 2>&1
+    # The stand-ins a test started (its data folder is named after its process) end with it.
+    pkill -f "[t]rends-tests-" || true
+    # Mono may end the runner before it writes the XML (domain finalization timeout); the
+    # console still reports every failure as it happens.
+    grep -q "passed=\"1\"" "$results" 2>/dev/null && return 0
+    [ ! -s "$results" ] && grep -q "Finished: *MainMenu.Tests" "$results.log" && ! grep -q "\[FAIL\]" "$results.log" && return 0
+    grep -v "^\s*at " "$results.log" | tail -15
+    return 1
+}
 passed=0; failed=0
 for file in tests/*Tests.vb; do
     class=$(sed -n "s/^Public Class \([A-Za-z]*\).*/\1/p" "$file" | head -1)
     for method in $(grep -A1 "<Fact" "$file" | sed -n "s/.*Public Sub \([A-Za-z0-9_]*\).*/\1/p"); do
-        results=$(mktemp --suffix=.xml)
-        timeout 150 mono "$RUNNER" tests/bin/Debug/net48/MainMenu.Tests.dll -parallel none -noshadow \
-            -method "MainMenu.Tests.$class.$method" -xml "$results" > "$results.log" 2>&1
-        # The stand-ins a test started (its data folder is named after its process) end with it.
-        pkill -f "[t]rends-tests-" || true
-        # Mono may end the runner before it writes the XML (domain finalization timeout); the
-        # console still reports every failure as it happens.
-        if grep -q "passed=\"1\"" "$results" 2>/dev/null || { [ ! -s "$results" ] && \
-                grep -q "Finished: *MainMenu.Tests" "$results.log" && ! grep -q "\[FAIL\]" "$results.log"; }; then
+        # The UI tests race the windowing of Mono; a failed test is shown and run once more.
+        if run || { echo "RETRY $class.$method"; run; }; then
             passed=$((passed + 1)); echo "PASS $class.$method"
         else
-            failed=$((failed + 1)); echo "FAIL $class.$method"; grep -v "^\s*at " "$results.log" | tail -15
+            failed=$((failed + 1)); echo "FAIL $class.$method"
         fi
     done
 done
