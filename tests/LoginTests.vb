@@ -1,3 +1,4 @@
+Imports System.Runtime.CompilerServices
 Imports System.Reflection
 
 ''' <summary>The login screen (jobs 5-12), started as the program starts it (Module1.NewMain).</summary>
@@ -81,6 +82,16 @@ Public Class LoginTests
             Threading.Thread.Sleep(20)
         End While
         Return cond()
+    End Function
+
+    ''' <summary>Closes the bar when it shows, noting in shown that it did.</summary>
+    Private Shared Function CloseBar(shown As StrongBox(Of Boolean)) As Action(Of Form)
+        Return Sub(f)
+                   If TypeOf f Is MainMenuFrm Then
+                       shown.Value = True
+                       f.Close()
+                   End If
+               End Sub
     End Function
 
     ''' <summary>Sets the user name and waits until the form has switched to that user's sign-in method.</summary>
@@ -208,7 +219,7 @@ Public Class LoginTests
         Dim sms = Path.Combine(Path.GetTempPath(), $"sms-{port}.log")
         Dim gateway = StartStandIn("stubs/SmsGateway/bin/Debug/net48/SmsGateway.exe", $"{port} ""{sms}""")
         modSettings.SaveSettingXml("Trends", "Settings", "SMSGateway", $"http://127.0.0.1:{port}/")
-        Dim barShown = False, countdown As New List(Of String)
+        Dim barShown As New StrongBox(Of Boolean), countdown As New List(Of String)
         Try
             Dim shown = OnLogin(bl, Sub(logOn)
                                         EnterUser(logOn, "texter", Function() logOn.btnSendSMSVerification.Visible)
@@ -227,15 +238,10 @@ Public Class LoginTests
                                         Dim line = File.ReadAllLines(sms).Single()
                                         Assert.StartsWith("5550100123" & vbTab, line)
                                         logOn.txtC1Password.Text = line.Substring(line.Length - 6)
-                                    End Sub, Sub(f)
-                                                 If TypeOf f Is MainMenuFrm Then
-                                                     barShown = True
-                                                     f.Close()
-                                                 End If
-                                             End Sub)
+                                    End Sub, CloseBar(barShown))
             Assert.Contains(shown, Function(t) t.Contains("You need to send yourself a code"))
             Assert.Equal({"60", "59"}, countdown)
-            Assert.True(barShown)
+            Assert.True(barShown.Value)
             Assert.Equal("texter", GlobalVars.UserName)
         Finally
             gateway.Kill()
@@ -262,7 +268,7 @@ Public Class LoginTests
     Public Sub AppCodeUserSignsInWithTheCodeOfTheirSecret()
         Const Secret = "JBSWY3DPEHPK3PXP"
         Dim bl = FreshCatalog(ExampleData().Concat({AddUser(2, "appuser", mfa:=3, secret:=Secret)}).ToArray())
-        Dim barShown = False, counted = 0
+        Dim barShown As New StrongBox(Of Boolean), counted = 0
         Dim shown = OnLogin(bl, Sub(logOn)
                                     EnterUser(logOn, "appuser", Function() logOn.pbTOTPSecure.Visible)
                                     Assert.Equal(6, logOn.txtC1Password.MaxLength)
@@ -271,15 +277,10 @@ Public Class LoginTests
                                     logOn.txtC1Password.Text = ((CInt(code) + 500000) Mod 1000000).ToString("000000")
                                     counted = Attempts(bl, "appuser")
                                     logOn.txtC1Password.Text = code
-                                End Sub, Sub(f)
-                                             If TypeOf f Is MainMenuFrm Then
-                                                 barShown = True
-                                                 f.Close()
-                                             End If
-                                         End Sub)
+                                End Sub, CloseBar(barShown))
         Assert.Contains(shown, Function(t) t.Contains("Incorrect TOTP APP Code"))
         Assert.Equal(1, counted)
-        Assert.True(barShown)
+        Assert.True(barShown.Value)
         Assert.Equal("appuser", GlobalVars.UserName)
     End Sub
 
@@ -319,15 +320,10 @@ Public Class LoginTests
         Dim bl = FreshCatalog(ExampleData().Concat({AddUser(2, "clerk")}).ToArray())
         ' "Login With Selected User" is offered on the bar of a program already signed in.
         SignIn(bl, "demo", "demo", Sub(f) If TypeOf f Is MainMenuFrm Then f.Close())
-        Dim barShown = False
+        Dim barShown As New StrongBox(Of Boolean)
         Try
-            OnLogin(bl, Nothing, Sub(f)
-                                     If TypeOf f Is MainMenuFrm Then
-                                         barShown = True
-                                         f.Close()
-                                     End If
-                                 End Sub, Function() New LogOnFrm(bl, "clerk"))
-            Assert.True(barShown)
+            OnLogin(bl, Nothing, CloseBar(barShown), Function() New LogOnFrm(bl, "clerk"))
+            Assert.True(barShown.Value)
             Assert.Equal("clerk", GlobalVars.UserName)
             Assert.True(GlobalVars.CYBELIOLoggedInAsUser)
         Finally

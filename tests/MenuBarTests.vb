@@ -352,7 +352,7 @@ Public Class MenuBarTests
         End Try
         Assert.True(shown.Any(Function(t) t.Contains("File does not exist in directory")), String.Join(" / ", shown))
         Assert.Equal("EXAMPLE PUBLIC SCHOOLS|School Number: 1|Dec 13, 2026 11:00 PM|Dec 06, 2026 10:00 PM", about)
-        ' UpdateClient.exe is not beside the test runner: the update says so, and the update time is stamped.
+        ' UpdateClient.exe is not beside the program: the update says so, and the update time is stamped.
         Assert.True(shown.Where(Function(t) t.StartsWith("Trends Update | ")).Count() >= 2, String.Join(" / ", shown))
         Assert.True(CDate(Scalar(bl, "SELECT SYSI_Last_FTP_Update FROM SYS_INFO")) > Now.AddMinutes(-5))
         Assert.Contains("frmMFASetup", forms)
