@@ -23,13 +23,14 @@ Friend Class DBSettingsFrm
 
 	Private Sub btnCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnCancel.Click
 		Tag = "99"
-		' Hide ends ShowDialog but keeps the form, so the caller can still read the text box.
-		Me.Hide()
+		' Close ends ShowDialog but keeps the form (it is modal), so the caller can still read the
+		' text box. Under Mono only Close enables again the windows that ShowDialog disabled.
+		Me.Close()
 	End Sub
 
 	Private Sub btnOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnOK.Click
 		Tag = ""
-		Me.Hide()
+		Me.Close()
 	End Sub
 
     Function GetDBConnectSettings(ByRef ServerNM As String) As String

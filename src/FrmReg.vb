@@ -78,7 +78,7 @@ ContinueWithCheck:
 
             Lice = True
             System.Windows.Forms.Application.DoEvents()
-            Me.Hide()
+            Me.Close()
             System.Windows.Forms.Application.DoEvents()
             Me.Refresh()
             System.Windows.Forms.Application.DoEvents()
@@ -96,7 +96,7 @@ ContinueWithCheck:
 
     Private Sub btnCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnCancel.Click
         Lice = False
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Private Sub FrmReg_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load

@@ -62,7 +62,9 @@ Partial Friend Class MenuBarFrm
         Me.IsFormLoaded = True
         Me.WindowState = FormWindowState.Minimized
 
-        MenuForm.Show()
+        ' Posted, so that the menu form opens inside this dialog's modal loop, as on Windows, where
+        ' Shown itself is posted; Mono raises Shown before its loop disables the other windows.
+        BeginInvoke(New MethodInvoker(AddressOf MenuForm.Show))
 
     End Sub
 End Class

@@ -357,7 +357,9 @@ Public Class LoginTests
         Dim host = ""
         Dim shown = OnLogin(bl, Sub(logOn)
                                     logOn.btnSettings.PerformClick()
-                                    logOn.btnExit.PerformClick()
+                                    ' The login form takes a user's click again once the dialog has closed.
+                                    XClick(logOn.btnExit)
+                                    Assert.True(Pump(Function() logOn.IsDisposed), "Exit clicked after the dialog")
                                 End Sub, Sub(f)
                                              Dim db = TryCast(f, DBSettingsFrm)
                                              If db Is Nothing Then Exit Sub

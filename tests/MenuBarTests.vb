@@ -61,14 +61,6 @@ Public Class MenuBarTests
         Return Menu(bar).FirstOrDefault(Function(m) m.Text.Replace("&", "") = text)
     End Function
 
-    ''' <summary>A left click on a control, as the mouse gives it.</summary>
-    Private Shared Sub LeftClick(c As Control)
-        Dim args As New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
-        For Each name In {"OnMouseDown", "OnMouseUp"}
-            GetType(Control).GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c, {args})
-        Next
-    End Sub
-
     Private Shared Function ModuleButtons(bar As MainMenuFrm) As List(Of String)
         Return bar.OpenModulesFlowLayoutPanel.Controls.OfType(Of Button).Select(Function(b) b.Name).ToList()
     End Function
@@ -85,7 +77,7 @@ Public Class MenuBarTests
                               Dim btnMain = Member(Of Button)(bar, "btnMain")
                               bounds = bar.Bounds
                               items = Menu(bar).Select(Function(m) m.Text).ToList()
-                              LeftClick(btnMain)
+                              XClick(btnMain)
                               menuShown = LoginTests.Pump(Function() bar.MainContextMenuStrip.Visible)
                               bar.MainContextMenuStrip.Close()
                               ' The taskbar entry is the minimised MenuBarFrm: restoring it drops the menu again.
@@ -369,8 +361,8 @@ Public Class MenuBarTests
             "INSERT INTO APRV_Names (PASS_autoinc_key, APRV_Level) VALUES (2, 'A')"}).ToArray())
         Dim users As List(Of String) = Nothing, crownShown = False
         OnBar(bl, "support", Sub(bar)
-                                 LeftClick(bar.btnNotificationButton)
-                                 crownShown = Member(Of ContextMenuStrip)(bar, "ctxCYBELIO").Visible
+                                 XClick(bar.btnNotificationButton)
+                                 crownShown = LoginTests.Pump(Function() Member(Of ContextMenuStrip)(bar, "ctxCYBELIO").Visible)
                                  users = Member(Of ToolStripComboBox)(bar, "cboUsers").Items.Cast(Of String).ToList()
                              End Sub)
         Assert.True(crownShown)

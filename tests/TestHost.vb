@@ -158,6 +158,15 @@ Public Module TestHost
         Return shown
     End Function
 
+    ''' <summary>
+    ''' A left click in the middle of a control, sent through the X server as a user's click; the
+    ''' caller pumps until it has had its effect.
+    ''' </summary>
+    Public Sub XClick(c As Control)
+        Dim p = c.PointToScreen(New Drawing.Point(c.Width \ 2, c.Height \ 2))
+        Process.Start("xdotool", $"mousemove {p.X} {p.Y} click 1")
+    End Sub
+
     ''' <summary>Finds a control by name anywhere on a form.</summary>
     Public Function Find(Of T As Control)(f As Control, name As String) As T
         Return CType(f.Controls.Find(name, True).First(), T)

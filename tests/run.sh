@@ -9,8 +9,9 @@ dotnet build MainMenu.sln -nologo -v q -clp:ErrorsOnly || exit 1
 cp "$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')"/xunit.runner.console/2.9.3/tools/net472/* tests/bin/Debug/net48/
 export RUNNER=tests/bin/Debug/net48/xunit.console.exe
 export MONO_IOMAP=all
-# A temporary folder of this run's own, so that stopping its stand-ins leaves other runs' alone.
-export TMPDIR=$(mktemp -d)
+# A temporary folder of this run's own (open to the SFTP test's account), so that stopping its
+# stand-ins leaves other runs' alone.
+export TMPDIR=$(mktemp -d) && chmod 755 "$TMPDIR"
 xvfb-run -a bash -c '
 # Runs MainMenu.Tests.$class.$method once; on failure shows its report.
 run() {
