@@ -8,7 +8,7 @@ Public Module Program
     ''' <summary>Folder that holds one SQLite file per catalog.</summary>
     Public DataDir As String
 
-    ''' <summary>mono SqlServer.exe --port N --data DIR [--load CATALOG=file.sql]...</summary>
+    ''' <summary>mono SqlServer.exe --port N --data DIR [--version 15.0.2000.5] [--load CATALOG=file.sql]...</summary>
     Public Function Main(args As String()) As Integer
         Dim port = 14330
         DataDir = "."
@@ -18,13 +18,18 @@ Public Module Program
             Select Case args(i)
                 Case "--port" : i += 1 : port = CInt(args(i))
                 Case "--data" : i += 1 : DataDir = args(i)
+                Case "--version"
+                    i += 1
+                    Dim v As Version = Nothing
+                    If Not Version.TryParse(args(i), v) OrElse v.Revision < 0 Then Console.Error.WriteLine("--version takes major.minor.build.revision") : Return 2
+                    Session.ProductVersion = v
                 Case "--load"
                     i += 1
                     Dim eq = args(i).IndexOf("="c)
                     If eq <= 0 Then Console.Error.WriteLine("--load takes CATALOG=file.sql") : Return 2
                     loads.Add(New KeyValuePair(Of String, String)(args(i).Substring(0, eq), args(i).Substring(eq + 1)))
                 Case Else
-                    Console.Error.WriteLine("usage: SqlServer.exe --port N --data DIR [--load CATALOG=file.sql]...")
+                    Console.Error.WriteLine("usage: SqlServer.exe --port N --data DIR [--version 15.0.2000.5] [--load CATALOG=file.sql]...")
                     Return 2
             End Select
             i += 1

@@ -7,8 +7,19 @@ Imports System.Threading
 Partial Public Class Session
     Implements IDisposable
 
-    Public Const ProductVersion As String = "15.0.2000.5"
-    Public Shared ReadOnly VersionText As String = "Microsoft SQL Server 2019 (RTM) - 15.0.2000.5 (X64) " & vbLf & vbTab & "Developer Edition (64-bit) (stand-in over SQLite)"
+    ''' <summary>The version the server reports (--version): SERVERPROPERTY, @@VERSION, pre-login and login.</summary>
+    Public Shared ProductVersion As New Version(15, 0, 2000, 5)
+
+    Public Shared ReadOnly Property VersionText As String
+        Get
+            Return $"Microsoft SQL Server - {ProductVersion} (X64) " & vbLf & vbTab & "Developer Edition (64-bit) (stand-in over SQLite)"
+        End Get
+    End Property
+
+    ''' <summary>The version as TDS sends it: major, minor, build (big-endian).</summary>
+    Public Shared Function VersionBytes() As Byte()
+        Return {CByte(ProductVersion.Major), CByte(ProductVersion.Minor), CByte(ProductVersion.Build >> 8), CByte(ProductVersion.Build And &HFF)}
+    End Function
 
     Public CatalogName As String
     Public ReadOnly Login As String

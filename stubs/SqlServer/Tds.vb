@@ -103,7 +103,7 @@ Public Class TokenWriter
     Public Sub LoginAck()
         WithLength(&HAD, Sub()
                              B(1) : Raw(New Byte() {&H74, 0, 0, 4})
-                             BVarChar("Microsoft SQL Server") : Raw(New Byte() {15, 0, 7, &HD0})
+                             BVarChar("Microsoft SQL Server") : Raw(Session.VersionBytes())
                          End Sub)
     End Sub
 

@@ -120,9 +120,9 @@ Public Class TdsConnection
     ' ---- pre-login and login ----
 
     Private Function PreLoginReply() As Byte()
-        ' VERSION 15.0.2000, ENCRYPTION NOT_SUP, INSTOPT "", THREADID, MARS off.
+        ' VERSION (major, minor, build, sub-build 0), ENCRYPTION NOT_SUP, INSTOPT "", THREADID, MARS off.
         Dim options = New Byte()() {
-            New Byte() {15, 0, 7, &HD0, 0, 0},
+            Session.VersionBytes().Concat(New Byte() {0, 0}).ToArray(),
             New Byte() {2},
             New Byte() {0},
             BitConverter.GetBytes(spid),

@@ -354,11 +354,11 @@ Public Class Translator
 
     Private Function ServerProperty(prop As String) As String
         Select Case prop.ToUpperInvariant()
-            Case "PRODUCTVERSION" : Return Literal(Session.ProductVersion)
+            Case "PRODUCTVERSION" : Return Literal(Session.ProductVersion.ToString())
             Case "PRODUCTLEVEL" : Return "'RTM'"
             Case "EDITION" : Return "'Developer Edition (64-bit)'"
             Case "ENGINEEDITION" : Return "3"
-            Case "PRODUCTMAJORVERSION" : Return "'15'"
+            Case "PRODUCTMAJORVERSION" : Return Literal(Session.ProductVersion.Major.ToString())
             Case "SERVERNAME", "MACHINENAME" : Return Literal(Environment.MachineName)
             Case "COLLATION" : Return "'SQL_Latin1_General_CP1_CI_AS'"
             Case Else : Return "NULL"
