@@ -1,6 +1,7 @@
-' The .NET modules that the menu bar opens by reflection (MainMenuFrm.GetModuleType). Each
-' is the shared TrendsModuleBase under its own name and title: the name is what its closing
-' reports, the title what its start form shows.
+' Plain stand-ins for the suite's own .NET modules, which cannot be had here: each opens a blank
+' start form. The menu bar opens them by reflection (MainMenuFrm.GetModuleType). Each is the
+' shared TrendsModuleBase under its own name and title: the name is what its closing reports, the
+' title what its start form shows.
 Imports CYBELIO.Trends.Business
 Imports CYBELIO.Trends.Common
 
