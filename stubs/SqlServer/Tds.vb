@@ -66,9 +66,9 @@ Public Class TokenWriter
         U16(status Or DoneMore) : U16(curCmd) : I64(count)
     End Sub
 
-    ''' <summary>Marks the last DONE as final, or adds a final DONE when nothing was sent.</summary>
+    ''' <summary>Marks the last DONE as final, or adds a final DONE when none was sent or tokens follow the last.</summary>
     Public Sub FinishDone()
-        If lastDone < 0 Then Done(0, 0, 0)
+        If lastDone < 0 OrElse ms.Position > lastDone + 12 Then Done(0, 0, 0)
         Dim [end] = ms.Position
         ms.Position = lastDone
         Dim status = ms.ReadByte()
