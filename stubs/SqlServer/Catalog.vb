@@ -1,6 +1,8 @@
 ' Stands in for Microsoft SQL Server: each catalog is one SQLite file DIR/<catalog>.db; the catalog views
 ' (INFORMATION_SCHEMA, sys.objects, sys.tables, sys.columns, sys.types, sys.databases, sys.indexes, sysobjects,
-' sys.dm_db_index_physical_stats) are temporary views over sqlite_master, pragma_table_info and dbstat.
+' sys.dm_db_index_physical_stats) are temporary views over sqlite_master, pragma_table_info and dbstat, and
+' over the file's table of the procedures and functions created in it (kept, not run). Of the constraints,
+' TABLE_CONSTRAINTS lists primary keys and unique keys: foreign keys are not kept here.
 
 Public Module Catalog
 
@@ -19,13 +21,20 @@ Public Module Catalog
         Dim c As New SqliteConnection("Data Source=" & FileOf(name) & ";Version=3")
         c.Open()
         Using cmd = c.CreateCommand()
-            cmd.CommandText = "PRAGMA busy_timeout=30000;" & Views.Replace("@catalog", Translator.Literal(name))
+            cmd.CommandText = $"PRAGMA busy_timeout=30000; CREATE TABLE IF NOT EXISTS {Routines} (name TEXT COLLATE NOCASE PRIMARY KEY, type TEXT);" & Views.Replace("@catalog", Translator.Literal(name))
             cmd.ExecuteNonQuery()
         End Using
         Return c
     End Function
 
     Private Const UserTables As String = "FROM main.sqlite_master m WHERE m.type IN ('table','view') AND m.name NOT LIKE 'sqlite%'"
+
+    ''' <summary>
+    ''' The procedures and functions of the catalog: name and sys.objects type (P, FN, IF, TF). Its name
+    ''' begins with "sqlite", so the views, which leave out SQLite's own tables, leave it out too. In
+    ''' sys.objects a routine's object_id is 1000000000 + its rowid, clear of the tables' (sqlite_master rowids).
+    ''' </summary>
+    Public Const Routines As String = "main.""sqlite routines"""
 
     Private ReadOnly Views As String = $"
 CREATE TEMP VIEW information_schema_tables AS SELECT @catalog AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, m.name COLLATE NOCASE AS TABLE_NAME,
@@ -36,11 +45,19 @@ CREATE TEMP VIEW information_schema_columns AS SELECT @catalog AS TABLE_CATALOG,
   T_TYPELEN(p.type) AS CHARACTER_MAXIMUM_LENGTH, T_TYPEPREC(p.type) AS NUMERIC_PRECISION, T_TYPESCALE(p.type) AS NUMERIC_SCALE
   FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type IN ('table','view') AND m.name NOT LIKE 'sqlite%';
 CREATE TEMP VIEW information_schema_views AS SELECT @catalog AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, m.name COLLATE NOCASE AS TABLE_NAME, m.sql AS VIEW_DEFINITION {UserTables} AND m.type = 'view';
-CREATE TEMP VIEW information_schema_routines AS SELECT NULL AS SPECIFIC_CATALOG, NULL AS SPECIFIC_SCHEMA, NULL AS SPECIFIC_NAME,
-  NULL AS ROUTINE_CATALOG, NULL AS ROUTINE_SCHEMA, NULL AS ROUTINE_NAME, NULL AS ROUTINE_TYPE, NULL AS ROUTINE_DEFINITION WHERE 0;
+CREATE TEMP VIEW information_schema_table_constraints AS SELECT @catalog AS CONSTRAINT_CATALOG, 'dbo' AS CONSTRAINT_SCHEMA,
+  ('PK_' || m.name) COLLATE NOCASE AS CONSTRAINT_NAME, @catalog AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, m.name COLLATE NOCASE AS TABLE_NAME,
+  'PRIMARY KEY' AS CONSTRAINT_TYPE {UserTables} AND m.type = 'table' AND EXISTS (SELECT 1 FROM pragma_table_info(m.name) p WHERE p.pk > 0)
+  UNION ALL SELECT @catalog, 'dbo', il.name, @catalog, 'dbo', m.name, 'UNIQUE' FROM main.sqlite_master m JOIN pragma_index_list(m.name) il
+  WHERE m.type = 'table' AND m.name NOT LIKE 'sqlite%' AND il.origin = 'u';
+CREATE TEMP VIEW information_schema_routines AS SELECT @catalog AS SPECIFIC_CATALOG, 'dbo' AS SPECIFIC_SCHEMA, r.name AS SPECIFIC_NAME,
+  @catalog AS ROUTINE_CATALOG, 'dbo' AS ROUTINE_SCHEMA, r.name AS ROUTINE_NAME, CASE r.type WHEN 'P' THEN 'PROCEDURE' ELSE 'FUNCTION' END AS ROUTINE_TYPE,
+  NULL AS ROUTINE_DEFINITION FROM {Routines} r;
 CREATE TEMP VIEW sys_objects AS SELECT m.rowid AS object_id, m.name COLLATE NOCASE AS name, 1 AS schema_id, 0 AS parent_object_id,
   CASE m.type WHEN 'view' THEN 'V' ELSE 'U' END COLLATE NOCASE AS type, CASE m.type WHEN 'view' THEN 'VIEW' ELSE 'USER_TABLE' END AS type_desc,
-  NULL AS create_date, NULL AS modify_date, 0 AS is_ms_shipped {UserTables};
+  NULL AS create_date, NULL AS modify_date, 0 AS is_ms_shipped {UserTables}
+  UNION ALL SELECT 1000000000 + r.rowid, r.name, 1, 0, r.type, CASE r.type WHEN 'P' THEN 'SQL_STORED_PROCEDURE' WHEN 'FN' THEN 'SQL_SCALAR_FUNCTION'
+  WHEN 'IF' THEN 'SQL_INLINE_TABLE_VALUED_FUNCTION' ELSE 'SQL_TABLE_VALUED_FUNCTION' END, NULL, NULL, 0 FROM {Routines} r;
 CREATE TEMP VIEW sys_tables AS SELECT * FROM sys_objects WHERE type = 'U';
 CREATE TEMP VIEW sys_views AS SELECT * FROM sys_objects WHERE type = 'V';
 CREATE TEMP VIEW sysobjects_v AS SELECT object_id AS id, name, type AS xtype, type, 1 AS uid, 0 AS parent_obj, NULL AS crdate FROM sys_objects;

@@ -1,5 +1,6 @@
 ' Stands in for Microsoft SQL Server: CREATE TABLE with T-SQL types, IDENTITY, PRIMARY KEY, DEFAULT; CREATE INDEX;
-' CREATE VIEW; DROP TABLE/VIEW/INDEX; ALTER TABLE ADD / ALTER COLUMN / DROP COLUMN / ADD CONSTRAINT.
+' CREATE VIEW; CREATE/ALTER PROCEDURE and FUNCTION (kept and listed, not run); DROP TABLE/VIEW/PROCEDURE/FUNCTION/INDEX;
+' ALTER TABLE ADD / ALTER COLUMN / DROP COLUMN / ADD CONSTRAINT.
 ' SQLite cannot change a column in place, so ALTER COLUMN and ADD CONSTRAINT ... DEFAULT ... FOR rebuild the
 ' table (new definition, rows copied, indexes made again); no type change is left undone.
 
@@ -48,7 +49,7 @@ Partial Public Class Session
         Return Tuple.Create(name, k)
     End Function
 
-    Private Shared Function Close(toks As List(Of Tok), open As Integer) As Integer
+    Friend Shared Function Close(toks As List(Of Tok), open As Integer) As Integer
         Dim depth = 0
         For k = open To toks.Count - 1
             If toks(k).IsOp("(") Then depth += 1
@@ -238,19 +239,50 @@ Partial Public Class Session
         End Try
     End Sub
 
+    ''' <summary>
+    ''' CREATE [OR ALTER] / ALTER PROCEDURE or FUNCTION: the routine is kept under its name and type
+    ''' (P; FN scalar, IF inline table, TF table function), as sys.objects and INFORMATION_SCHEMA.ROUTINES list it.
+    ''' </summary>
+    Private Sub CreateRoutine(toks As List(Of Tok), w As TokenWriter)
+        Dim k = 1
+        Dim alter = toks(0).IsWord("ALTER"), replace = False
+        If toks(k).IsWord("OR") Then replace = True : k += 2
+        Dim type = "P"
+        Dim tn = TableName(toks, k + 1)
+        If toks(k).IsWord("FUNCTION") Then
+            Dim r = toks.FindIndex(tn.Item2, Function(x) x.IsWord("RETURNS"))
+            type = If(r < 0 OrElse r + 2 >= toks.Count, "FN", If(toks(r + 1).IsWord("TABLE"), "IF", If(toks(r + 1).Kind = TokKind.Var AndAlso toks(r + 2).IsWord("TABLE"), "TF", "FN")))
+        End If
+        Dim name = tn.Item1
+        Dim existing = Scalar("SELECT type FROM sys_objects WHERE name = " & Translator.Literal(name))
+        If alter AndAlso SqlValues.IsNull(existing) Then Throw New SqlError(208, $"Invalid object name '{name}'.")
+        If Not SqlValues.IsNull(existing) AndAlso (Not (alter OrElse replace) OrElse {"U", "V"}.Contains(CStr(existing))) Then
+            Throw New SqlError(2714, $"There is already an object named '{name}' in the database.")
+        End If
+        Exec($"INSERT OR REPLACE INTO {Catalog.Routines} (name, type) VALUES ({Translator.Literal(name)}, '{type}')")
+        w.Done(0, 0, 0, doneToken)
+    End Sub
+
     Private Sub DropObjects(toks As List(Of Tok))
-        Dim kind = toks(1).U
+        Dim kind = If(toks(1).U = "PROC", "PROCEDURE", toks(1).U)
         Dim k = 2
         Dim ifExists = toks(k).IsWord("IF")
         If ifExists Then k += 2
         For Each r In SplitTop(toks, k, toks.Count)
             Dim name = TableName(toks, r(0)).Item1
-            Dim found = Scalar("SELECT name FROM (SELECT type, name FROM sqlite_master UNION ALL SELECT type, name FROM sqlite_temp_master) WHERE type = " & Translator.Literal(kind.ToLowerInvariant()) & " AND name = " & Translator.Literal(name) & " COLLATE NOCASE")
+            Dim objects = If(kind = "PROCEDURE" OrElse kind = "FUNCTION",
+                             $"SELECT CASE type WHEN 'P' THEN 'procedure' ELSE 'function' END AS type, name FROM {Catalog.Routines}",
+                             "SELECT type, name FROM sqlite_master UNION ALL SELECT type, name FROM sqlite_temp_master")
+            Dim found = Scalar($"SELECT name FROM ({objects}) WHERE type = " & Translator.Literal(kind.ToLowerInvariant()) & " AND name = " & Translator.Literal(name) & " COLLATE NOCASE")
             If SqlValues.IsNull(found) Then
                 If ifExists Then Continue For
                 Throw New SqlError(3701, $"Cannot drop the {kind.ToLowerInvariant()} '{name}', because it does not exist or you do not have permission.", 11)
             End If
-            Exec($"DROP {kind} {Translator.Quote(CStr(found))}")
+            If objects.Contains(Catalog.Routines) Then
+                Exec($"DELETE FROM {Catalog.Routines} WHERE name = " & Translator.Literal(CStr(found)))
+            Else
+                Exec($"DROP {kind} {Translator.Quote(CStr(found))}")
+            End If
         Next
     End Sub
 

@@ -1,6 +1,8 @@
 ' Stands in for Microsoft SQL Server: T-SQL UPDATE ... FROM and DELETE alias FROM ... rewritten into the forms
-' SQLite runs (UPDATE table AS alias ... FROM ... WHERE join-condition; DELETE ... WHERE rowid IN (...)).
+' SQLite runs (UPDATE table AS alias ... FROM ... WHERE join-condition; DELETE ... WHERE rowid IN (...)); a
+' DELETE from a common table expression over one table deletes that table's rows.
 ' A bare ORDER BY name is resolved to the select list's qualified column, as SQL Server resolves it.
+' PIVOT becomes the grouped query with one CASE aggregate per listed value that it stands for.
 
 Public Module Rewrites
 
@@ -44,8 +46,39 @@ Public Module Rewrites
         If at < 0 Then Return toks
         Dim body = toks.Skip(at).ToList()
         Dim r = toks.Take(at).ToList()
+        If body(0).IsWord("DELETE") AndAlso CteDelete(r, body) Then Return r
         r.AddRange(If(body(0).IsWord("DELETE"), DeleteFrom(body), UpdateBody(body)))
         Return r
+    End Function
+
+    ''' <summary>
+    ''' WITH c AS (SELECT ... FROM t ...) DELETE [FROM] c [WHERE ...]: the rows of t behind the chosen rows of c,
+    ''' as SQL Server deletes through a common table expression over one table. The CTE also selects t's rowid,
+    ''' and the statement becomes DELETE FROM t WHERE rowid IN (SELECT that rowid FROM c [WHERE ...]).
+    ''' Adds to r (the WITH part) and returns True when the DELETE names such a CTE.
+    ''' </summary>
+    Private Function CteDelete(r As List(Of Tok), body As List(Of Tok)) As Boolean
+        Dim k = If(body(1).IsWord("FROM"), 2, 1)
+        If k + 1 < body.Count AndAlso Not body(k + 1).IsWord("WHERE") Then Return False
+        Dim depth = 0, open = -1
+        For j = 0 To r.Count - 3
+            If r(j).IsOp("(") Then depth += 1
+            If r(j).IsOp(")") Then depth -= 1
+            If depth = 0 AndAlso r(j).U = body(k).U AndAlso r(j + 1).IsWord("AS") AndAlso r(j + 2).IsOp("(") Then open = j + 2
+        Next
+        If open < 0 OrElse Not r(open + 1).IsWord("SELECT") Then Return False
+        Dim close = Session.Close(r, open)
+        Dim fromAt = Find(r, {"FROM"}, open + 1, close)
+        Dim tableEnd = If(fromAt < 0, -1, fromAt + 2)
+        While tableEnd > 0 AndAlso tableEnd + 1 < close AndAlso r(tableEnd).IsOp(".") : tableEnd += 2 : End While
+        If fromAt < 0 OrElse (tableEnd < close AndAlso Not r(tableEnd).IsWord("WHERE", "GROUP", "ORDER")) Then Return False
+        Dim table = Range(r, fromAt + 1, tableEnd).ToList()
+        Dim key = New Tok(TokKind.Name, "~rowid")
+        r.InsertRange(open + 2, {W("rowid"), W("AS"), key, O(",")})
+        r.Add(body(0)) : r.Add(W("FROM")) : r.AddRange(table)
+        r.AddRange({W("WHERE"), W("rowid"), W("IN"), O("("), W("SELECT"), key, W("FROM"), body(k)})
+        r.AddRange(body.Skip(k + 1)) : r.Add(O(")"))
+        Return True
     End Function
 
     Private Function UpdateBody(toks As List(Of Tok)) As List(Of Tok)
@@ -152,6 +185,56 @@ Public Module Rewrites
         r.AddRange(Range(toks, fromAt, n))
         r.Add(O(")"))
         Return r
+    End Function
+
+    ''' <summary>
+    ''' FROM source PIVOT (agg(value) FOR column IN ([a], [b] ...)) AS p, as SQL Server reads it: grouped
+    ''' by the source's other columns (one row when there are none), one aggregate per listed value:
+    ''' FROM (SELECT others, agg(CASE WHEN column = 'a' THEN value END) AS [a], ... FROM source GROUP BY others) AS p.
+    ''' columnsOf gives the names of the source's columns.
+    ''' </summary>
+    Public Function Pivot(toks As List(Of Tok), columnsOf As Func(Of List(Of Tok), List(Of String))) As List(Of Tok)
+        Dim at = toks.FindIndex(Function(x) x.IsWord("PIVOT"))
+        If at < 0 Then Return toks
+        Dim fromAt = at - 1, depth = 0
+        While fromAt > 0 AndAlso Not (depth = 0 AndAlso toks(fromAt).IsWord("FROM"))
+            If toks(fromAt).IsOp(")") Then depth += 1
+            If toks(fromAt).IsOp("(") Then depth -= 1
+            fromAt -= 1
+        End While
+        Dim close = Session.Close(toks, at + 1)
+        Dim aggClose = Session.Close(toks, at + 3)
+        Dim inAt = Find(toks, {"IN"}, aggClose + 2, close)
+        If fromAt <= 0 OrElse Not toks(aggClose + 1).IsWord("FOR") OrElse inAt < 0 Then Throw New SqlError(102, "Incorrect syntax near 'PIVOT'.", 15)
+        Dim value = Range(toks, at + 4, aggClose).ToList()
+        Dim column = Range(toks, aggClose + 2, inAt).ToList()
+        Dim source = Range(toks, fromAt + 1, at).ToList()
+        Dim others = columnsOf(source).Where(Function(c) Not {value.Last().Text, column.Last().Text}.Contains(c, StringComparer.OrdinalIgnoreCase)).
+                                       Select(Function(c) New Tok(TokKind.Name, c)).ToList()
+        Dim r = toks.Take(fromAt + 1).ToList()
+        r.Add(O("(")) : r.Add(W("SELECT"))
+        For Each c In others
+            r.Add(c) : r.Add(O(","))
+        Next
+        Dim items = Range(toks, inAt + 2, Session.Close(toks, inAt + 1)).Where(Function(x) Not x.IsOp(",")).ToList()
+        For Each item In items
+            r.AddRange({toks(at + 2), O("("), W("CASE"), W("WHEN")}) : r.AddRange(column) : r.Add(O("="))
+            ' compared as the server compares: numbers as numbers, text without regard to case
+            r.AddRange(If(IsNumeric(item.Text), {New Tok(TokKind.Num, item.Text)}, {New Tok(TokKind.Str, item.Text), W("COLLATE"), W("NOCASE")}))
+            r.Add(W("THEN")) : r.AddRange(value) : r.AddRange({W("END"), O(")"), W("AS"), New Tok(TokKind.Name, item.Text)})
+            If item IsNot items.Last() Then r.Add(O(","))
+        Next
+        r.Add(W("FROM")) : r.AddRange(source)
+        If others.Count > 0 Then
+            r.AddRange({W("GROUP"), W("BY")})
+            For Each c In others
+                r.Add(c)
+                If c IsNot others.Last() Then r.Add(O(","))
+            Next
+        End If
+        r.Add(O(")"))
+        r.AddRange(toks.Skip(close + 1))
+        Return Pivot(r, columnsOf)
     End Function
 
     ''' <summary>

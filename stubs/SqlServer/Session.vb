@@ -1,6 +1,6 @@
 ' Stands in for Microsoft SQL Server: one connection's state and the execution of T-SQL batches over the
 ' current catalog's SQLite file (variables, IF/ELSE, BEGIN/END, TRY/CATCH, SET options, USE, EXEC,
-' transactions, result sets).
+' transactions, result sets; cursors and table variables in Cursors.vb).
 Imports System.Text.RegularExpressions
 Imports System.Threading
 
@@ -77,6 +77,8 @@ Partial Public Class Session
     Public Sub Reset(loginCatalog As String)
         If TranCount > 0 Then Exec("ROLLBACK")
         TranCount = 0
+        cursors.Clear()
+        FetchStatus = -1
         nocount = False
         fmtOnly = False
         If Not String.Equals(CatalogName, loginCatalog, StringComparison.OrdinalIgnoreCase) Then Open(loginCatalog)
@@ -95,6 +97,8 @@ Partial Public Class Session
         Try
             RunList(SqlText.Parse(sql), w)
         Catch ex As ReturnSignal
+        Finally
+            DropTableVariables()
         End Try
     End Sub
 
@@ -213,7 +217,7 @@ Partial Public Class Session
         End If
         If columnClasses Is Nothing Then
             columnClasses = New Dictionary(Of String, Translator.Cls)(StringComparer.OrdinalIgnoreCase)
-            Using cmd = Command("SELECT p.name, p.type FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type IN ('table','view')", Nothing)
+            Using cmd = Command("SELECT p.name, p.type FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type IN ('table','view') AND m.name NOT LIKE 'sqlite%'", Nothing)
                 Using r = cmd.ExecuteReader()
                     While r.Read()
                         Dim c = Translator.TypeClass(r.GetString(1))
@@ -276,6 +280,7 @@ Partial Public Class Session
                     Case "TABLE" : CreateTable(toks) : w.Done(0, 0, 0, doneToken)
                     Case "INDEX", "UNIQUE", "CLUSTERED", "NONCLUSTERED" : CreateIndex(toks) : w.Done(0, 0, 0, doneToken)
                     Case "VIEW" : CreateView(toks, w)
+                    Case "PROCEDURE", "PROC", "FUNCTION" : CreateRoutine(toks, w)
                     Case "DATABASE"
                         Catalog.Open(toks(2).Text).Dispose()
                         w.Done(0, 0, 0, doneToken)
@@ -286,12 +291,14 @@ Partial Public Class Session
                     AlterTable(toks, w)
                 ElseIf u1 = "VIEW" Then
                     CreateView(toks, w)
+                ElseIf u1 = "PROCEDURE" OrElse u1 = "PROC" OrElse u1 = "FUNCTION" Then
+                    CreateRoutine(toks, w)
                 Else
                     NoEffect(toks, w)
                 End If
             Case "DROP"
                 Select Case u1
-                    Case "TABLE", "VIEW" : DropObjects(toks) : w.Done(0, 0, 0, doneToken)
+                    Case "TABLE", "VIEW", "PROCEDURE", "PROC", "FUNCTION" : DropObjects(toks) : w.Done(0, 0, 0, doneToken)
                     Case "INDEX" : DropIndex(toks) : w.Done(0, 0, 0, doneToken)
                     Case "DATABASE" : Throw New SqlError(3702, "Cannot drop a database on this server.")
                     Case Else : NoEffect(toks, w)
@@ -301,12 +308,12 @@ Partial Public Class Session
                 Exec("DELETE FROM " & Translator.Quote(name.Item1))
                 Exec("DELETE FROM sqlite_sequence WHERE name = '" & name.Item1.Replace("'", "''") & "' COLLATE NOCASE")
                 w.Done(0, 0, 0, doneToken)
-            Case "DECLARE" : DeclareVars(toks)
+            Case "DECLARE"
+                If toks.Count > 3 AndAlso toks(1).Kind <> TokKind.Var AndAlso toks(2).IsWord("CURSOR") Then DeclareCursor(toks) Else DeclareVars(toks)
+            Case "OPEN", "FETCH", "CLOSE", "DEALLOCATE" : CursorStatement(toks)
             Case "SET" : SetStatement(toks, w)
             Case "USE"
-                Dim old = CatalogName
-                Open(toks(1).Text)
-                w.EnvChange(1, CatalogName, old)
+                UseCatalog(toks(1).Text, w)
                 w.Info(5701, $"Changed database context to '{CatalogName}'.")
                 w.Done(0, 0, 0, doneToken)
             Case "EXEC", "EXECUTE" : ExecProc(toks, w)
@@ -355,12 +362,14 @@ Partial Public Class Session
         End If
         Dim curCmd = If(first = "SELECT", &HC1, If(first = "INSERT", &HC3, If(first = "DELETE", &HC4, &HC5)))
         If fmtOnly AndAlso curCmd <> &HC1 Then Return
-        If toks(0).U = "SELECT" AndAlso toks.Count > 2 AndAlso toks(1).Kind = TokKind.Var AndAlso toks(2).IsOp("=") Then
-            AssignSelect(toks, w)
+        Dim list = SelectList(toks)
+        If toks(0).U = "SELECT" AndAlso toks.Count > list + 1 AndAlso toks(list).Kind = TokKind.Var AndAlso toks(list + 1).IsOp("=") Then
+            AssignSelect(toks, list, w)
             Return
         End If
         If first = "UPDATE" OrElse first = "DELETE" Then toks = Rewrites.UpdateFrom(toks)
         If toks(0).IsWord("SELECT") Then toks = Rewrites.OrderByNames(toks)
+        toks = Rewrites.Pivot(toks, AddressOf ColumnsOf)
         If toks(0).IsWord("INSERT") AndAlso Not toks(1).IsWord("INTO") Then
             toks = New List(Of Tok)(toks)
             toks.Insert(1, New Tok(TokKind.Word, "INTO"))
@@ -384,6 +393,18 @@ Partial Public Class Session
             Throw New SqlError(241, "Conversion failed when converting date and/or time from character string.")
         End Try
     End Sub
+
+    ''' <summary>The column names of a FROM source (a table or a parenthesized query with its alias).</summary>
+    Private Function ColumnsOf(source As List(Of Tok)) As List(Of String)
+        Dim tr As New Translator(Me)
+        Try
+            Using cmd = Command("SELECT * FROM " & tr.Sql(source) & " LIMIT 0", tr), r = cmd.ExecuteReader()
+                Return Enumerable.Range(0, r.FieldCount).Select(Function(k) r.GetName(k)).ToList()
+            End Using
+        Catch ex As SqliteException
+            Throw MapError(ex)
+        End Try
+    End Function
 
     Private Shared ReadOnly PlainName As New Regex("^[\p{L}_#@$][\p{L}\p{N}_#@$ \-]*$")
 
@@ -464,22 +485,28 @@ Partial Public Class Session
         Return c
     End Function
 
-    ''' <summary>SELECT @a = expr, @b = expr [FROM ...]: the last row's values go to the variables.</summary>
-    Private Sub AssignSelect(toks As List(Of Tok), w As TokenWriter)
+    ''' <summary>Where the select list begins: after SELECT and a TOP n / TOP (n).</summary>
+    Private Shared Function SelectList(toks As List(Of Tok)) As Integer
+        If toks.Count < 3 OrElse Not toks(1).IsWord("TOP") Then Return 1
+        Return If(toks(2).IsOp("("), Close(toks, 2) + 1, 3)
+    End Function
+
+    ''' <summary>SELECT [TOP n] @a = expr, @b = expr [FROM ...]: the last row's values go to the variables.</summary>
+    Private Sub AssignSelect(toks As List(Of Tok), list As Integer, w As TokenWriter)
         Dim fromAt = toks.Count, depth = 0
-        For k = 1 To toks.Count - 1
+        For k = list To toks.Count - 1
             If toks(k).IsOp("(") Then depth += 1
             If toks(k).IsOp(")") Then depth -= 1
             If depth = 0 AndAlso toks(k).IsWord("FROM") Then fromAt = k : Exit For
         Next
         Dim names As New List(Of String)
-        Dim rewritten As New List(Of Tok) From {toks(0)}
-        For Each item In SplitTop(toks, 1, fromAt)
+        Dim rewritten = toks.Take(list).ToList()
+        For Each item In SplitTop(toks, list, fromAt)
             If toks(item(0)).Kind <> TokKind.Var OrElse Not toks(item(0) + 1).IsOp("=") Then
                 Throw New SqlError(141, "A SELECT statement that assigns a value to a variable must not be combined with data-retrieval operations.")
             End If
             names.Add(toks(item(0)).Text.ToLowerInvariant())
-            If rewritten.Count > 1 Then rewritten.Add(New Tok(TokKind.Op, ","))
+            If rewritten.Count > list Then rewritten.Add(New Tok(TokKind.Op, ","))
             rewritten.AddRange(toks.Skip(item(0) + 2).Take(item(1) - item(0) - 2))
         Next
         rewritten.AddRange(toks.Skip(fromAt))
@@ -521,12 +548,14 @@ Partial Public Class Session
             If toks(item(0)).Kind <> TokKind.Var Then Throw New SqlError(102, $"Incorrect syntax near '{toks(item(0)).Text}'.", 15)
             Dim k = item(0) + 1
             If k < item(1) AndAlso toks(k).IsWord("AS") Then k += 1
-            If k < item(1) AndAlso toks(k).IsWord("TABLE", "CURSOR") Then Throw New SqlError(50000, $"DECLARE {toks(k).Text} variables are not supported by this server.")
+            If k < item(1) AndAlso toks(k).IsWord("TABLE") Then DeclareTable(name, toks, k + 1) : Continue For
+            If k < item(1) AndAlso toks(k).IsWord("CURSOR") Then Throw New SqlError(50000, "DECLARE CURSOR variables are not supported by this server.")
             Dim eq = k
             While eq < item(1) AndAlso Not toks(eq).IsOp("=") : eq += 1 : End While
             Dim tr As New Translator(Me)
+            ' A DECLARE run again (in a loop) keeps the value, as a server declares once per batch.
+            If Not declared.ContainsKey(name) Then vars(name) = DBNull.Value
             declared(name) = tr.TypeTextOf(toks, k, eq)
-            vars(name) = DBNull.Value
             If eq < item(1) Then
                 Dim tr2 As New Translator(Me)
                 Assign(name, Scalar("SELECT " & tr2.Sql(toks, eq + 1, item(1)), tr2))
@@ -614,20 +643,35 @@ Partial Public Class Session
             Case "sp_updatestats", "sp_msforeachtable", "sp_msforeachdb", "sp_recompile", "sp_refreshview", "sp_settriggerorder"
                 NoEffect(toks, w)
             Case Else
+                If Not SqlValues.IsNull(Scalar($"SELECT name FROM {Catalog.Routines} WHERE type = 'P' AND name = {Translator.Literal(parts.Last())}")) Then
+                    Throw New SqlError(50000, $"Running the stored procedure '{parts.Last()}' is not supported by this server.")
+                End If
                 Throw New SqlError(2812, $"Could not find stored procedure '{String.Join(".", parts)}'.")
         End Select
     End Sub
 
+    ''' <summary>Makes name the current catalog and tells the client.</summary>
+    Private Sub UseCatalog(name As String, w As TokenWriter)
+        Dim old = CatalogName
+        If Not String.Equals(old, name, StringComparison.OrdinalIgnoreCase) Then Open(name)
+        w.EnvChange(1, CatalogName, old)
+    End Sub
+
+    ''' <summary>Runs dynamic SQL in a scope of its own: its variables and table variables, and a USE that lasts until it ends.</summary>
     Private Sub RunNested(sql As String, nestedVars As Dictionary(Of String, Object), w As TokenWriter)
-        Dim saveVars = vars, saveDeclared = declared
+        Dim saveVars = vars, saveDeclared = declared, saveTables = tableVars, saveCatalog = CatalogName
         vars = nestedVars
         declared = New Dictionary(Of String, String)
+        tableVars = New Dictionary(Of String, String)
         Try
             RunList(SqlText.Parse(sql), w)
         Catch ex As ReturnSignal
         Finally
+            DropTableVariables()
             vars = saveVars
             declared = saveDeclared
+            tableVars = saveTables
+            If Not String.Equals(CatalogName, saveCatalog, StringComparison.OrdinalIgnoreCase) Then UseCatalog(saveCatalog, w)
         End Try
     End Sub
 

@@ -314,6 +314,15 @@ Public Class FnReverse : Inherits TFunction
     End Function
 End Class
 
+''' <summary>QUOTENAME(name): [name] with ] doubled; NULL past 128 characters.</summary>
+<SqliteFunction(Name:="T_QUOTENAME", Arguments:=1, FuncType:=FunctionType.Scalar)>
+Public Class FnQuoteName : Inherits TFunction
+    Protected Overrides Function Run(a As Object()) As Object
+        Dim s = Txt(a(0))
+        Return If(s.Length > 128, Nothing, "[" & s.Replace("]", "]]") & "]")
+    End Function
+End Class
+
 <SqliteFunction(Name:="T_SPACE", Arguments:=1, FuncType:=FunctionType.Scalar)>
 Public Class FnSpace : Inherits TFunction
     Protected Overrides Function Run(a As Object()) As Object
@@ -455,7 +464,10 @@ Public Class FnObjProp : Inherits TFunction
         Select Case Txt(a(1)).ToLowerInvariant()
             Case "isusertable", "istable" : Return If(Txt(a(0)) = "U", 1L, 0L)
             Case "isview" : Return If(Txt(a(0)) = "V", 1L, 0L)
-            Case "isprocedure", "istrigger", "isscalarfunction", "istablefunction" : Return 0L
+            Case "isprocedure" : Return If(Txt(a(0)) = "P", 1L, 0L)
+            Case "isscalarfunction" : Return If(Txt(a(0)) = "FN", 1L, 0L)
+            Case "istablefunction" : Return If(Txt(a(0)) = "IF" OrElse Txt(a(0)) = "TF", 1L, 0L)
+            Case "istrigger" : Return 0L
         End Select
         Return Nothing
     End Function

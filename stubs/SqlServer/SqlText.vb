@@ -46,7 +46,7 @@ Public Module SqlText
     Private ReadOnly StartWords As New HashSet(Of String) From {
         "SELECT", "INSERT", "UPDATE", "DELETE", "CREATE", "ALTER", "DROP", "IF", "ELSE", "BEGIN", "DECLARE", "SET",
         "USE", "TRUNCATE", "EXEC", "EXECUTE", "PRINT", "RETURN", "WITH", "MERGE", "GRANT", "DENY", "REVOKE", "COMMIT",
-        "ROLLBACK", "SAVE", "RAISERROR", "THROW", "WHILE", "DBCC", "CHECKPOINT", "BREAK", "CONTINUE"}
+        "ROLLBACK", "SAVE", "RAISERROR", "THROW", "WHILE", "DBCC", "CHECKPOINT", "BREAK", "CONTINUE", "OPEN", "FETCH", "CLOSE", "DEALLOCATE"}
 
     Public Function Tokenize(sql As String) As List(Of Tok)
         Dim r As New List(Of Tok)
@@ -123,15 +123,7 @@ Public Module SqlText
     End Function
 
     Public Function Parse(sql As String) As List(Of Stmt)
-        Dim tokens = Tokenize(sql)
-        ' Cursors and table variables are refused before anything in the batch runs.
-        For k = 0 To tokens.Count - 2
-            If tokens(k).Kind = TokKind.Var AndAlso tokens(k + 1).IsWord("CURSOR", "TABLE") AndAlso k > 0 AndAlso tokens(k - 1).IsWord("DECLARE", "AS") OrElse
-               tokens(k).Kind = TokKind.Word AndAlso tokens(k + 1).IsWord("CURSOR") AndAlso k > 0 AndAlso tokens(k - 1).IsWord("DECLARE") Then
-                Throw New SqlError(50000, $"DECLARE ... {tokens(k + 1).Text} is not supported by this server.")
-            End If
-        Next
-        Dim p As New StmtParser(tokens)
+        Dim p As New StmtParser(Tokenize(sql))
         Dim r As New List(Of Stmt)
         Do
             Dim s = p.Statement()

@@ -22,13 +22,14 @@ Public Class Translator
     Private Shared ReadOnly Hints As New HashSet(Of String) From {"NOLOCK", "ROWLOCK", "UPDLOCK", "HOLDLOCK", "READPAST", "TABLOCK", "TABLOCKX", "PAGLOCK", "XLOCK", "READUNCOMMITTED", "READCOMMITTED", "NOWAIT", "SERIALIZABLE", "INDEX", "FORCESEEK"}
     Private Shared ReadOnly Keywords As New HashSet(Of String) From {"SELECT", "FROM", "WHERE", "AND", "OR", "ON", "AS", "THEN", "ELSE", "WHEN", "CASE", "END", "SET", "VALUES", "BY", "IN", "IS", "NOT", "LIKE", "BETWEEN", "DISTINCT", "JOIN", "INNER", "OUTER", "CROSS", "UNION", "ALL", "ORDER", "GROUP", "HAVING", "INTO", "UPDATE", "DELETE", "INSERT", "NULL", "EXISTS", "ASC", "DESC", "TOP", "WITH", "ESCAPE"}
     Private Shared ReadOnly StrFuncs As New HashSet(Of String) From {"LTRIM", "RTRIM", "TRIM", "UPPER", "LOWER", "REPLACE", "SUBSTRING", "LEFT", "RIGHT", "REVERSE", "SPACE", "REPLICATE", "CHAR", "NCHAR", "CONCAT", "FORMAT", "DATENAME", "QUOTENAME", "NEWID"}
-    Private Shared ReadOnly NumFuncs As New HashSet(Of String) From {"COUNT", "LEN", "DATALENGTH", "CHARINDEX", "DATEDIFF", "DATEPART", "YEAR", "MONTH", "DAY", "ABS", "ROUND", "CEILING", "FLOOR", "ISNUMERIC", "ISDATE", "ROW_NUMBER", "RANK", "SCOPE_IDENTITY"}
+    Private Shared ReadOnly NumFuncs As New HashSet(Of String) From {"COUNT", "LEN", "DATALENGTH", "CHARINDEX", "DATEDIFF", "DATEPART", "YEAR", "MONTH", "DAY", "ABS", "ROUND", "CEILING", "FLOOR", "ISNUMERIC", "ISDATE", "ROW_NUMBER", "RANK", "SCOPE_IDENTITY", "ASCII"}
     Private Shared ReadOnly Renamed As New Dictionary(Of String, String) From {
         {"ISNULL", "ifnull"}, {"LEN", "T_LEN"}, {"DATALENGTH", "T_DATALENGTH"}, {"LEFT", "T_LEFT"}, {"RIGHT", "T_RIGHT"},
         {"SUBSTRING", "substr"}, {"CHARINDEX", "T_CHARINDEX"}, {"REVERSE", "T_REVERSE"}, {"SPACE", "T_SPACE"},
         {"REPLICATE", "T_REPLICATE"}, {"CONCAT", "T_CONCAT"}, {"FORMAT", "T_FORMAT"}, {"NEWID", "T_NEWID"},
         {"ISNUMERIC", "T_ISNUMERIC"}, {"ISDATE", "T_ISDATE"}, {"CEILING", "T_CEILING"}, {"FLOOR", "T_FLOOR"},
-        {"ROUND", "T_ROUND"}, {"EOMONTH", "T_EOMONTH"}, {"SCOPE_IDENTITY", "last_insert_rowid"}, {"SQUARE", "T_SQUARE"}}
+        {"ROUND", "T_ROUND"}, {"EOMONTH", "T_EOMONTH"}, {"SCOPE_IDENTITY", "last_insert_rowid"}, {"SQUARE", "T_SQUARE"},
+        {"ASCII", "unicode"}, {"QUOTENAME", "T_QUOTENAME"}}
 
     Public Sub New(session As Session)
         s = session
@@ -219,8 +220,13 @@ Public Class Translator
                         operand(GlobalVariable(tk.Text.Substring(2).ToUpperInvariant(), c), c)
                     Else
                         Dim name = tk.Text.ToLowerInvariant()
-                        UsedVars.Add(name)
-                        operand(name, s.VariableClass(name))
+                        Dim table = s.TableVariable(name)
+                        If table IsNot Nothing Then
+                            operand(Quote(table), Cls.Unknown)
+                        Else
+                            UsedVars.Add(name)
+                            operand(name, s.VariableClass(name))
+                        End If
                     End If
                 Case TokKind.Op
                     If tk.Text = "(" Then
@@ -260,7 +266,7 @@ Public Class Translator
             Case "ERROR" : Return "0"
             Case "TRANCOUNT" : Return s.TranCount.ToString()
             Case "SPID" : Return s.Spid.ToString()
-            Case "FETCH_STATUS" : Return "-1"
+            Case "FETCH_STATUS" : Return s.FetchStatus.ToString()
             Case "DATEFIRST" : Return "7"
         End Select
         c = Cls.Str
