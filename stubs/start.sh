@@ -12,8 +12,8 @@ bin=$root/src/bin/Debug/net48
 mkdir -p "$data/backup"
 trap 'kill $(jobs -p) 2>/dev/null' EXIT
 mono stubs/SqlServer/bin/Debug/net48/SqlServer.exe --port 14330 --data "$data" \
-    --load TrendsSQL=src/Database/Trends.sql --load TrendsSQL=src/Database/Example.sql \
-    --load CYBELIOService=stubs/SqlServer/CYBELIOService.sql &
+    --load CYBELIOService=stubs/SqlServer/CYBELIOService.sql \
+    --load TrendsSQL=src/Database/Trends.sql --load TrendsSQL=src/Database/Example.sql &
 until (echo > /dev/tcp/127.0.0.1/14330) 2>/dev/null; do sleep 0.2; done
 mono stubs/BackupService/bin/Debug/net48/BackupService.exe --server 127.0.0.1,14330 --data "$data" --backup "$data/backup" &
 mono stubs/SmsGateway/bin/Debug/net48/SmsGateway.exe 14350 "$data/sms.log" &

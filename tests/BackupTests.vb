@@ -10,28 +10,6 @@ Public Class BackupTests
         End Get
     End Property
 
-    ''' <summary>
-    ''' Gives the test's catalog a row in the backup service's CYBELIOService catalog (made on the
-    ''' SQL Server stand-in from the stand-in's schema when missing) and points SYS_INFO at it.
-    ''' </summary>
-    Private Shared Sub RegisterWithService(bl As IBusinessLogic)
-        Using cn As New SqlConnection(New SqlConnectionStringBuilder(bl.DataAccess.ConnectionString) With {.InitialCatalog = "CYBELIOService"}.ConnectionString)
-            cn.Open()
-            Dim run = Function(sql As String) New SqlCommand(sql, cn).ExecuteScalar()
-            If CInt(run("SELECT COUNT(*) FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'CATALOGS'")) = 0 Then
-                For Each statement In Text.RegularExpressions.Regex.Split(File.ReadAllText(Path.Combine(RepoRoot, "stubs", "SqlServer", "CYBELIOService.sql")), "^\s*GO\s*$", Text.RegularExpressions.RegexOptions.Multiline)
-                    If statement.Trim <> "" Then run(statement)
-                Next
-            End If
-            run("DELETE FROM ADPCSYSTEM")
-            Using insert As New SqlCommand("INSERT INTO CATALOGS (CAT_NAME) VALUES (@Name)", cn)
-                insert.Parameters.AddWithValue("@Name", modSettings.GetSettingXml("Trends", "Settings", "WorkingDB", ""))
-                insert.ExecuteNonQuery()
-            End Using
-            bl.DataAccess.ExecuteCommand("UPDATE SYS_INFO SET SYSI_SERVICE_SW = @Key", {"@Key", CInt(run("SELECT MAX(CAT_AUTOINC_KEY) FROM CATALOGS"))})
-        End Using
-    End Sub
-
     Private Shared Function ServiceScalar(bl As IBusinessLogic, sql As String) As Object
         Using cn As New SqlConnection(New SqlConnectionStringBuilder(bl.DataAccess.ConnectionString) With {.InitialCatalog = "CYBELIOService"}.ConnectionString), cmd As New SqlCommand(sql, cn)
             cn.Open()
@@ -64,7 +42,6 @@ Public Class BackupTests
     ''' backup and returns the progress and label the form showed until it closed.
     ''' </summary>
     Private Shared Function BackupFromMenu(bl As IBusinessLogic, item As String, backupDir As String) As List(Of String)
-        RegisterWithService(bl)
         Dim progress As New List(Of String)
         WithService(backupDir, Sub()
                                    ToolsTests.FromMenu(bl, "support", item,
@@ -122,7 +99,6 @@ Public Class BackupTests
     <Fact>
     Public Sub ServiceNotRunningIsReported()
         Dim bl = FreshCatalog(ExampleData().Concat({Support}).ToArray())
-        RegisterWithService(bl)
         Dim shown = ToolsTests.FromMenu(bl, "support", "Perform Local Backup", Sub(f) Return, "is not running")
         ' The form closed during its own Load: Mono finalizes it only while the display is still open.
         GC.Collect()
@@ -173,7 +149,6 @@ Public Class BackupTests
             Return
         End If
         Dim bl = FreshCatalog(ExampleData().Concat({Support}).ToArray())
-        RegisterWithService(bl)
         ToolsTests.FromMenu(bl, "support", "Restore Database", Sub(f) Return)
         Throw New Exception("The program did not end after starting the service client.")
     End Sub
@@ -186,7 +161,6 @@ Public Class BackupTests
     <Fact>
     Public Sub RestoreRequestCountsDownToLockdownThenBacksUp()
         Dim bl = FreshCatalog(ExampleData())
-        RegisterWithService(bl)
         modSettings.SaveSettingDB("Trends", "Settings", "School_ID", "001")
         Dim backupDir = Path.Combine(DataDir, "backup-lockout")
         Dim countdown As New List(Of String)

@@ -14,6 +14,8 @@ Public Module TestHost
     Private server As Process
     Private catalogs As Integer
     Public Property ServerPort As Integer
+    ''' <summary>The version the server reports (its --version), when a test sets it before its first catalog.</summary>
+    Public Property ServerVersion As String
 
     ''' <summary>The checkout: TRENDS_REPO, else the folder above the test assembly that holds src/.</summary>
     Public ReadOnly Property RepoRoot As String
@@ -52,7 +54,11 @@ Public Module TestHost
         ' A folder left by an earlier process of the same id holds that run's catalogs.
         If Directory.Exists(data) Then Directory.Delete(data, True)
         Directory.CreateDirectory(data)
-        server = StartStandIn("stubs/SqlServer/bin/Debug/net48/SqlServer.exe", $"--port {ServerPort} --data ""{data}""")
+        ' With the backup service's catalog, in which the example data lists the test's catalog.
+        server = StartStandIn("stubs/SqlServer/bin/Debug/net48/SqlServer.exe", $"--port {ServerPort} --data ""{data}"" --load CYBELIOService=""{Path.Combine(RepoRoot, "stubs", "SqlServer", "CYBELIOService.sql")}""" &
+                              If(ServerVersion Is Nothing, "", " --version " & ServerVersion))
+        ' The first line says the catalog is loaded, the second that the server listens.
+        server.StandardOutput.ReadLine()
     End Sub
 
     ''' <summary>
@@ -77,7 +83,7 @@ Public Module TestHost
         Return bl
     End Function
 
-    ''' <summary>The example data that ships with the program: one system, the user demo/demo.</summary>
+    ''' <summary>The example data that ships with the program: one system, the user demo/demo, the backup service on.</summary>
     Public Function ExampleData() As String()
         Return Text.RegularExpressions.Regex.Split(File.ReadAllText(Path.Combine(RepoRoot, "src", "Database", "Example.sql")), "^\s*GO\s*$", Text.RegularExpressions.RegexOptions.Multiline)
     End Function

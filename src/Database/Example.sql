@@ -1,11 +1,13 @@
--- Example data for a first start: school 001, one user "demo" (password "demo"), no module licensed.
+-- Example data for a first start: school 001, one user "demo" (password "demo"), no module licensed, and
+-- the backup service switched on for this catalog: SYSI_SERVICE_SW is its key (1, the first row of a
+-- fresh CYBELIOService catalog, which is loaded before this file) in the service's CATALOGS, listed last.
 INSERT INTO SYS_INFO (SYSI_id_num, SYSI_name, SYSI_district, SYSI_addr1, SYSI_city, SYSI_zip_code, SYSI_FriendlyName,
     SYSI_fisyr, SYSI_engine_type, SYSI_Database_Path, SYSI_Server_Name, SYSI_dist_letter, SYSI_notaschool, SYSI_mfa_mandatory,
     SYSI_Treasury_Sw, SYSI_FTP_Log, SYSI_SERVICE_SW, SYSI_CmdMod_Running, SYSI_CmdMod_Update,
     SYSI_Last_FTP_Update, SYSI_fwusername, SYSI_last_offsite)
 VALUES (1, 'Example Public Schools', '001', '100 School Street', 'Sampleton', '12345', 'Example Schools',
     2027, 0, '.\', 'localhost', 'D', 0, 0,
-    0, 0, 0, 0, 0,
+    0, 0, 1, 0, 0,
     '2026-12-01 06:00:00', '2026-12-13 23:00:00', '2026-12-06 22:00:00')
 GO
 INSERT INTO EMPL_Recs (EMPL_fname, EMPL_lname, EMPL_sex, EMPL_Archived) VALUES ('DEMO', 'USER', 'F', 0)
@@ -81,4 +83,7 @@ GO
 INSERT INTO license_info (DLL_name, LICENSED, MANDATORY) VALUES ('TrendsVoidChk.dll', 0, 0)
 GO
 INSERT INTO license_info (DLL_name, LICENSED, MANDATORY) VALUES ('TrendsVoidPayChk.dll', 0, 0)
+GO
+DECLARE @catalog nvarchar(128) = DB_NAME()
+EXEC sp_executesql N'USE CYBELIOService; INSERT INTO CATALOGS (CAT_NAME) VALUES (@catalog)', N'@catalog nvarchar(128)', @catalog
 GO
