@@ -164,11 +164,12 @@ Public Class MenuBarTests
 
     <Fact>
     Public Sub ModulesAreRefusedWithoutFundsDuringPayrollAndOnOldServers()
+        ' The server reports SQL Server 2008 (10.0), which the sign-in reads: the first click is refused for it.
+        ServerVersion = "10.0.1600.22"
         ' Budgeting Setup has no menu row, so it asks for funds; the support administrator has none here.
         Dim bl = FreshCatalog(ExampleData().Concat({Support, BtmRow(60, 2, "TrendsNewPayrollAuth.dll", 0), "UPDATE Payr_info SET PRIN_in_progress = 1"}).ToArray())
         Dim buttons As List(Of String) = Nothing
         Dim shown = OnBar(bl, "support", Sub(bar)
-                                             GlobalVars.ActualSQLEngineVersion = "2008"
                                              Item(bar, "Budgeting Setup").PerformClick()
                                              GlobalVars.ActualSQLEngineVersion = "2019"
                                              Item(bar, "Budgeting Setup").PerformClick()
@@ -182,6 +183,28 @@ Public Class MenuBarTests
         Assert.True(shown.Any(Function(t) t.Contains("A user is in payroll processing")), String.Join(" / ", shown))
         Assert.True(shown.Any(Function(t) t.Contains("Your server needs upgraded")), String.Join(" / ", shown))
         Assert.Empty(buttons)
+    End Sub
+
+    ''' <summary>
+    ''' Job 26: the bar's start-up sync (doSyncRoutines) links each account transaction without a budget
+    ''' to the budget row of its year whose code is its budgeted dimensions' values (a new row when none
+    ''' has it), drops the budget rows no account uses and the duplicate job details, and logs no error.
+    ''' </summary>
+    <Fact>
+    Public Sub StartUpSyncLinksAccountsToBudgets()
+        Dim dims = {"1, -1", "2, -1", "3, 0"}.Select(Function(d) $"INSERT INTO acct_dims (SYSI_id_num, ADIM_year, ADIM_col_number, ADIM_bused_YN, ADIM_acct_type) VALUES (1, 2027, {d}, 'E')")
+        Dim account = Function(id As String, dim1 As String, dim2 As String) $"INSERT INTO acct_trans (SYSI_id_num, ACTR_year, ACTR_id_num, DMV1_number, DMV2_number, DMV3_number) VALUES (1, 2027, '{id}', '{dim1}', '{dim2}', '9')"
+        Dim detail = "INSERT INTO Trtmt_Job_Detl (TRJD_Fisyr, EMPL_autoinc_key) VALUES (2027, 1)"
+        Dim log As New LoginTests.LogRecorder
+        Dim bl = LoginTests.Recorded(FreshCatalog(ExampleData().Concat(dims).Concat({
+            "INSERT INTO budg_info (SYSI_id_num, BUDG_year, BUDG_id_num) VALUES (1, 2027, '111')",
+            "INSERT INTO budg_info (SYSI_id_num, BUDG_year, BUDG_id_num) VALUES (1, 2027, 'unused')",
+            account("A", "1", "11"), account("B", "2", "21"), detail, detail}).ToArray()), log)
+        OnBar(bl, "demo", Sub(bar) LoginTests.Pump(Function() CInt(Scalar(bl, "SELECT COUNT(*) FROM Trtmt_Job_Detl")) = 1, 30))
+        Dim links = bl.DataAccess.GetDataTable("SELECT a.ACTR_id_num + ' ' + b.BUDG_id_num + ' ' + CAST(b.BUDG_autoinc_key AS varchar) FROM acct_trans a JOIN budg_info b ON b.BUDG_autoinc_key = a.BUDG_autoinc_key ORDER BY 1")
+        Assert.Equal({"A 111 1", "B 221 3"}, links.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))))
+        Assert.Equal(2, CInt(Scalar(bl, "SELECT COUNT(*) FROM budg_info")))
+        Assert.DoesNotContain("doSyncRoutines", String.Join(vbLf, log.Lines))
     End Sub
 
     <Fact>

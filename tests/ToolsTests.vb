@@ -78,20 +78,36 @@ Public Class ToolsTests
     End Sub
 
     ''' <summary>
-    ''' Scramble needs cursors and table variables, which the stand-in refuses: the batch fails as a
-    ''' whole with the server's message (what SQLFrm shows after "Unable to execute query:") and
-    ''' changes nothing.
+    ''' Job 29: Scramble, run as SQLFrm runs it, swaps the SSN digits in pairs, gives each employee new
+    ''' names from the lists of their sex, rebuilds the payroll vendors and check payees from them and
+    ''' sets school number 1 in every table that has one.
     ''' </summary>
     <Fact>
-    Public Sub ScrambleFailsWithTheServersMessage()
-        Dim bl = FreshCatalog(ExampleData())
-        Dim ex = Assert.ThrowsAny(Of SqlException)(Sub()
-                                                       Using da As New DataAccess(bl.Logger)
-                                                           da.ExecuteCommand(String.Format(SqlOf("ddScramble_Click"), GlobalVars.DBName.Replace("'", "''")), Nothing, 1800)
-                                                       End Using
-                                                   End Sub)
-        Assert.Contains("not supported", ex.Message)
-        Assert.Equal("Example Public Schools", Scalar(bl, "SELECT SYSI_name FROM SYS_INFO"))
+    Public Sub ScrambleRenamesEmployeesAndWhatFollowsThem()
+        Dim bl = FreshCatalog(ExampleData().Concat({
+            "UPDATE EMPL_Recs SET EMPL_sex = 'M', EMPL_mi = 'Q', EMPL_ssn = '123-45-6789', VEND_id_num = 1",
+            "INSERT INTO EMPL_Recs (EMPL_fname, EMPL_lname, EMPL_mi, EMPL_sex, EMPL_ssn, VEND_id_num) VALUES ('PAT', 'OLD', 'R', 'F', '987654321', 2)",
+            "INSERT INTO vend_info (VEND_name, ORIG_code) VALUES ('USER, DEMO', 'PR')",
+            "INSERT INTO vend_info (VEND_name, ORIG_code) VALUES ('OLD, PAT', 'PR')",
+            "INSERT INTO Checks (CHKS_fisyr, ORIG_code, CHKS_vend_id_num, CHKS_payee_name) VALUES (2027, 'PR', 2, 'PAT R OLD')",
+            "INSERT INTO acct_trans (SYSI_id_num, ACTR_year) VALUES (5, 2027)"}).ToArray())
+        Dim sql = SqlOf("ddScramble_Click")
+        Using da As New DataAccess(bl.Logger)
+            da.ExecuteCommand(String.Format(sql, GlobalVars.DBName.Replace("'", "''")), Nothing, 1800)
+        End Using
+        Dim employees = bl.DataAccess.GetDataTable("SELECT e.*, v.VEND_name, v.VEND_tax_idnum FROM EMPL_Recs e JOIN vend_info v ON v.VEND_id_num = e.VEND_id_num ORDER BY 1").Rows.Cast(Of DataRow)().ToList()
+        ' The lists come in this order in the batch: men's first names (0), women's (1), last names (2).
+        Dim listOf = Function(name As Object, last As Boolean)
+                         Dim quoted = $"SELECT '{name}'"
+                         Dim at = If(last, sql.LastIndexOf(quoted, StringComparison.OrdinalIgnoreCase), sql.IndexOf(quoted, StringComparison.OrdinalIgnoreCase))
+                         Return If(at < 0, -1, {"INSERT @GalNames", "INSERT @LastNames"}.Count(Function(list) sql.IndexOf(list) < at))
+                     End Function
+        Assert.Equal({0, 1}, employees.Select(Function(e) listOf(e("EMPL_fname"), False)))
+        Assert.Equal({2, 2}, employees.Select(Function(e) listOf(e("EMPL_lname"), True)))
+        Assert.Equal({"132547698", "978563412"}, employees.Select(Function(e) CStr(e("EMPL_ssn"))))
+        Assert.All(employees, Sub(e) Assert.Equal($"{e("EMPL_lname")}, {e("EMPL_fname")} {e("EMPL_mi")}|{e("EMPL_ssn")}", $"{e("VEND_name")}|{e("VEND_tax_idnum")}"))
+        Assert.Equal($"{employees(1)("EMPL_fname")} R {employees(1)("EMPL_lname")}", Scalar(bl, "SELECT CHKS_payee_name FROM Checks"))
+        Assert.Equal("1 CYBELIO Workshop", Scalar(bl, "SELECT CAST(a.SYSI_id_num AS varchar) + ' ' + s.SYSI_name FROM acct_trans a, SYS_INFO s"))
     End Sub
     ''' <summary>Clicks an item of the bar's menu by its text.</summary>
     Friend Shared Sub ClickMenu(bar As MainMenuFrm, text As String)
@@ -200,8 +216,10 @@ Public Class ToolsTests
         Assert.Equal(45, CInt(patCode))
     End Sub
 
+    ''' <summary>A budget row with an account linked to it, which the bar's start-up sync keeps.</summary>
     Private Shared Function Budget(year As Integer, fund As String, object5 As String, amount As Integer, req As Integer, enc As Integer, war As Integer) As String
-        Return $"INSERT INTO budg_info (SYSI_id_num, BUDG_year, DMV2_number, DMV5_number, BUDG_amount, BUDG_reqamt, BUDG_encamt, BUDG_waramt) VALUES (1, {year}, '{fund}', '{object5}', {amount}, {req}, {enc}, {war})"
+        Return $"INSERT INTO budg_info (SYSI_id_num, BUDG_year, DMV2_number, DMV5_number, BUDG_amount, BUDG_reqamt, BUDG_encamt, BUDG_waramt) VALUES (1, {year}, '{fund}', '{object5}', {amount}, {req}, {enc}, {war}) " &
+               $"INSERT INTO acct_trans (SYSI_id_num, ACTR_year, BUDG_autoinc_key) VALUES (1, {year}, SCOPE_IDENTITY())"
     End Function
 
     ''' <summary>
