@@ -159,10 +159,14 @@ Public Class LoginTests
         shown = OnLogin(bl, Sub(logOn)
                                 remembered = logOn.txtC1Username.Text
                                 settingsOffered = logOn.btnSettings.Visible
-                            End Sub)
+                                Login(logOn, "demo", "demo")
+                            End Sub, CloseBar(New StrongBox(Of Boolean)))
         Assert.Equal("demo", remembered)
         Assert.False(settingsOffered)
         Assert.DoesNotContain(shown, Function(t) t.Contains("Bypassed The Auto-Update"))
+        ' The first sign-in created the program's functions and procedures; the second found them.
+        Assert.Equal(14, CInt(Scalar(bl, "SELECT COUNT(*) FROM INFORMATION_SCHEMA.ROUTINES")))
+        Assert.DoesNotContain("An error has occurred adding a CTE", String.Join(vbLf, log.Lines))
     End Sub
 
     <Fact>
