@@ -55,6 +55,7 @@ Partial Friend Class MainMenuFrm
                                 "Trends Will Terminate In Approximately 20 Seconds."
                     MsgBox(strMsg, vbInformation, "Trends")
                     timerLockout.Interval = 25000
+                    Return ' Code 0 below would clear the flag that the next tick shuts down on.
                 Else
                     modSettings.SaveSettingDB("Trends", "Settings", "BadShutdown", CStr(False))
                     mbGlobalQuit = True

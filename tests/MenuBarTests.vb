@@ -238,24 +238,19 @@ Public Class MenuBarTests
     End Sub
 
     <Fact>
-    Public Sub LockdownWarnsAndRemoteLogOffEndsTheProgram()
+    Public Sub RemoteLogOffWarnsOnceThenEndsTheProgram()
         Dim bl = FreshCatalog(ExampleData())
         Dim ended = False
         Dim shown = OnBar(bl, "demo", Sub(bar)
-                                          bl.DataAccess.ExecuteCommand("UPDATE SYS_INFO SET SYSI_CmdMod_Update = 10")
-                                          bar.timerLockout.Interval = 100
-                                          LoginTests.Pump(Function() modSettings.GetSettingDB("Trends", "Settings", "SystemLockDown", "False") = "True")
-                                          ' The administrator logs demo off (User_Status 45).
+                                          ' The administrator logs demo off (User_Status 45); no lockdown code is set.
                                           bl.DataAccess.ExecuteCommand("UPDATE User_Status SET USER_Logged_In = 45")
                                           bar.timerLockout.Interval = 100
+                                          ' After the warning the next tick comes in 25 s; the test makes it short.
+                                          LoginTests.Pump(Function() bar.IsDisposed OrElse bar.timerLockout.Interval = 25000)
+                                          If Not bar.IsDisposed Then bar.timerLockout.Interval = 100
                                           ended = LoginTests.Pump(Function() bar.IsDisposed OrElse Not bar.Visible, 10)
-                                      End Sub,
-                          Sub(f)
-                              ' The warning resets the timer to 25 s; the test keeps it short.
-                              Dim bar = TryCast(Application.OpenForms("MainMenuFrm"), MainMenuFrm)
-                              If bar IsNot Nothing Then bar.timerLockout.Interval = 100
-                          End Sub)
-        Assert.True(shown.Any(Function(t) t.Contains("System Lockdown Is about To go into affect")), String.Join(" / ", shown))
+                                      End Sub)
+        Assert.Equal(1, shown.Where(Function(t) t.Contains("is logging you off")).Count())
         Assert.True(shown.Any(Function(t) t.Contains("Trends will now shut down")), String.Join(" / ", shown))
         Assert.True(ended)
     End Sub
