@@ -199,7 +199,7 @@ Partial Friend Class MainMenuFrm
                     If System.IO.File.Exists(MyFilesVerify) Then
                         Dim fileReader As System.IO.FileInfo = New System.IO.FileInfo(MyFilesVerify)
 
-                        If DoWeNeedDimUpdate(fileReader.LastWriteTime.ToString("yyyy-MM-dd hh:mm"), GlobalVars.SysFiscalYear) Then
+                        If DoWeNeedDimUpdate(fileReader.LastWriteTime.ToString("yyyy-MM-dd HH:mm"), GlobalVars.SysFiscalYear) Then
                             doDimUpdate(GlobalVars.SysFiscalYear)
                         End If
                     End If
@@ -207,7 +207,7 @@ Partial Friend Class MainMenuFrm
                     If System.IO.File.Exists(OtherFileVerify) Then
                         Dim fileReader As System.IO.FileInfo = New System.IO.FileInfo(OtherFileVerify)
 
-                        If DoWeNeedDimUpdate(fileReader.LastWriteTime.ToString("yyyy-MM-dd hh:mm"), GlobalVars.SysFiscalYear + 1) Then
+                        If DoWeNeedDimUpdate(fileReader.LastWriteTime.ToString("yyyy-MM-dd HH:mm"), GlobalVars.SysFiscalYear + 1) Then
                             doDimUpdate(GlobalVars.SysFiscalYear + 1)
                         End If
                     End If

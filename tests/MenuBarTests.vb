@@ -256,6 +256,29 @@ Public Class MenuBarTests
     End Sub
 
     ''' <summary>
+    ''' Job 26: the bar applies a dimension file that changed since the last update, here at
+    ''' 21:15 after an update at 13:00 the same day. System 1 counts as an archive, which gets none.
+    ''' </summary>
+    <Fact>
+    Public Sub DimensionFileChangedAfterNoonIsApplied()
+        Dim day = Date.Today.AddDays(-1)
+        Dim bl = FreshCatalog(ExampleData().Concat({"UPDATE SYS_INFO SET SYSI_id_num = 2",
+            "INSERT INTO Menu_Access (PASS_autoinc_key, MNAC_tmnu_autoinckey, MNAC_mmnu_autoinckey, MNAC_bmnu_autoinckey, MNAC_access) VALUES (1, 4, 1, 1, 6)",
+            "INSERT INTO acct_dims (SYSI_id_num, ADIM_year, ADIM_col_number) VALUES (2, 2027, 1)",
+            $"INSERT INTO BoldCodeGM_updates (BCGM_UPDT_Fisyr, BCGM_UPDT_Update_Sw, BCGM_UPDT_LastUpdate) VALUES (2027, 0, '{day:yyyy-MM-dd} 13:00')"}).ToArray())
+        Dim file = Path.Combine(ProgramDir, "2027Dim_Verify.txt")
+        IO.File.WriteAllText(file, "1|100|GENERAL FUND")
+        IO.File.SetLastWriteTime(file, day.AddHours(21.25))
+        Dim applied = False
+        Try
+            OnBar(bl, "demo", Sub(bar) applied = LoginTests.Pump(Function() CInt(Scalar(bl, "SELECT COUNT(*) FROM dim1_vals WHERE DMV1_number = '100'")) = 1))
+        Finally
+            IO.File.Delete(file)
+        End Try
+        Assert.True(applied)
+    End Sub
+
+    ''' <summary>
     ''' Job 23: on every third tick of the bar's timer, the oldest unsent check register is written to
     ''' the warrant file, uploaded by SFTP (the local sshd, as the account .ci/run makes) and flagged
     ''' sent.
