@@ -112,7 +112,7 @@ Public Class MenuBarTests
     <Fact>
     Public Sub SupportAdminOpensTogglesAndClosesADotNetModule()
         ' The menu row of Budgeting Setup (B18) asks for no funds.
-        Dim bl = FreshCatalog(ExampleData().Concat({Support, "INSERT INTO dba_Menu_Btm (MMNU_autoinc_key, BMNU_autoinc_key, BMNU_descr, BMNU_action_name_one, BMNU_FundsReq) VALUES (7, 18, 'Budgeting Setup', 'TrendsBudget.dll', 0)"}).ToArray())
+        Dim bl = FreshCatalog(ExampleData().Concat({Support, MenuParents, "INSERT INTO dba_Menu_Btm (MMNU_autoinc_key, BMNU_autoinc_key, BMNU_descr, BMNU_action_name_one, BMNU_FundsReq) VALUES (7, 18, 'Budgeting Setup', 'TrendsBudget.dll', 0)"}).ToArray())
         Dim buttons As List(Of String) = Nothing, statusRows = 0, toggles As New List(Of Boolean), after As List(Of String) = Nothing
         Dim shown = OnBar(bl, "support", Sub(bar)
                                              Item(bar, "Budgeting Setup").PerformClick()
@@ -141,13 +141,16 @@ Public Class MenuBarTests
         Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(f) f.Name = "SplashFrm")
     End Sub
 
+    ''' <summary>A top and a middle menu row, so that the start-up clean-up of rights has keys of every level.</summary>
+    Private Const MenuParents As String = "INSERT INTO dba_Menu_Top (TMNU_autoinc_key) VALUES (4); INSERT INTO dba_Menu_Mid (TMNU_autoinc_key, MMNU_autoinc_key) VALUES (4, 1)"
+
     Private Shared Function BtmRow(key As Integer, mid As Integer, dll As String, funds As Integer) As String
         Return $"INSERT INTO dba_Menu_Btm (MMNU_autoinc_key, BMNU_autoinc_key, BMNU_action_name_one, BMNU_FundsReq) VALUES ({mid}, {key}, '{dll}', {funds})"
     End Function
 
     <Fact>
     Public Sub LegacyModuleOpensThroughTheProxyAndItsClosingDropsTheButton()
-        Dim bl = FreshCatalog(ExampleData().Concat({Support, BtmRow(1, 1, "TrendsChecks.dll", 0)}).ToArray())
+        Dim bl = FreshCatalog(ExampleData().Concat({Support, MenuParents, BtmRow(1, 1, "TrendsChecks.dll", 0)}).ToArray())
         Dim buttons As List(Of String) = Nothing, after As List(Of String) = Nothing
         OnBar(bl, "support", Sub(bar)
                                  Item(bar, "Checks").PerformClick()
@@ -165,7 +168,7 @@ Public Class MenuBarTests
     <Fact>
     Public Sub ModulesAreRefusedWithoutFundsDuringPayrollAndOnOldServers()
         ' Budgeting Setup has no menu row, so it asks for funds; the support administrator has none here.
-        Dim bl = FreshCatalog(ExampleData().Concat({Support, BtmRow(60, 2, "TrendsNewPayrollAuth.dll", 0), "UPDATE Payr_info SET PRIN_in_progress = 1"}).ToArray())
+        Dim bl = FreshCatalog(ExampleData().Concat({Support, MenuParents, BtmRow(60, 2, "TrendsNewPayrollAuth.dll", 0), "UPDATE Payr_info SET PRIN_in_progress = 1"}).ToArray())
         Dim buttons As List(Of String) = Nothing
         Dim shown = OnBar(bl, "support", Sub(bar)
                                              GlobalVars.ActualSQLEngineVersion = "2008"
@@ -218,6 +221,33 @@ Public Class MenuBarTests
         Assert.Equal("True", modSettings.GetSettingDB("Trends", "MenuSettings", "DoHide", ""))
         Assert.Equal("False", modSettings.GetSettingDB("Trends", "MenuSettings", "AlwaysOnTop", ""))
         Assert.Equal(themeSaved, modSettings.GetSettingDB("Trends", "Settings", "ThemeName", ""))
+    End Sub
+
+    ''' <summary>
+    ''' A theme change rebuilds the main menu from the same rights. The menu tables hold only the
+    ''' reviewer module's row, so the start-up clean-up of rights fails on its empty key lists, as
+    ''' on SQL Server, and removes none.
+    ''' </summary>
+    <Fact>
+    Public Sub ThemeChangeKeepsTheReviewersMenu()
+        ' demo reviews requisitions and holds rights on Checks and Payroll Authorization (profile 3).
+        Dim bl = FreshCatalog(ExampleData().Concat({"INSERT INTO APRV_Names (PASS_autoinc_key, APRV_Level) VALUES (1, 'R')", BtmRow(22, 1, "TrendsReqReviewer.dll", 0),
+            "INSERT INTO Menu_Access (PASS_autoinc_key, MNAC_tmnu_autoinckey, MNAC_mmnu_autoinckey, MNAC_bmnu_autoinckey, MNAC_access) VALUES (1, 4, 1, 1, 6)",
+            "INSERT INTO Menu_Access (PASS_autoinc_key, MNAC_tmnu_autoinckey, MNAC_mmnu_autoinckey, MNAC_bmnu_autoinckey, MNAC_access) VALUES (1, 4, 2, 60, 6)"}).ToArray())
+        Dim before As List(Of String) = Nothing, after As List(Of String) = Nothing
+        OnBar(bl, "demo", Sub(bar)
+                              before = Texts(bar.MainContextMenuStrip.Items)
+                              Item(bar, "Customize Trends Bar").PerformClick()
+                              after = Texts(bar.MainContextMenuStrip.Items)
+                          End Sub,
+                          Sub(f)
+                              Dim settings = TryCast(f, SettingsForm)
+                              If settings Is Nothing Then Exit Sub
+                              settings.cboTheme.SelectedIndex = (settings.cboTheme.SelectedIndex + 1) Mod settings.cboTheme.Items.Count
+                              settings.btnOk.PerformClick()
+                          End Sub)
+        Assert.Contains("Review Requisitions", before)
+        Assert.Equal(before, after)
     End Sub
 
     <Fact>

@@ -124,11 +124,15 @@ Public Module SqlText
 
     Public Function Parse(sql As String) As List(Of Stmt)
         Dim tokens = Tokenize(sql)
-        ' Cursors and table variables are refused before anything in the batch runs.
+        ' Cursors, table variables and empty IN lists are refused before anything in the batch runs.
         For k = 0 To tokens.Count - 2
             If tokens(k).Kind = TokKind.Var AndAlso tokens(k + 1).IsWord("CURSOR", "TABLE") AndAlso k > 0 AndAlso tokens(k - 1).IsWord("DECLARE", "AS") OrElse
                tokens(k).Kind = TokKind.Word AndAlso tokens(k + 1).IsWord("CURSOR") AndAlso k > 0 AndAlso tokens(k - 1).IsWord("DECLARE") Then
                 Throw New SqlError(50000, $"DECLARE ... {tokens(k + 1).Text} is not supported by this server.")
+            End If
+            ' An empty IN list, which SQLite takes as matching no row, is a syntax error to SQL Server.
+            If tokens(k).IsWord("IN") AndAlso tokens(k + 1).IsOp("(") AndAlso k + 2 < tokens.Count AndAlso tokens(k + 2).IsOp(")") Then
+                Throw New SqlError(102, "Incorrect syntax near ')'.", 15)
             End If
         Next
         Dim p As New StmtParser(tokens)
