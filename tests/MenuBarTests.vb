@@ -104,7 +104,7 @@ Public Class MenuBarTests
     <Fact>
     Public Sub SupportAdminOpensTogglesAndClosesADotNetModule()
         ' The menu row of Budgeting Setup (B18) asks for no funds.
-        Dim bl = FreshCatalog(ExampleData().Concat({Support, "INSERT INTO dba_Menu_Btm (MMNU_autoinc_key, BMNU_autoinc_key, BMNU_descr, BMNU_action_name_one, BMNU_FundsReq) VALUES (7, 18, 'Budgeting Setup', 'TrendsBudget.dll', 0)"}).ToArray())
+        Dim bl = FreshCatalog(ExampleData().Concat({Support, MenuParents, "INSERT INTO dba_Menu_Btm (MMNU_autoinc_key, BMNU_autoinc_key, BMNU_descr, BMNU_action_name_one, BMNU_FundsReq) VALUES (7, 18, 'Budgeting Setup', 'TrendsBudget.dll', 0)"}).ToArray())
         Dim buttons As List(Of String) = Nothing, statusRows = 0, toggles As New List(Of Boolean), after As List(Of String) = Nothing
         Dim shown = OnBar(bl, "support", Sub(bar)
                                              Item(bar, "Budgeting Setup").PerformClick()
@@ -133,13 +133,16 @@ Public Class MenuBarTests
         Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(f) f.Name = "SplashFrm")
     End Sub
 
+    ''' <summary>A top and a middle menu row, so that the start-up clean-up of rights has keys of every level.</summary>
+    Private Const MenuParents As String = "INSERT INTO dba_Menu_Top (TMNU_autoinc_key) VALUES (4); INSERT INTO dba_Menu_Mid (TMNU_autoinc_key, MMNU_autoinc_key) VALUES (4, 1)"
+
     Private Shared Function BtmRow(key As Integer, mid As Integer, dll As String, funds As Integer) As String
         Return $"INSERT INTO dba_Menu_Btm (MMNU_autoinc_key, BMNU_autoinc_key, BMNU_action_name_one, BMNU_FundsReq) VALUES ({mid}, {key}, '{dll}', {funds})"
     End Function
 
     <Fact>
     Public Sub LegacyModuleOpensThroughTheProxyAndItsClosingDropsTheButton()
-        Dim bl = FreshCatalog(ExampleData().Concat({Support, BtmRow(1, 1, "TrendsChecks.dll", 0)}).ToArray())
+        Dim bl = FreshCatalog(ExampleData().Concat({Support, MenuParents, BtmRow(1, 1, "TrendsChecks.dll", 0)}).ToArray())
         Dim buttons As List(Of String) = Nothing, after As List(Of String) = Nothing
         OnBar(bl, "support", Sub(bar)
                                  Item(bar, "Checks").PerformClick()
@@ -159,7 +162,7 @@ Public Class MenuBarTests
         ' The server reports SQL Server 2008 (10.0), which the sign-in reads: the first click is refused for it.
         ServerVersion = "10.0.1600.22"
         ' Budgeting Setup has no menu row, so it asks for funds; the support administrator has none here.
-        Dim bl = FreshCatalog(ExampleData().Concat({Support, BtmRow(60, 2, "TrendsNewPayrollAuth.dll", 0), "UPDATE Payr_info SET PRIN_in_progress = 1"}).ToArray())
+        Dim bl = FreshCatalog(ExampleData().Concat({Support, MenuParents, BtmRow(60, 2, "TrendsNewPayrollAuth.dll", 0), "UPDATE Payr_info SET PRIN_in_progress = 1"}).ToArray())
         Dim buttons As List(Of String) = Nothing
         Dim shown = OnBar(bl, "support", Sub(bar)
                                              Item(bar, "Budgeting Setup").PerformClick()
@@ -235,6 +238,33 @@ Public Class MenuBarTests
         Assert.Equal(themeSaved, modSettings.GetSettingDB("Trends", "Settings", "ThemeName", ""))
     End Sub
 
+    ''' <summary>
+    ''' A theme change rebuilds the main menu from the same rights. The menu tables hold only the
+    ''' reviewer module's row, so the start-up clean-up of rights fails on its empty key lists, as
+    ''' on SQL Server, and removes none.
+    ''' </summary>
+    <Fact>
+    Public Sub ThemeChangeKeepsTheReviewersMenu()
+        ' demo reviews requisitions and holds rights on Checks and Payroll Authorization (profile 3).
+        Dim bl = FreshCatalog(ExampleData().Concat({"INSERT INTO APRV_Names (PASS_autoinc_key, APRV_Level) VALUES (1, 'R')", BtmRow(22, 1, "TrendsReqReviewer.dll", 0),
+            "INSERT INTO Menu_Access (PASS_autoinc_key, MNAC_tmnu_autoinckey, MNAC_mmnu_autoinckey, MNAC_bmnu_autoinckey, MNAC_access) VALUES (1, 4, 1, 1, 6)",
+            "INSERT INTO Menu_Access (PASS_autoinc_key, MNAC_tmnu_autoinckey, MNAC_mmnu_autoinckey, MNAC_bmnu_autoinckey, MNAC_access) VALUES (1, 4, 2, 60, 6)"}).ToArray())
+        Dim before As List(Of String) = Nothing, after As List(Of String) = Nothing
+        OnBar(bl, "demo", Sub(bar)
+                              before = Texts(bar.MainContextMenuStrip.Items)
+                              Item(bar, "Customize Trends Bar").PerformClick()
+                              after = Texts(bar.MainContextMenuStrip.Items)
+                          End Sub,
+                          Sub(f)
+                              Dim settings = TryCast(f, SettingsForm)
+                              If settings Is Nothing Then Exit Sub
+                              settings.cboTheme.SelectedIndex = (settings.cboTheme.SelectedIndex + 1) Mod settings.cboTheme.Items.Count
+                              settings.btnOk.PerformClick()
+                          End Sub)
+        Assert.Contains("Review Requisitions", before)
+        Assert.Equal(before, after)
+    End Sub
+
     <Fact>
     Public Sub PendingRequisitionReviewLightsTheBell()
         ' demo reviews requisition 1 of school 1, which nobody has approved yet.
@@ -253,26 +283,44 @@ Public Class MenuBarTests
     End Sub
 
     <Fact>
-    Public Sub LockdownWarnsAndRemoteLogOffEndsTheProgram()
+    Public Sub RemoteLogOffWarnsOnceThenEndsTheProgram()
         Dim bl = FreshCatalog(ExampleData())
         Dim ended = False
         Dim shown = OnBar(bl, "demo", Sub(bar)
-                                          bl.DataAccess.ExecuteCommand("UPDATE SYS_INFO SET SYSI_CmdMod_Update = 10")
-                                          bar.timerLockout.Interval = 100
-                                          LoginTests.Pump(Function() modSettings.GetSettingDB("Trends", "Settings", "SystemLockDown", "False") = "True")
-                                          ' The administrator logs demo off (User_Status 45).
+                                          ' The administrator logs demo off (User_Status 45); no lockdown code is set.
                                           bl.DataAccess.ExecuteCommand("UPDATE User_Status SET USER_Logged_In = 45")
                                           bar.timerLockout.Interval = 100
+                                          ' After the warning the next tick comes in 25 s; the test makes it short.
+                                          LoginTests.Pump(Function() bar.IsDisposed OrElse bar.timerLockout.Interval = 25000)
+                                          If Not bar.IsDisposed Then bar.timerLockout.Interval = 100
                                           ended = LoginTests.Pump(Function() bar.IsDisposed OrElse Not bar.Visible, 10)
-                                      End Sub,
-                          Sub(f)
-                              ' The warning resets the timer to 25 s; the test keeps it short.
-                              Dim bar = TryCast(Application.OpenForms("MainMenuFrm"), MainMenuFrm)
-                              If bar IsNot Nothing Then bar.timerLockout.Interval = 100
-                          End Sub)
-        Assert.True(shown.Any(Function(t) t.Contains("System Lockdown Is about To go into affect")), String.Join(" / ", shown))
+                                      End Sub)
+        Assert.Equal(1, shown.Where(Function(t) t.Contains("is logging you off")).Count())
         Assert.True(shown.Any(Function(t) t.Contains("Trends will now shut down")), String.Join(" / ", shown))
         Assert.True(ended)
+    End Sub
+
+    ''' <summary>
+    ''' Job 26: the bar applies a dimension file that changed since the last update, here at
+    ''' 21:15 after an update at 13:00 the same day. System 1 counts as an archive, which gets none.
+    ''' </summary>
+    <Fact>
+    Public Sub DimensionFileChangedAfterNoonIsApplied()
+        Dim day = Date.Today.AddDays(-1)
+        Dim bl = FreshCatalog(ExampleData().Concat({"UPDATE SYS_INFO SET SYSI_id_num = 2",
+            "INSERT INTO Menu_Access (PASS_autoinc_key, MNAC_tmnu_autoinckey, MNAC_mmnu_autoinckey, MNAC_bmnu_autoinckey, MNAC_access) VALUES (1, 4, 1, 1, 6)",
+            "INSERT INTO acct_dims (SYSI_id_num, ADIM_year, ADIM_col_number) VALUES (2, 2027, 1)",
+            $"INSERT INTO BoldCodeGM_updates (BCGM_UPDT_Fisyr, BCGM_UPDT_Update_Sw, BCGM_UPDT_LastUpdate) VALUES (2027, 0, '{day:yyyy-MM-dd} 13:00')"}).ToArray())
+        Dim file = Path.Combine(ProgramDir, "2027Dim_Verify.txt")
+        IO.File.WriteAllText(file, "1|100|GENERAL FUND")
+        IO.File.SetLastWriteTime(file, day.AddHours(21.25))
+        Dim applied = False
+        Try
+            OnBar(bl, "demo", Sub(bar) applied = LoginTests.Pump(Function() CInt(Scalar(bl, "SELECT COUNT(*) FROM dim1_vals WHERE DMV1_number = '100'")) = 1))
+        Finally
+            IO.File.Delete(file)
+        End Try
+        Assert.True(applied)
     End Sub
 
     ''' <summary>

@@ -123,7 +123,15 @@ Public Module SqlText
     End Function
 
     Public Function Parse(sql As String) As List(Of Stmt)
-        Dim p As New StmtParser(Tokenize(sql))
+        Dim tokens = Tokenize(sql)
+        ' An empty IN list, which SQLite takes as matching no row, is a syntax error to SQL Server,
+        ' refused before anything in the batch runs.
+        For k = 0 To tokens.Count - 3
+            If tokens(k).IsWord("IN") AndAlso tokens(k + 1).IsOp("(") AndAlso tokens(k + 2).IsOp(")") Then
+                Throw New SqlError(102, "Incorrect syntax near ')'.", 15)
+            End If
+        Next
+        Dim p As New StmtParser(tokens)
         Dim r As New List(Of Stmt)
         Do
             Dim s = p.Statement()
