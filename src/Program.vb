@@ -17,6 +17,17 @@ Module Program
                 TrendsGlobals.GlobalVars.Logger = logger
                 ' Set process-wide before Run so connections the app opens use TLS 1.2.
                 System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12
+                ' Application.Exit ends every message loop on Windows, but only the innermost under
+                ' Mono, whose other loops (the login form's, the bar's, the splash screen's) then wait
+                ' for ever with their windows gone. So under Mono the program ends once the login
+                ' form has been up and every window is gone.
+                Dim ui = Threading.Thread.CurrentThread, loginShown = False
+                If Type.GetType("Mono.Runtime") IsNot Nothing Then
+                    AddHandler Application.Idle, Sub()
+                                                     If Threading.Thread.CurrentThread Is ui Then loginShown = loginShown OrElse Application.OpenForms("LogOnFrm") IsNot Nothing
+                                                     If loginShown AndAlso Application.OpenForms.Count = 0 Then End
+                                                 End Sub
+                End If
                 app.Run()
             Catch ex As Exception
                 logger.Here().Information(ex, $"Closing abnormally. {ex.Message}")

@@ -85,14 +85,17 @@ Friend Class SplashFrm
 
         ' No splash is up when none was shown (the lockdown refusal) or it was already closed.
         If _splashThread Is Nothing Then Exit Sub
-        ' The form is made on the splash thread, so wait until it exists there.
-        SpinWait.SpinUntil(Function() (_splashForm IsNot Nothing AndAlso _splashForm.IsHandleCreated) OrElse Not _splashThread.IsAlive)
+        ' The form is made on the splash thread, so wait until it exists there, or is gone:
+        ' Application.Exit disposes it (Mono's from another thread, whose loop then never ends).
+        SpinWait.SpinUntil(Function() (_splashForm IsNot Nothing AndAlso (_splashForm.IsHandleCreated OrElse _splashForm.IsDisposed)) OrElse Not _splashThread.IsAlive)
 
         'Close the splash form (a splash thread that already ended has none left)
-        If _splashThread.IsAlive Then _splashForm.InvokeIfRequired(AddressOf _splashForm.Close)
+        If _splashThread.IsAlive AndAlso Not _splashForm.IsDisposed Then
+            _splashForm.InvokeIfRequired(AddressOf _splashForm.Close)
 
-        'Wait for the splash screen thread to end
-        _splashThread.Join()
+            'Wait for the splash screen thread to end
+            _splashThread.Join()
+        End If
         _splashThread = Nothing
 
     End Sub

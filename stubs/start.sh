@@ -22,4 +22,6 @@ for p in Trends UpdateClient ServerClient Explorer; do cp stubs/Programs/$p/bin/
 <Settings><App name="Trends"><Section name="Settings"><Key name="SMSGateway">http://127.0.0.1:14350/</Key></Section></App></Settings>
 XML
 cd "$bin"
-mono MainMenu.exe "$@"
+mono MainMenu.exe "$@" || true
+# A self-update restarts the program through the launcher; the stand-ins serve it until it ends.
+while pgrep -f "$bin.(Trends|MainMenu)\.exe" >/dev/null; do sleep 1; done

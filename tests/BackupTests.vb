@@ -93,6 +93,25 @@ Public Class BackupTests
     End Sub
 
     ''' <summary>
+    ''' Job 27: Exit Trends while the backup window is open closes that window too and ends the
+    ''' program, with no error box.
+    ''' </summary>
+    <Fact>
+    Public Sub ExitWithTheBackupWindowOpenClosesIt()
+        Dim bl = FreshCatalog(ExampleData().Concat({Support}).ToArray())
+        Dim backupClosed = False
+        Dim shown As List(Of String) = Nothing
+        WithService(Path.Combine(DataDir, "backup-exit"), Sub() shown = ToolsTests.FromMenu(bl, "support", "Perform Local Backup",
+                                                                                            Sub(f)
+                                                                                                ToolsTests.ClickMenu(CType(Application.OpenForms("MainMenuFrm"), MainMenuFrm), "Exit Trends")
+                                                                                                backupClosed = f.IsDisposed
+                                                                                            End Sub))
+        Assert.True(backupClosed)
+        Assert.DoesNotContain(shown, Function(t) t.Contains("Object reference"))
+        Assert.Equal(0, CInt(Scalar(bl, "SELECT COUNT(*) FROM User_Status")))
+    End Sub
+
+    ''' <summary>
     ''' The service check: without a heartbeat the form says the service is not running and sends
     ''' no request.
     ''' </summary>
@@ -115,15 +134,15 @@ Public Class BackupTests
         Dim bin = AppDomain.CurrentDomain.BaseDirectory
         Dim exe = Path.Combine(Application.StartupPath, program & ".exe")
         File.Copy(Path.Combine(RepoRoot, "stubs", "Programs", project, "bin", "Debug", "net48", program & ".exe"), exe, True)
-        Dim logs = StartTests.StartLogs(bin, program)
+        Dim log = Path.Combine(bin, program & ".log")
         Try
-            Array.ForEach(logs, AddressOf File.Delete)
+            File.Delete(log)
             action()
             Dim limit = Now.AddSeconds(15)
-            While Not logs.Any(AddressOf File.Exists) AndAlso Now < limit
+            While Not File.Exists(log) AndAlso Now < limit
                 Threading.Thread.Sleep(100)
             End While
-            Return String.Join(vbLf, logs.Where(AddressOf File.Exists).Select(AddressOf File.ReadAllText))
+            Return If(File.Exists(log), File.ReadAllText(log), "")
         Finally
             File.Delete(exe)
         End Try

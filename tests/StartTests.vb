@@ -44,8 +44,8 @@ Public Class StartTests
         Dim server = Path.Combine(Path.GetTempPath(), "trends-server-" & Guid.NewGuid().ToString("N"))
         Dim exes = Path.Combine(server, "AUTOUPDATE", "EXECUTABLES")
         Directory.CreateDirectory(exes)
-        ' Any program does as the new launcher: this one reports its start in Trends.log beside it.
-        File.Copy(Path.Combine(RepoRoot, "stubs", "Programs", "ServerClient", "bin", "Debug", "net48", "CYBELIO Server Client.exe"), Path.Combine(exes, "Trends.exe"))
+        ' The launcher stand-in reports its start in Trends.log beside it, then starts MainMenu.exe.
+        File.Copy(Path.Combine(RepoRoot, "stubs", "Programs", "Trends", "bin", "Debug", "net48", "Trends.exe"), Path.Combine(exes, "Trends.exe"))
         Dim bin = AppDomain.CurrentDomain.BaseDirectory
         Dim bl = FreshCatalog(ExampleData())
         bl.DataAccess.ExecuteCommand("UPDATE SYS_INFO SET SYSI_Database_Path = @Path", {"@Path", server})
@@ -56,26 +56,84 @@ Public Class StartTests
             Assert.Contains(shown, Function(t) t.Contains("Trends Will Now Restart Itself"))
             Assert.DoesNotContain("[LogOnFrm]", shown)
             Assert.Equal(File.ReadAllBytes(Path.Combine(exes, "Trends.exe")), File.ReadAllBytes(Path.Combine(bin, "Trends.exe")))
-            ' Mono reads the "\" that WrkDir ends with as part of the file name, so the started
-            ' program takes the folder above as its own.
-            Dim limit = Now.AddSeconds(10)
-            While Not StartLogs(bin).Any(AddressOf File.Exists) AndAlso Now < limit
+            Dim launcherLog = Path.Combine(bin, "Trends.log")
+            Dim limit = Now.AddSeconds(30)
+            While Not (File.Exists(launcherLog) AndAlso File.ReadAllText(launcherLog).Contains("Started")) AndAlso Now < limit
                 Threading.Thread.Sleep(100)
             End While
-            Assert.Contains(StartLogs(bin), AddressOf File.Exists)
+            Assert.Contains($"Started {Path.Combine(bin, "MainMenu.exe")}.", File.ReadAllText(launcherLog))
+            Assert.True(CBool(modSettings.GetSettingDB("Trends", "Settings", "TrendsEXE", "False")))
             Assert.Equal("new client", File.ReadAllText(Path.Combine(bin, "CYBELIO Server Client.exe")))
             Assert.False(File.Exists(Path.Combine(bin, "CYBELIO Server Client.exe.cybelio")))
         Finally
-            For Each leftover In StartLogs(bin).Concat({Path.Combine(bin, "Trends.exe"), Path.Combine(bin, "CYBELIO Server Client.exe")})
+            ' The program that the launcher started again is not part of this test.
+            Process.Start("pkill", $"-f ""{Path.Combine(bin, "MainMenu.exe")}""").WaitForExit()
+            For Each leftover In {Path.Combine(bin, "Trends.log"), Path.Combine(bin, "Trends.exe"), Path.Combine(bin, "CYBELIO Server Client.exe")}
                 File.Delete(leftover)
             Next
             Directory.Delete(server, True)
         End Try
     End Sub
 
-    Friend Shared Function StartLogs(bin As String, Optional program As String = "Trends") As String()
-        Return {Path.Combine(bin, program & ".log"), Path.Combine(Path.GetDirectoryName(bin.TrimEnd("/"c)), program & ".log")}
+    ''' <summary>
+    ''' Job 28: closing the splash screen returns when an exit has already taken it away (the update
+    ''' at sign-in exits while the splash is up) instead of waiting for it for ever.
+    ''' </summary>
+    <Fact>
+    Public Sub SplashCloseReturnsAfterAnExitTookTheSplash()
+        RunUi(Sub()
+                  SplashFrm.ShowSplash()
+                  LoginTests.Pump(Function() Application.OpenForms.OfType(Of SplashFrm).Any(Function(f) f.IsHandleCreated))
+                  Application.Exit()
+                  SplashFrm.CloseSplash()
+              End Sub, seconds:=20)
+    End Sub
+
+    ''' <summary>
+    ''' Starts the program as a user does and signs in as the user (whose name it remembers, whose
+    ''' password, the same, is typed through the X server), runs afterSignIn once the session is
+    ''' recorded and tells whether the program's process then ends within a minute.
+    ''' </summary>
+    Private Shared Function ProgramEndsAfterSignIn(bl As IBusinessLogic, user As String, Optional afterSignIn As Action = Nothing) As Boolean
+        modSettings.SaveSettingDB("Trends", "Settings", "School_ID", "001")
+        modSettings.SaveSettingDB("Trends", "Settings", "TrendsEXE", "True")
+        modSettings.SaveSettingDB("MainMenu", "StartUp", "UserName", user)
+        Using program = Process.Start(New ProcessStartInfo("mono", $"""{GetType(MainMenuFrm).Assembly.Location}""") With {.UseShellExecute = False})
+            Try
+                ' The login form opens with the password box focused.
+                Process.Start("xdotool", $"search --sync --name ""^Trends Login$"" sleep 2 windowfocus --sync key --delay 100 {String.Join(" ", user.Select(Function(c) c.ToString()))} Return").WaitForExit()
+                Dim limit = Now.AddSeconds(60)
+                While CInt(Scalar(bl, "SELECT COUNT(*) FROM User_Status")) = 0 AndAlso Not program.HasExited AndAlso Now < limit
+                    Threading.Thread.Sleep(200)
+                End While
+                afterSignIn?.Invoke()
+                Return program.WaitForExit(60000)
+            Finally
+                If Not program.HasExited Then program.Kill()
+            End Try
+        End Using
     End Function
+
+    ''' <summary>Job 27: a shutdown from the bar (a lockdown, set in the database) ends the program's process.</summary>
+    <Fact>
+    Public Sub ProgramEndsWhenTheBarShutsDown()
+        Dim bl = FreshCatalog(ExampleData())
+        Assert.True(ProgramEndsAfterSignIn(bl, "demo", Sub() bl.DataAccess.ExecuteCommand("UPDATE SYS_INFO SET SYSI_CmdMod_Update = 12")))
+    End Sub
+
+    ''' <summary>
+    ''' Job 6: with the last update more than 7 days old, the sign-in starts the update client and
+    ''' the program ends, instead of waiting for the splash screen that its exit took away.
+    ''' </summary>
+    <Fact>
+    Public Sub SignInWithTheUpdateDueStartsTheUpdaterAndEnds()
+        Dim bl = FreshCatalog(ExampleData().Concat({"INSERT INTO passwrds (PASS_autoinc_key, PASS_name, PASS_password, EMPL_autoinc_key) VALUES (32, 'support', 'support', 1)"}).ToArray())
+        bl.DataAccess.ExecuteCommand("UPDATE SYS_INFO SET SYSI_Last_FTP_Update = @Old", {"@Old", Today.AddDays(-10)})
+        Dim ended = False
+        Dim log = BackupTests.WithStandIn("UpdateClient", "UpdateClient", Sub() ended = ProgramEndsAfterSignIn(bl, "support"))
+        Assert.True(ended)
+        Assert.Contains("Asked to update product 3 for institution 1", log)
+    End Sub
 
     ''' <summary>Starts the program with school 001 set; the login form, if it comes, is closed.</summary>
     Private Shared Function SignInOrNot(bl As IBusinessLogic) As List(Of String)

@@ -12,9 +12,15 @@ Public Module StandIn
         Return result
     End Function
 
+    ''' <summary>
+    ''' This program's folder. The program starts it as "folder\name.exe" (its folders end in "\"),
+    ''' which Mono takes for a file in the folder above, so the folder is read from that path.
+    ''' </summary>
+    Public ReadOnly Property Folder As String = Path.GetDirectoryName(Path.GetFullPath(Environment.GetCommandLineArgs()(0).Replace("\"c, "/"c)))
+
     Public Sub Report(line As String)
         Dim program = Path.GetFileNameWithoutExtension(AppDomain.CurrentDomain.FriendlyName)
         Console.WriteLine(line)
-        File.AppendAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, program & ".log"), $"{DateTime.Now:yyyy-MM-dd HH:mm:ss} {line}{Environment.NewLine}")
+        File.AppendAllText(Path.Combine(Folder, program & ".log"), $"{DateTime.Now:yyyy-MM-dd HH:mm:ss} {line}{Environment.NewLine}")
     End Sub
 End Module

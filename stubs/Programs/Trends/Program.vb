@@ -5,15 +5,30 @@ Imports CYBELIO.Trends.Data
 
 Module Program
     Function Main(args As String()) As Integer
+        ' Started as "folder\Trends.exe", Mono takes the folder above for this program's own, where
+        ' its libraries and settings are not: it starts again from its real path.
+        If Path.GetFullPath(AppDomain.CurrentDomain.BaseDirectory).TrimEnd("/"c) <> Folder Then
+            Dim again = Process.Start(New ProcessStartInfo("mono", $"""{Path.Combine(Folder, "Trends.exe")}"" {Quoted(args)}") With {.UseShellExecute = False})
+            again.WaitForExit()
+            Return again.ExitCode
+        End If
+        Return Launch(args)
+    End Function
+
+    Private Function Quoted(args As String()) As String
+        Return String.Join(" ", args.Select(Function(a) If(a.Contains(" "), """" & a & """", a)))
+    End Function
+
+    Private Function Launch(args As String()) As Integer
         Report("Trends launcher started with: " & String.Join(" ", args))
         modSettings.SaveSettingDB("Trends", "Settings", "TrendsEXE", "True")
         Report("Setting TrendsEXE = True saved.")
-        Dim mainMenu = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MainMenu.exe")
+        Dim mainMenu = Path.Combine(Folder, "MainMenu.exe")
         If Not File.Exists(mainMenu) Then
             Report($"Cannot start {mainMenu}: not found.")
             Return 1
         End If
-        Process.Start(New ProcessStartInfo(mainMenu, String.Join(" ", args.Select(Function(a) If(a.Contains(" "), """" & a & """", a)))) With {.UseShellExecute = False})
+        Process.Start(New ProcessStartInfo(mainMenu, Quoted(args)) With {.UseShellExecute = False})
         Report($"Started {mainMenu}.")
         Return 0
     End Function
