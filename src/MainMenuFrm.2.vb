@@ -351,6 +351,9 @@ Partial Friend Class MainMenuFrm
         ' enumerated further.
         For Each frm As Form In Application.OpenForms
             If frm.Name <> Me.Name Then
+                ' Mono ignores Close on a disabled form, and the login dialog of a log-off leaves
+                ' the first login form disabled.
+                frm.Enabled = True
                 frm.Close()
                 Return True
             End If

@@ -458,17 +458,28 @@ Public Class MenuBarTests
     End Sub
 
     <Fact>
-    Public Sub LogOffReturnsToTheLoginForm()
+    Public Sub LogOffReturnsToTheLoginFormAndTheNextSessionExits()
         Dim bl = FreshCatalog(ExampleData())
-        Dim userAtLogin = -1
-        OnBar(bl, "demo", Sub(bar) Item(bar, "Log Off").PerformClick(),
+        modSettings.SaveSettingDB("Trends", "Settings", "School_ID", "001")
+        Dim userAtLogin As New List(Of Integer), bars = 0
+        ' The first bar logs off; the bar of the second sign-in exits, and the program's windows close.
+        RunUi(Sub() Module1.NewMain(bl),
               Sub(f)
-                  If TypeOf f Is LogOnFrm Then
-                      userAtLogin = GlobalVars.UserID
-                      f.Close()
+                  Dim logOn = TryCast(f, LogOnFrm)
+                  If logOn IsNot Nothing Then
+                      userAtLogin.Add(GlobalVars.UserID)
+                      logOn.txtC1Username.Text = "demo"
+                      logOn.txtC1Password.Text = "demo"
+                      logOn.btnC1Login.PerformClick()
+                  ElseIf TypeOf f Is MainMenuFrm Then
+                      bars += 1
+                      Item(CType(f, MainMenuFrm), If(bars = 1, "Log Off", "Exit Trends")).PerformClick()
                   End If
               End Sub)
-        Assert.Equal(0, userAtLogin)
+        Assert.Equal(0, userAtLogin.Last())
+        Assert.Equal(2, bars)
+        Assert.Equal(0, CInt(Scalar(bl, "SELECT COUNT(*) FROM User_Status")))
+        Assert.Empty(Application.OpenForms.OfType(Of LogOnFrm))
     End Sub
 
     Private Shared Function Texts(items As ToolStripItemCollection) As List(Of String)
