@@ -94,8 +94,8 @@ Friend Class CYBELIOBackupfrm
     Private Sub LocalBackupFrm_FormClosing(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim Cancel As Boolean = eventArgs.Cancel
         Dim UnloadMode As System.Windows.Forms.CloseReason = eventArgs.CloseReason
-        ' When the bar's own closing closes this form, the bar is already gone from OpenForms
-        ' under Mono, which drops a form before its FormClosed; then there are no timers to restart.
+        ' When the bar's own closing closes this form, the bar is already gone from OpenForms (a
+        ' form leaves it before its FormClosed runs); then there are no timers to restart.
         If l_closeRestart = 0 AndAlso Application.OpenForms("MainMenuFrm") IsNot Nothing Then
             CType(Application.OpenForms("MainMenuFrm"), MainMenuFrm).timerMisc.Enabled = True
             CType(Application.OpenForms("MainMenuFrm"), MainMenuFrm).timerLockout.Enabled = True
