@@ -17,15 +17,17 @@ Module Program
                 TrendsGlobals.GlobalVars.Logger = logger
                 ' Set process-wide before Run so connections the app opens use TLS 1.2.
                 System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12
-                ' Application.Exit ends every message loop on Windows, but only the innermost under
-                ' Mono, whose other loops (the login form's, the bar's, the splash screen's) then wait
-                ' for ever with their windows gone. So under Mono the program ends once the login
-                ' form has been up and every window is gone.
-                Dim ui = Threading.Thread.CurrentThread, loginShown = False
+                ' Application.Exit ends every message loop on Windows, then and later (a bar that a
+                ' sign-in shows after the updater's exit closes at once), but under Mono only the
+                ' innermost loop that runs next, and the others (the login form's, the bar's, the
+                ' splash screen's) then wait for ever. The login form that Run shows stays open,
+                ' hidden, until the program ends, and Application.Exit disposes it, so under Mono
+                ' the program ends once that form is gone.
+                Dim ui = Threading.Thread.CurrentThread, login As Form = Nothing
                 If Type.GetType("Mono.Runtime") IsNot Nothing Then
                     AddHandler Application.Idle, Sub()
-                                                     If Threading.Thread.CurrentThread Is ui Then loginShown = loginShown OrElse Application.OpenForms("LogOnFrm") IsNot Nothing
-                                                     If loginShown AndAlso Application.OpenForms.Count = 0 Then End
+                                                     If Threading.Thread.CurrentThread Is ui AndAlso login Is Nothing Then login = Application.OpenForms("LogOnFrm")
+                                                     If login IsNot Nothing AndAlso login.IsDisposed Then End
                                                  End Sub
                 End If
                 app.Run()

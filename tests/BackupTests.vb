@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 
 ''' <summary>Backups, restore and updates (job 32): CYBELIOBackupfrm, CybelioBackupService and UpdateClass with their stand-ins.</summary>
 Public Class BackupTests
-    Private Const Support As String = "INSERT INTO passwrds (PASS_autoinc_key, PASS_name, PASS_password, EMPL_autoinc_key) VALUES (32, 'support', 'support', 1)"
+    Friend Const Support As String = "INSERT INTO passwrds (PASS_autoinc_key, PASS_name, PASS_password, EMPL_autoinc_key) VALUES (32, 'support', 'support', 1)"
 
     Private Shared ReadOnly Property DataDir As String
         Get

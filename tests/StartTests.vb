@@ -127,7 +127,7 @@ Public Class StartTests
     ''' </summary>
     <Fact>
     Public Sub SignInWithTheUpdateDueStartsTheUpdaterAndEnds()
-        Dim bl = FreshCatalog(ExampleData().Concat({"INSERT INTO passwrds (PASS_autoinc_key, PASS_name, PASS_password, EMPL_autoinc_key) VALUES (32, 'support', 'support', 1)"}).ToArray())
+        Dim bl = FreshCatalog(ExampleData().Concat({BackupTests.Support}).ToArray())
         bl.DataAccess.ExecuteCommand("UPDATE SYS_INFO SET SYSI_Last_FTP_Update = @Old", {"@Old", Today.AddDays(-10)})
         Dim ended = False
         Dim log = BackupTests.WithStandIn("UpdateClient", "UpdateClient", Sub() ended = ProgramEndsAfterSignIn(bl, "support"))
