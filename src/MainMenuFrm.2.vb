@@ -116,7 +116,9 @@ Partial Friend Class MainMenuFrm
             ' is passed on, so this gets "USER1". The admin row has no parenthesis, so its whole
             ' trimmed text is used.
             Dim LF As New LogOnFrm(businessLogic, ExtractStringBeforePipe(Me.cboUsers.Text))
-            LF.Show()
+            ' Modal, as Log Off shows its login: Mono ties a modeless form's sign-in to this bar's
+            ' loop, and the sign-in's disposal of this bar would end the new bar's loop with it.
+            LF.ShowDialog()
 
         Catch ex As Exception
             MessageBox.Show(ex.Message)

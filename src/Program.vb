@@ -29,6 +29,9 @@ Module Program
                                                      If Threading.Thread.CurrentThread Is ui AndAlso login Is Nothing Then login = Application.OpenForms("LogOnFrm")
                                                      If login IsNot Nothing AndAlso login.IsDisposed Then End
                                                  End Sub
+                    ' Mono hands an exception from a form's Load to ThreadException, and with no
+                    ' handler ends the program; on Windows it reaches the caller of Show, which logs it.
+                    AddHandler Application.ThreadException, Sub(sender, e) logger.Here().Error(e.Exception, e.Exception.Message)
                 End If
                 app.Run()
             Catch ex As Exception

@@ -320,22 +320,6 @@ Public Class LoginTests
     End Sub
 
     <Fact>
-    Public Sub TesterLoginSignsInAsTheSelectedUser()
-        Dim bl = FreshCatalog(ExampleData().Concat({AddUser(2, "clerk")}).ToArray())
-        ' "Login With Selected User" is offered on the bar of a program already signed in.
-        SignIn(bl, "demo", "demo", Sub(f) If TypeOf f Is MainMenuFrm Then f.Close())
-        Dim barShown As New StrongBox(Of Boolean)
-        Try
-            OnLogin(bl, Nothing, CloseBar(barShown), Function() New LogOnFrm(bl, "clerk"))
-            Assert.True(barShown.Value)
-            Assert.Equal("clerk", GlobalVars.UserName)
-            Assert.True(GlobalVars.CYBELIOLoggedInAsUser)
-        Finally
-            GlobalVars.CYBELIOLoggedInAsUser = False
-        End Try
-    End Sub
-
-    <Fact>
     Public Sub EscapeSignsInAgainAsThePreviousUserWhenReturningToTheLogin()
         Dim bl = FreshCatalog(ExampleData())
         Dim closeBar = Sub(f As Form) If TypeOf f Is MainMenuFrm Then f.Close()

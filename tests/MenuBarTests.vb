@@ -441,6 +441,35 @@ Public Class MenuBarTests
         Assert.Equal({"CLERK (Name: USER, DEMO) -APRV", "DEMO (Name: USER, DEMO)"}, users.Skip(1).OrderBy(Function(u) u))
     End Sub
 
+    ''' <summary>
+    ''' Jobs 9 and 24: "Login With Selected User" on the crown signs in as that user; the new bar
+    ''' comes up, its menu opens on a click, and its Exit Trends ends the session.
+    ''' </summary>
+    <Fact>
+    Public Sub LoginWithSelectedUserOpensTheBarOfThatUser()
+        Dim bl = FreshCatalog(ExampleData().Concat({Support}).ToArray())
+        Dim users As New List(Of String), menuShown = False
+        OnBar(bl, "support", Sub(bar)
+                                 users.Add(GlobalVars.UserName)
+                                 If users.Count = 1 Then
+                                     XClick(bar.btnNotificationButton)
+                                     Assert.True(LoginTests.Pump(Function() Member(Of ContextMenuStrip)(bar, "ctxCYBELIO").Visible))
+                                     Member(Of ToolStripComboBox)(bar, "cboUsers").SelectedItem = "DEMO (Name: USER, DEMO)"
+                                     XClick(Member(Of ToolStripMenuItem)(bar, "ctxLoginCYBELIO"))
+                                     ' The new sign-in and its bar run inside this click.
+                                     LoginTests.Pump(Function() bar.IsDisposed, 60)
+                                 Else
+                                     XClick(Member(Of Button)(bar, "btnMain"))
+                                     menuShown = LoginTests.Pump(Function() bar.MainContextMenuStrip.Visible)
+                                     XClick(Item(bar, "Exit Trends"))
+                                     LoginTests.Pump(Function() bar.IsDisposed)
+                                 End If
+                             End Sub)
+        Assert.Equal({"support", "DEMO"}, users)
+        Assert.True(menuShown)
+        Assert.Equal(0, CInt(Scalar(bl, "SELECT COUNT(*) FROM User_Status")))
+    End Sub
+
     <Fact>
     Public Sub ExitRemovesTheSessionAndEmptiesTrendsTemp()
         Dim bl = FreshCatalog(ExampleData())

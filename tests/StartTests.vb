@@ -98,7 +98,8 @@ Public Class StartTests
         modSettings.SaveSettingDB("Trends", "Settings", "School_ID", "001")
         modSettings.SaveSettingDB("Trends", "Settings", "TrendsEXE", "True")
         modSettings.SaveSettingDB("MainMenu", "StartUp", "UserName", user)
-        Using program = Process.Start(New ProcessStartInfo("mono", $"""{GetType(MainMenuFrm).Assembly.Location}""") With {.UseShellExecute = False})
+        Dim exe = GetType(MainMenuFrm).Assembly.Location
+        Using program = Process.Start(New ProcessStartInfo("mono", $"""{exe}""") With {.UseShellExecute = False, .WorkingDirectory = Path.GetDirectoryName(exe)})
             Try
                 ' The login form opens with the password box focused.
                 Process.Start("xdotool", $"search --sync --name ""^Trends Login$"" sleep 2 windowfocus --sync key --delay 100 {String.Join(" ", user.Select(Function(c) c.ToString()))} Return").WaitForExit()
@@ -133,6 +134,47 @@ Public Class StartTests
         Dim log = BackupTests.WithStandIn("UpdateClient", "UpdateClient", Sub() ended = ProgramEndsAfterSignIn(bl, "support"))
         Assert.True(ended)
         Assert.Contains("Asked to update product 3 for institution 1", log)
+    End Sub
+
+    ''' <summary>
+    ''' Job 31: the Superintendent Screen's Load fails with no budget rows; the error is logged and
+    ''' the program goes on, its session kept, until the bar's Exit Trends ends it.
+    ''' </summary>
+    <Fact>
+    Public Sub AnErrorInAScreensLoadIsLoggedAndTheProgramGoesOn()
+        Dim bl = FreshCatalog(ExampleData().Concat({BackupTests.Support}).ToArray())
+        bl.DataAccess.ExecuteCommand("UPDATE SYS_INFO SET SYSI_Last_FTP_Update = @Now", {"@Now", Now})
+        Dim logFile = Path.Combine(Path.GetDirectoryName(GetType(MainMenuFrm).Assembly.Location), "MainMenu_.log")
+        Dim logged = If(File.Exists(logFile), New FileInfo(logFile).Length, 0)
+        Dim sessionKept = False
+        Dim x = Function(args As String)
+                    Using p = Process.Start("xdotool", args)
+                        p.WaitForExit()
+                        Return p.ExitCode
+                    End Using
+                End Function
+        ' The bar's main menu opens on a click on its button (named after the school); keys walk it.
+        Dim openMenu = "search --sync --onlyvisible --name ""Example Schools"" windowfocus --sync %1 mousemove --window %1 20 20 click 1 sleep 3 key --delay 300 "
+        Assert.True(ProgramEndsAfterSignIn(bl, "support",
+                                           Sub()
+                                               ' The bar's start-up (menu, sync, account checks) runs first.
+                                               Threading.Thread.Sleep(10000)
+                                               ' Utilities > Superintendent Screen, whose Load shows a box (Mono may drop the first Return).
+                                               x(openMenu & "Down Down Down Right Down")
+                                               For i = 1 To 5
+                                                   x("key Return sleep 2")
+                                                   If x("search --onlyvisible --name ""^OK$""") = 0 Then Exit For
+                                               Next
+                                               x("key Return sleep 3")
+                                               sessionKept = CInt(Scalar(bl, "SELECT COUNT(*) FROM User_Status")) = 1
+                                               ' Exit Trends, the menu's last item.
+                                               x(openMenu & "Up Return")
+                                           End Sub))
+        Assert.True(sessionKept)
+        Using reader As New StreamReader(New FileStream(logFile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+            reader.BaseStream.Seek(logged, SeekOrigin.Begin)
+            Assert.Contains("MainMenu.SuperFrm.FillAmounts", reader.ReadToEnd())
+        End Using
     End Sub
 
     ''' <summary>Starts the program with school 001 set; the login form, if it comes, is closed.</summary>

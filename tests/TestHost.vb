@@ -173,6 +173,12 @@ Public Module TestHost
         Process.Start("xdotool", $"mousemove {p.X} {p.Y} click 1")
     End Sub
 
+    ''' <summary>The same on a menu item that is shown.</summary>
+    Public Sub XClick(item As ToolStripItem)
+        Dim p = item.Owner.PointToScreen(New Drawing.Point(item.Bounds.X + item.Width \ 2, item.Bounds.Y + item.Height \ 2))
+        Process.Start("xdotool", $"mousemove {p.X} {p.Y} click 1")
+    End Sub
+
     ''' <summary>Finds a control by name anywhere on a form.</summary>
     Public Function Find(Of T As Control)(f As Control, name As String) As T
         Return CType(f.Controls.Find(name, True).First(), T)
