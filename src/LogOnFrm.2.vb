@@ -27,6 +27,9 @@ Partial Class LogOnFrm
             ' skip the whole block once that value has another length. With no employee rows,
             ' Rows(0) throws and the Catch ends the method, so no table is touched.
             If dataAccess.GetDataTable(sql, Nothing, 600).Rows(0).Item("empl_ssn").ToString.Length = 9 Then
+                ' One transaction over every table, so a failure leaves all of them as they were
+                ' and the gate lets a later sign-in run the whole encryption again.
+                dataAccess.ExecuteCommand("BEGIN TRANSACTION", Nothing, 600)
 
                 ' The same query runs a second time here. The length check above looks at the
                 ' first row only, and every row is then encrypted whatever its current length.
@@ -128,8 +131,8 @@ Partial Class LogOnFrm
                 Next
 
 
-                ' Both the From and To sets are encrypted, and rows are matched by
-                ' empl_autoinc_key.
+                ' Both the From and To sets are encrypted. The table has no key of its own, so a
+                ' row is matched by empl_autoinc_key and the values it was read with.
                 sql = "select empv_dd_transnum1From, empv_dd_transnum2From, empv_dd_acctnum1From, empv_dd_acctnum2From, empv_dd_acctname1From, empv_dd_acctname2From, empv_dd_transnum1To, empv_dd_transnum2To, empv_dd_acctnum1To, empv_dd_acctnum2To, empv_dd_acctname1To, empv_dd_acctname2To, empl_autoinc_key from EmployeeBankHistory"
                 For Each empRow As DataRow In dataAccess.GetDataTable(sql, Nothing, 600).Rows
                     sql = String.Format("update EmployeeBankHistory set 
@@ -139,7 +142,10 @@ Partial Class LogOnFrm
                             empv_dd_transnum1From= case when isnull(empv_dd_transnum1From, '') != '' then '{6}' else '' end, empv_dd_transnum2From = case when isnull(empv_dd_transnum2From, '') != '' then '{7}' else '' end,
                             empv_dd_acctnum1From= case when isnull(empv_dd_acctnum1From, '') != '' then '{8}' else '' end, empv_dd_acctnum2From = case when isnull(empv_dd_acctnum2From, '') != '' then '{9}' else '' end,
                             empv_dd_acctname1From = case when isnull(empv_dd_acctname1From, '') != '' then '{10}' else '' end, empv_dd_acctname2From = case when isnull(empv_dd_acctname2From, '') != '' then '{11}' else '' end
-                            where empl_autoinc_key = {12}", TrendsEncryption.Encrypt(empRow.Item("empv_dd_transnum1To").ToString, GlobalVars.ADPCGUID),
+                            where empl_autoinc_key = {12} and isnull(empv_dd_transnum1To, '') = @t1To and isnull(empv_dd_transnum2To, '') = @t2To
+                            and isnull(empv_dd_acctnum1To, '') = @a1To and isnull(empv_dd_acctnum2To, '') = @a2To and isnull(empv_dd_acctname1To, '') = @n1To and isnull(empv_dd_acctname2To, '') = @n2To
+                            and isnull(empv_dd_transnum1From, '') = @t1From and isnull(empv_dd_transnum2From, '') = @t2From and isnull(empv_dd_acctnum1From, '') = @a1From
+                            and isnull(empv_dd_acctnum2From, '') = @a2From and isnull(empv_dd_acctname1From, '') = @n1From and isnull(empv_dd_acctname2From, '') = @n2From", TrendsEncryption.Encrypt(empRow.Item("empv_dd_transnum1To").ToString, GlobalVars.ADPCGUID),
                                        TrendsEncryption.Encrypt(empRow.Item("empv_dd_transnum2To").ToString, GlobalVars.ADPCGUID),
                                        TrendsEncryption.Encrypt(empRow.Item("empv_dd_acctnum1To").ToString, GlobalVars.ADPCGUID),
                                        TrendsEncryption.Encrypt(empRow.Item("empv_dd_acctnum2To").ToString, GlobalVars.ADPCGUID),
@@ -153,7 +159,12 @@ Partial Class LogOnFrm
                                        TrendsEncryption.Encrypt(empRow.Item("empv_dd_acctname2From").ToString, GlobalVars.ADPCGUID),
                                        empRow.Item("empl_autoinc_key"))
                     Application.DoEvents()
-                    dataAccess.ExecuteCommand(sql, Nothing, 600)
+                    dataAccess.ExecuteCommand(sql, {"@t1To", empRow.Item("empv_dd_transnum1To").ToString, "@t2To", empRow.Item("empv_dd_transnum2To").ToString,
+                                              "@a1To", empRow.Item("empv_dd_acctnum1To").ToString, "@a2To", empRow.Item("empv_dd_acctnum2To").ToString,
+                                              "@n1To", empRow.Item("empv_dd_acctname1To").ToString, "@n2To", empRow.Item("empv_dd_acctname2To").ToString,
+                                              "@t1From", empRow.Item("empv_dd_transnum1From").ToString, "@t2From", empRow.Item("empv_dd_transnum2From").ToString,
+                                              "@a1From", empRow.Item("empv_dd_acctnum1From").ToString, "@a2From", empRow.Item("empv_dd_acctnum2From").ToString,
+                                              "@n1From", empRow.Item("empv_dd_acctname1From").ToString, "@n2From", empRow.Item("empv_dd_acctname2From").ToString}, 600)
 
                 Next
 
@@ -185,13 +196,14 @@ Partial Class LogOnFrm
                     dataAccess.ExecuteCommand(sql, Nothing, 600)
                 Next
 
+                dataAccess.ExecuteCommand("COMMIT TRANSACTION", Nothing, 600)
             End If
-            ' If any step throws, the Catch only writes to the console and the tables after that
-            ' step keep their values. Because the gate checks only empl_recs, a later sign-in will
-            ' not retry them once the first SSN has changed.
+            ' If any step throws, the Catch writes to the console and rolls every table back, so
+            ' the gate still finds the first SSN unchanged and a later sign-in retries.
             Exit Sub
         Catch ex As Exception
             Console.WriteLine(ex.Message)
+            dataAccess.ExecuteCommand("IF @@TRANCOUNT > 0 ROLLBACK TRANSACTION", Nothing, 600)
         End Try
     End Sub
 
@@ -265,6 +277,7 @@ Partial Class LogOnFrm
             C1.Win.C1Themes.C1ThemeController.ApplicationTheme = themeName
             GlobalVars.ThemeName = themeName
             modSettings.SaveSettingDB("Trends", "Settings", "ThemeName", GlobalVars.ThemeName)
+            Return True
         Catch
             Return False
         End Try
@@ -354,10 +367,10 @@ Partial Class LogOnFrm
                     sql = "SELECT DISTINCT MAX(Acct_year) as NewestYear, MIN(Acct_year) as OldestYear FROM Acct_Info"
                     sqlDtR = archiveAccess.GetDataTable(sql, Nothing, 120).CreateDataReader()
                     If sqlDtR.Read() Then 'there should only be one record
-                        ' If a value does not parse, maxYear or minYear stays 0, the year checks
-                        ' fail, and no prompt is shown.
-                        Short.TryParse(sqlDtR.Item("NewestYear"), maxYear)
-                        Short.TryParse(sqlDtR.Item("OldestYear"), minYear)
+                        ' If a value does not parse (NULL on an empty table), maxYear or minYear
+                        ' stays 0, the year checks fail, and no prompt is shown.
+                        Short.TryParse(sqlDtR.Item("NewestYear").ToString, maxYear)
+                        Short.TryParse(sqlDtR.Item("OldestYear").ToString, minYear)
 
                         If maxYear = Now.Year Then
                             If minYear + 10 = maxYear + 1 Then

@@ -363,9 +363,14 @@ Partial Friend Class LogOnFrm
 
 
             ' User ID 32 gets profile 3 and leaves here, so the group lookup, the log entry and
-            ' the approver and reviewer roles below are skipped and keep their earlier values.
+            ' the approver and reviewer lookups below are skipped; the roles a user signed in
+            ' before in this session held are cleared.
             If GlobalVars.UserID = 32 Then
                 GlobalVars.UserProfile = 3
+                GlobalVars.UserApprover = 0
+                GlobalVars.UserReviewer = 0
+                GlobalVars.IsUserRevApprv = ""
+                GlobalVars.isMando = 0
                 Exit Sub
             End If
 

@@ -90,6 +90,7 @@ Partial Friend Class LogOnFrm
                 Dim ssql As String
                 ' The sysobjects guard makes this safe to run on every start; an existing
                 ' AchAccount table is left untouched.
+                Dim isNewTable As Boolean = da.GetDataTable("SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'AchAccount'", Nothing, 120).Rows.Count = 0
                 ssql = "IF NOT EXISTS (SELECT * from dbo.sysobjects " & _
                                     "WHERE id = object_id(N'[dbo].[AchAccount]') " & _
                                     "AND OBJECTPROPERTY(id, N'IsUserTable') = 1) " & _
@@ -144,8 +145,9 @@ Partial Friend Class LogOnFrm
 
 
                 ' Only the slot-1 direct-deposit fields are copied; Amount takes its default of 0.
-                ' The LEFT JOIN with IS NULL skips any employee who already has an AchAccount row,
-                ' so reruns add nothing. Rows need a slot-1 transit number of at least 9
+                ' The copy runs only when the table was made above, so accounts a user deleted
+                ' later do not come back; the LEFT JOIN with IS NULL skips any employee who already
+                ' has an AchAccount row. Rows need a slot-1 transit number of at least 9
                 ' characters.
                 ssql = "INSERT AchAccount(Empl_autoinc_key, " & _
                                 "AccountType, " & _
@@ -179,7 +181,7 @@ Partial Friend Class LogOnFrm
 
                 ' Parameters are passed as alternating name/value strings, so each name must be
                 ' followed directly by its value.
-                da.ExecuteCommand(ssql, _
+                If isNewTable Then da.ExecuteCommand(ssql, _
                                   {"@Priority", CStr(priority), _
                                    "@CreatedBy", CStr(GlobalVars.UserID), _
                                    "@CreatedDate", CStr(dtm), _
@@ -301,7 +303,7 @@ Partial Friend Class LogOnFrm
             End Using
 
         Catch ex As Exception
-
+            logger.Here.Error(ex, "Adding the PCMP payee failed.")
         End Try
 
 

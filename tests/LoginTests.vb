@@ -130,7 +130,8 @@ Public Class LoginTests
     Public Sub SignInOpensTheMenuBar()
         Dim log As New LogRecorder
         Dim bl = Recorded(FreshCatalog(ExampleData()), log)
-        bl.DataAccess.ExecuteCommand("UPDATE EMPL_Private SET EMPV_birth_date = @Birth", {"@Birth", Today.AddYears(-40)})
+        ' Legacy slot-1 direct deposit, copied to the AchAccount table that the first sign-in makes.
+        bl.DataAccess.ExecuteCommand("UPDATE EMPL_Private SET EMPV_birth_date = @Birth, EMPV_DD_transnum1 = '123456789', EMPV_DD_acctnum1 = '42', EMPV_DD_acctname1 = 'Bank', EMPV_DD_accttype1 = 'C'", {"@Birth", Today.AddYears(-40)})
         bl.DataAccess.ExecuteCommand("UPDATE passwrds SET Pass_UserBadLoginAttempts = 3")
         Dim barShown = False
         Dim statusRows As Object = Nothing
@@ -155,12 +156,18 @@ Public Class LoginTests
         Assert.False(File.Exists(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "UpdateClient.exe")))
         ' The next start remembers the user name; on a cloud install the server settings are not offered.
         modSettings.SaveSettingXml("Trends", "Settings", "IsOnCloud", "True")
+        ' The user deletes the copied account; with no fiscal years (Acct_Info empty) the archive check prompts nothing.
+        Assert.Equal(1, bl.DataAccess.ExecuteCommand("DELETE FROM AchAccount"))
+        bl.DataAccess.ExecuteCommand("DELETE FROM acct_info")
+        Dim secondBar As New StrongBox(Of Boolean)
         Dim remembered = "", settingsOffered = True
         shown = OnLogin(bl, Sub(logOn)
                                 remembered = logOn.txtC1Username.Text
                                 settingsOffered = logOn.btnSettings.Visible
                                 Login(logOn, "demo", "demo")
-                            End Sub, CloseBar(New StrongBox(Of Boolean)))
+                            End Sub, CloseBar(secondBar))
+        Assert.True(secondBar.Value)
+        Assert.Equal(0, CInt(Scalar(bl, "SELECT COUNT(*) FROM AchAccount")))
         Assert.Equal("demo", remembered)
         Assert.False(settingsOffered)
         Assert.DoesNotContain(shown, Function(t) t.Contains("Bypassed The Auto-Update"))
