@@ -16,7 +16,8 @@ Partial Class MainMenuFrm
         Try
 
             ' Links every acct_trans row whose BUDG_autoinc_key is NULL or 0 to a budg_info row,
-            ' creating that row when none matches.
+            ' creating that row when none matches; then drops the rows it made ('??' codes, no
+            ' amount) that no acct_trans row uses.
             Dim script1 As String = "
             DECLARE 
                 @NewBUDG_autoinc_key INT,
@@ -94,6 +95,8 @@ Partial Class MainMenuFrm
                     Use_DMV11 BIT,
                     Use_DMV12 BIT
                 );
+
+                DELETE FROM @DMVUsage;
 
                 INSERT INTO @DMVUsage
                 SELECT *
@@ -237,7 +240,7 @@ Partial Class MainMenuFrm
                        @DMV7_number, @DMV8_number, @DMV9_number, @DMV10_number, @DMV11_number, @DMV12_number;
             END
 
-            DELETE FROM budg_info WHERE BUDG_autoinc_key NOT IN (SELECT BUDG_autoinc_key FROM acct_trans);
+            DELETE FROM budg_info WHERE PMLV_code = '??' AND BUDG_amount = 0 AND BUDG_autoinc_key NOT IN (SELECT BUDG_autoinc_key FROM acct_trans);
 
             CLOSE AcctCursor;
             DEALLOCATE AcctCursor;"
@@ -254,7 +257,7 @@ Partial Class MainMenuFrm
             ' Fills current-year job rows that have zero hours per week with the employee's
             ' prior-year row, but only when that prior row has nonzero hours.
             Dim Script_ISI_14 As String = "declare @Fisyr integer
-								set @Fisyr = 2025
+								set @Fisyr = (select SYSI_fisyr from sys_info)
 
 								update t1 set 
 								t1.trjob_poscode = t2.TRJOB_POSCODE,

@@ -183,22 +183,26 @@ Public Class MenuBarTests
     ''' <summary>
     ''' Job 26: the bar's start-up sync (doSyncRoutines) links each account transaction without a budget
     ''' to the budget row of its year whose code is its budgeted dimensions' values (a new row when none
-    ''' has it), drops the budget rows no account uses and the duplicate job details, and logs no error.
+    ''' has it), drops the budget rows it made that no account uses (a user's budget row stays), fills the
+    ''' system year's empty job rows from the year before, drops the duplicate job details, and logs no error.
     ''' </summary>
     <Fact>
     Public Sub StartUpSyncLinksAccountsToBudgets()
         Dim dims = {"1, -1", "2, -1", "3, 0"}.Select(Function(d) $"INSERT INTO acct_dims (SYSI_id_num, ADIM_year, ADIM_col_number, ADIM_bused_YN, ADIM_acct_type) VALUES (1, 2027, {d}, 'E')")
         Dim account = Function(id As String, dim1 As String, dim2 As String) $"INSERT INTO acct_trans (SYSI_id_num, ACTR_year, ACTR_id_num, DMV1_number, DMV2_number, DMV3_number) VALUES (1, 2027, '{id}', '{dim1}', '{dim2}', '9')"
         Dim detail = "INSERT INTO Trtmt_Job_Detl (TRJD_Fisyr, EMPL_autoinc_key) VALUES (2027, 1)"
+        Dim job = Function(year As Integer, hours As Integer) $"INSERT INTO Trtmt_Job_Info (EMPL_autoinc_key, TRJOB_FisYR, TRJOB_Hrs_pw) VALUES (1, {year}, {hours})"
         Dim log As New LoginTests.LogRecorder
         Dim bl = LoginTests.Recorded(FreshCatalog(ExampleData().Concat(dims).Concat({
             "INSERT INTO budg_info (SYSI_id_num, BUDG_year, BUDG_id_num) VALUES (1, 2027, '111')",
             "INSERT INTO budg_info (SYSI_id_num, BUDG_year, BUDG_id_num) VALUES (1, 2027, 'unused')",
-            account("A", "1", "11"), account("B", "2", "21"), detail, detail}).ToArray()), log)
+            "INSERT INTO budg_info (SYSI_id_num, BUDG_year, BUDG_id_num, PMLV_code, SCLV_code) VALUES (1, 2027, 'stale', '??', '??')",
+            account("A", "1", "11"), account("B", "2", "21"), detail, detail, job(2026, 40), job(2027, 0)}).ToArray()), log)
         OnBar(bl, "demo", Sub(bar) LoginTests.Pump(Function() CInt(Scalar(bl, "SELECT COUNT(*) FROM Trtmt_Job_Detl")) = 1, 30))
         Dim links = bl.DataAccess.GetDataTable("SELECT a.ACTR_id_num + ' ' + b.BUDG_id_num + ' ' + CAST(b.BUDG_autoinc_key AS varchar) FROM acct_trans a JOIN budg_info b ON b.BUDG_autoinc_key = a.BUDG_autoinc_key ORDER BY 1")
-        Assert.Equal({"A 111 1", "B 221 3"}, links.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))))
-        Assert.Equal(2, CInt(Scalar(bl, "SELECT COUNT(*) FROM budg_info")))
+        Assert.Equal({"A 111 1", "B 221 4"}, links.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))))
+        Assert.Equal({"111", "221", "unused"}, bl.DataAccess.GetDataTable("SELECT BUDG_id_num FROM budg_info ORDER BY 1").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))))
+        Assert.Equal(40, CInt(Scalar(bl, "SELECT TRJOB_Hrs_pw FROM Trtmt_Job_Info WHERE TRJOB_FisYR = 2027")))
         Assert.DoesNotContain("doSyncRoutines", String.Join(vbLf, log.Lines))
     End Sub
 
