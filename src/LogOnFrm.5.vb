@@ -48,9 +48,8 @@ Partial Friend Class LogOnFrm
       
                                   insert into PayrollAdditionalWithholdingsOrTempAdjustmentHistory(EMPL_autoinc_key, PRAT_autoinc_key, PAYE_AUTOINC_KEY, Amount, DateChanged, last_User, AddedOnAction)
                                   select top 1 new.EMPL_autoinc_key, new.prat_autoinc_key, new.PAYE_autoinc_key, new.empy_amount,  getdate(), new.EMPY_last_user, 'Delete'
-                                      FROM empl_payees AS s
-                                    JOIN deleted AS new ON new.PRAT_autoinc_key = s.PRAT_autoinc_key
-                                    WHERE new.empy_amount <> 0 and new.EMPL_Autoinc_Key = s.EMPL_Autoinc_Key and new.EMPL_Autoinc_Key = s.EMPL_Autoinc_Key and new.paye_autoinc_key in (SELECT PAYE_Autoinc_key FROM pyrl_payees, pyee_comps 
+                                      FROM deleted AS new
+                                    WHERE new.empy_amount <> 0 and new.paye_autoinc_key in (SELECT PAYE_Autoinc_key FROM pyrl_payees, pyee_comps 
                                                         WHERE PAYE_dr_or_cr = 'D' AND PYCP_type = 'A' AND PYCP_notax = 0 
                                                         AND PYCP_nofica = 0 AND PAYE_Genled_Code = '201' 
                                                         AND pyrl_payees.pycp_autoinc_key = pyee_comps.pycp_autoinc_key
@@ -175,6 +174,7 @@ Partial Friend Class LogOnFrm
                                         ON new.EMPL_autoinc_key = s.EMPL_autoinc_key
                                     JOIN deleted AS old
                                         ON old.EMPL_autoinc_key = s.EMPL_autoinc_key
+                                           AND old.EMBY_Fis_Year = new.EMBY_Fis_Year
                                 WHERE (
                                           new.EMBY_rtmt_code <> old.EMBY_rtmt_code
                                           or new.EMBY_frac_day <> old.EMBY_frac_day
@@ -312,7 +312,7 @@ Partial Friend Class LogOnFrm
                                 d.VEND_remit_state,
                                 d.VEND_remit_zipcode,
                                 d.VEND_remit_zipcode_ext,
-                                CONVERT(INT, GETDATE()),                -- ChangeDate
+                                DATEDIFF(DAY, 0, GETDATE()),            -- ChangeDate
                                 FORMAT(GETDATE(), 'hh:mm:ss tt'),        -- ChangeTime
                                 ISNULL(TRY_CAST(i.VEND_last_user AS INT), 32),  -- Last_User as int, defaulting to 32 if conversion fails
                                 GETDATE()                                -- Vend_Datetime
@@ -343,7 +343,7 @@ Partial Friend Class LogOnFrm
                                 ISNULL(i.VEND_remit_zipcode_ext, '') <> ISNULL(d.VEND_remit_zipcode_ext, '');
                         END;"
                     da.ExecuteCommand(sql, Nothing, 120)
-
+                End If
 
                     sql = "SELECT * FROM sys.objects WHERE [name] = N'trg_DeleteOldMessages' AND [type] = 'TR'"
                     If da.GetDataTable(sql, Nothing, 120).Rows.Count() = 0 Then
@@ -427,7 +427,6 @@ Partial Friend Class LogOnFrm
                                 END;"
                         da.ExecuteCommand(sql, Nothing, 120)
                     End If
-                End If
             End Using
         Catch ex As Exception
             ' The exception is logged and not rethrown, so the caller carries on whether or not
