@@ -553,7 +553,7 @@ Partial Friend Class LogOnFrm
                                            from genl_trans
                                            where GLTR_acct_key = closePO.GLTR_acct_key
                                                  and GLTR_encnum = ClosePO.GltrEncNum
-                                                 and GLTR_fisyr = @fiscalYear
+                                                 and GLTR_fisyr = closePO.GLTR_fisyr
                                        ) AS descr,
                                        gltr_fund AS fund,
                                        gltr_fisyr AS fiscalYear,
@@ -776,6 +776,7 @@ Partial Friend Class LogOnFrm
                                             ) --Update Purc detail or insert
                                         end
                                         IF @poDetailKey = 0
+                                        BEGIN
                                             INSERT INTO Purc_detl
                                             (
                                                 PODT_totalp,
@@ -826,6 +827,8 @@ Partial Friend Class LogOnFrm
                                                 ),
                                                 @paye_autoinc_key
                                             )
+                                            SET @poDetailKey = SCOPE_IDENTITY()
+                                        END
                                         ELSE
                                             UPDATE purc_detl
                                             SET podt_totalp = podt_totalp + @amount,
@@ -1188,7 +1191,7 @@ Partial Friend Class LogOnFrm
                                            from genl_trans
                                            where GLTR_acct_key = closePO.GLTR_acct_key
                                                  and GLTR_encnum = ClosePO.GltrEncNum
-                                                 and GLTR_fisyr = @fiscalYear
+                                                 and GLTR_fisyr = closePO.GLTR_fisyr
                                        ) AS descr,
                                        gltr_fund AS fund,
                                        gltr_fisyr AS fiscalYear,
@@ -1411,6 +1414,7 @@ Partial Friend Class LogOnFrm
                                             ) --Update Purc detail or insert
                                         end
                                         IF @poDetailKey = 0
+                                        BEGIN
                                             INSERT INTO Purc_detl
                                             (
                                                 PODT_totalp,
@@ -1461,6 +1465,8 @@ Partial Friend Class LogOnFrm
                                                 ),
                                                 @paye_autoinc_key
                                             )
+                                            SET @poDetailKey = SCOPE_IDENTITY()
+                                        END
                                         ELSE
                                             UPDATE purc_detl
                                             SET podt_totalp = podt_totalp + @amount,
@@ -3576,16 +3582,16 @@ Partial Friend Class LogOnFrm
 
 
                              insert into atsc_keys (ACTR_autoinc_key ,PASS_autoinc_key,Grp_autoinc_key) 
-                             SELECT isnull((select ACTR_autoinc_key from acct_trans a where 
+                             SELECT isnull((select ACTR_autoinc_key from acct_trans a where a.ACTR_year = @selFYTo and
                              a.ACTR_id_num =  right(@selfyto, 1) + substring(acct_trans.actr_id_num,2,30)), 0),
                              ak.PASS_autoinc_key, ak.Grp_autoinc_key
                              FROM atsc_keys ak, acct_trans Where ak.actr_autoinc_key = Acct_Trans.actr_autoinc_key 
-                             and ACTR_year = @selFYFrom and isnull((select ACTR_autoinc_key from acct_trans a where 
+                             and ACTR_year = @selFYFrom and isnull((select ACTR_autoinc_key from acct_trans a where a.ACTR_year = @selFYTo and
                              a.ACTR_id_num =  right(@selfyto, 1) + substring(acct_trans.actr_id_num,2,30)),0) <> 0 
                              and (select count(PASS_autoinc_key) from atsc_keys where 
                              PASS_autoinc_key = ak.PASS_autoinc_key 
                              and ACTR_autoinc_key = (select ACTR_autoinc_key from acct_trans a 
-                             where a.ACTR_id_num =  right(@selfyto, 1) + substring(acct_trans.actr_id_num,2,30))) = 0
+                             where a.ACTR_year = @selFYTo and a.ACTR_id_num =  right(@selfyto, 1) + substring(acct_trans.actr_id_num,2,30))) = 0
 
 
                               COMMIT TRANSACTION
@@ -4080,7 +4086,7 @@ Partial Friend Class LogOnFrm
                                                                                                     )
                                                                       and PRAT_cont_or_hour <> 'C' and prat_encnum <> 0 and a.actr_autoinc_key = pyrl_auth.ACTR_autoinc_key and actr_year = closePO.gltr_fisyr and a.dmv2_number = gltr_fund group by PRAT_encnum
                                                             )
-                                    and cast(closePo.GltrEncNum AS integer) not in(select appo_encnum from purc_info where purc_info.APPO_fisyr = @fiscalYear)
+                                    and cast(closePo.GltrEncNum AS integer) not in(select appo_encnum from purc_info where purc_info.APPO_fisyr = closePO.gltr_fisyr)
                                 GROUP BY gltr_acct_key
                                        , gltrencnum
                                        , gltr_descr
