@@ -246,10 +246,11 @@ Partial Friend Class MainMenuFrm
                 Catch ex As Exception
                     ba = 0
                     logger.Here().Error(ex, "Error in method(Creation Side)")
+                    FileClose(1)
+                    Exit Function
                 End Try
 
                 Try
-                    ' This block also runs when building the file failed above.
                     fSize = GetFileSize(FilePath)
 
                     logger.Here().Information($"Transmit register #{ChkReg} With File Size= {fSize}.")
@@ -278,7 +279,7 @@ Partial Friend Class MainMenuFrm
                 Finally
                     ba = 0
                     ' Any call that reaches this point returns True, whether or not the file was
-                    ' built or uploaded.
+                    ' uploaded.
                     Transmit_TreasuryFile = True
                 End Try
             End If

@@ -342,9 +342,12 @@ Public Class MenuBarTests
                 "INSERT INTO Menu_Access (PASS_autoinc_key, MNAC_bmnu_autoinckey, MNAC_access) VALUES (5, 1, 1)",
                 "INSERT INTO Menu_Access (PASS_autoinc_key, MNAC_bmnu_autoinckey, MNAC_access) VALUES (5, 60, 1)",
                 "INSERT INTO acct_trans (SYSI_id_num, ACTR_year, ACTR_id_num) VALUES (1, 2027, '11-1000')",
+                "INSERT INTO Chk_Reg (CKRG_Common, CKRG_fund, CKRG_datetime) VALUES (122, '11', '2026-12-09')",
                 "INSERT INTO Chk_Reg (CKRG_Common, CKRG_fund, CKRG_datetime) VALUES (123, '11', '2026-12-10')",
                 "INSERT INTO Checks (CHKS_fisyr, CHKS_fund, CHKS_number, CHKS_date, CHKS_amount, CHKS_payee_name, CHKS_printed_on_rpt) VALUES (2027, '11', 5001, '2026-12-10', 250, 'ACME SUPPLY', 123)",
-                "INSERT INTO Chks_DETL (CHKS_autoinc_key, CKDT_encnum, CKDT_amount, CKDT_acct_classification) VALUES (1, '42', 250, 1)"}).ToArray())
+                "INSERT INTO Chks_DETL (CHKS_autoinc_key, CKDT_encnum, CKDT_amount, CKDT_acct_classification) VALUES (1, '42', 250, 1)",
+                "INSERT INTO Checks (CHKS_fisyr, CHKS_fund, CHKS_number, CHKS_amount, CHKS_payee_name, CHKS_printed_on_rpt) VALUES (2027, '11', 5000, 100, 'UNDATED', 122)",
+                "INSERT INTO Chks_DETL (CHKS_autoinc_key, CKDT_encnum, CKDT_amount, CKDT_acct_classification) VALUES (2, '43', 100, 1)"}).ToArray())
             Dim settings As New Dictionary(Of String, String) From {{"Host", "127.0.0.1"}, {"Port", CStr(port)}, {"BatchWarrantsUser", "trends-sftp"}, {"BatchWarrantsPassword", "trends-sftp"}, {"TestDir", remote}}
             For Each setting In settings
                 modSettings.SaveSettingXml("Trends", "SFTP", setting.Key, setting.Value)
@@ -353,12 +356,15 @@ Public Class MenuBarTests
             OnBar(bl, "treas", Sub(bar)
                                    bar.timerMisc.Interval = 100
                                    LoginTests.Pump(Function()
-                                                       flag = Scalar(bl, "SELECT CKRG_Treas_Ftp_Sw FROM Chk_Reg")
+                                                       flag = Scalar(bl, "SELECT CKRG_Treas_Ftp_Sw FROM Chk_Reg WHERE CKRG_Common = 123")
                                                        Return CInt(flag) = 2
                                                    End Function, 30)
                                End Sub)
             Assert.Equal(2, CInt(flag))
             Assert.StartsWith("3ACME SUPPLY", File.ReadAllLines(Path.Combine(remote, "warrfle_001_00123.txt")).Single())
+            ' Register 122, taken first, has a check without a date: its file is not sent, nor the register marked sent.
+            Assert.False(File.Exists(Path.Combine(remote, "warrfle_001_00122.txt")))
+            Assert.Equal(1, CInt(Scalar(bl, "SELECT CKRG_Treas_Ftp_Sw FROM Chk_Reg WHERE CKRG_Common = 122")))
         Finally
             sshd.Kill()
             Directory.Delete(remote, True)
