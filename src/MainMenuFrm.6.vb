@@ -241,7 +241,7 @@ Partial Class MainMenuFrm
                     If currentImage IsNot Nothing Then
                         btnNotificationButton.Image = alternateImage
                     End If
-                Else
+                ElseIf currentImage IsNot Nothing Then
                     btnNotificationButton.Image = currentImage
                 End If
             End If
@@ -253,6 +253,7 @@ Partial Class MainMenuFrm
     ''' large, or GetPixel throws.
     ''' </summary>
     Private Function CompareImages(img1 As Bitmap, img2 As Bitmap) As Boolean
+        If img1 Is Nothing OrElse img2 Is Nothing Then Return False
         Dim im1width As Integer = img1.Width - 1
         For x As Integer = 0 To im1width
             For y As Integer = 0 To img2.Height - 1

@@ -274,8 +274,11 @@ Public Class MenuBarTests
             "INSERT INTO Req_Aprv (APRQ_autoinc_key, APRV_autoinc_key, RQAP_approved) VALUES (1, 1, 0)"}).ToArray())
         Dim lit = False, pending = False
         OnBar(bl, "demo", Sub(bar)
+                              ' A bell colour typed into the Customize box that has no icon: the bell flashes without it.
+                              Module1.MainMenuSettings.NotificationIconColor = "Orange"
                               bar.timerMisc.Interval = 100
                               lit = LoginTests.Pump(Function() bar.btnNotificationButton.Visible AndAlso bar.timerNotificationFlash.Enabled)
+                              LoginTests.Pump(Function() False, 1)
                               pending = bar.mnuPendRev.Available
                           End Sub)
         Assert.True(lit)
