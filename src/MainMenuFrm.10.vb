@@ -45,7 +45,7 @@ Partial Friend Class MainMenuFrm
                 If TrendsGlobals.GlobalVars.UserID = 32 Or TrendsGlobals.GlobalVars.CYBELIOLoggedInAsUser Then
                     Me.btnNotificationButton.Image = Global.MainMenu.My.Resources.Resources.user_crown_sharp_thin_Grey
                 Else
-                    Me.btnNotificationButton.Image = Global.MainMenu.My.Resources.Resources.Bell_White_Outline_32x
+                    Me.btnNotificationButton.Image = Global.MainMenu.My.Resources.Resources.Bell_Grey_Outline_32x
                 End If
                 Me.btnScrollLeft.Image = Global.MainMenu.My.Resources.Resources.Back_16pxGrey
                 Me.btnScrollRight.Image = Global.MainMenu.My.Resources.Resources.Forward_16pxGrey
