@@ -329,65 +329,65 @@ Partial Friend Class MainMenuFrm
 
                 Select Case menuLevel
                     Case "T"
-                        If Not IsDBNull(dtData.Rows(0)("TMNU_user_log_id").ToString()) Then
+                        If Not IsDBNull(dtData.Rows(0)("TMNU_user_log_id")) Then
                             Integer.TryParse(dtData.Rows(0)("TMNU_user_log_id").ToString(), LogID)
                         End If
-                        If Not IsDBNull(dtData.Rows(0)("TMNU_Action_Name_One").ToString()) Then
+                        If Not IsDBNull(dtData.Rows(0)("TMNU_Action_Name_One")) Then
                             LoadName = dtData.Rows(0)("TMNU_Action_Name_One").ToString
                         End If
-                        If Not IsDBNull(dtData.Rows(0)("TMNU_Action_Name_Two").ToString()) Then
+                        If Not IsDBNull(dtData.Rows(0)("TMNU_Action_Name_Two")) Then
                             Action1 = dtData.Rows(0)("TMNU_Action_Name_Two").ToString
                         End If
-                        If Not IsDBNull(dtData.Rows(0)("TMNU_Action_Name_Three").ToString()) Then
-                            Action1 = dtData.Rows(0)("TMNU_Action_Name_Three").ToString
+                        If Not IsDBNull(dtData.Rows(0)("TMNU_Action_Name_Three")) Then
+                            Action2 = dtData.Rows(0)("TMNU_Action_Name_Three").ToString
                         End If
                         Return CType(dtData.Rows(0)("TMNU_FundsReq").ToString, Short)
 
                     Case "M"
 
-                        If Not IsDBNull(dtData.Rows(0)("MMNU_user_log_id").ToString()) Then
+                        If Not IsDBNull(dtData.Rows(0)("MMNU_user_log_id")) Then
                             Integer.TryParse(dtData.Rows(0)("MMNU_user_log_id").ToString(), LogID)
                         End If
-                        If Not IsDBNull(dtData.Rows(0)("MMNU_Action_Name_One").ToString()) Then
+                        If Not IsDBNull(dtData.Rows(0)("MMNU_Action_Name_One")) Then
                             LoadName = dtData.Rows(0)("MMNU_Action_Name_One").ToString
                         End If
-                        If Not IsDBNull(dtData.Rows(0)("MMNU_Action_Name_Two").ToString()) Then
+                        If Not IsDBNull(dtData.Rows(0)("MMNU_Action_Name_Two")) Then
                             Action1 = dtData.Rows(0)("MMNU_Action_Name_Two").ToString
                         End If
-                        If Not IsDBNull(dtData.Rows(0)("MMNU_Action_Name_Three").ToString()) Then
-                            Action1 = dtData.Rows(0)("MMNU_Action_Name_Three").ToString
+                        If Not IsDBNull(dtData.Rows(0)("MMNU_Action_Name_Three")) Then
+                            Action2 = dtData.Rows(0)("MMNU_Action_Name_Three").ToString
                         End If
                         Return CType(dtData.Rows(0)("MMNU_FundsReq").ToString, Short)
 
                     Case "B"
 
-                        If Not IsDBNull(dtData.Rows(0)("BMNU_user_log_id").ToString()) Then
+                        If Not IsDBNull(dtData.Rows(0)("BMNU_user_log_id")) Then
                             Integer.TryParse(dtData.Rows(0)("BMNU_user_log_id").ToString(), LogID)
                         End If
-                        If Not IsDBNull(dtData.Rows(0)("BMNU_Action_Name_One").ToString()) Then
+                        If Not IsDBNull(dtData.Rows(0)("BMNU_Action_Name_One")) Then
                             LoadName = dtData.Rows(0)("BMNU_Action_Name_One").ToString
                         End If
-                        If Not IsDBNull(dtData.Rows(0)("BMNU_Action_Name_Two").ToString()) Then
+                        If Not IsDBNull(dtData.Rows(0)("BMNU_Action_Name_Two")) Then
                             Action1 = dtData.Rows(0)("BMNU_Action_Name_Two").ToString
                         End If
-                        If Not IsDBNull(dtData.Rows(0)("BMNU_Action_Name_Three").ToString()) Then
-                            Action1 = dtData.Rows(0)("BMNU_Action_Name_Three").ToString
+                        If Not IsDBNull(dtData.Rows(0)("BMNU_Action_Name_Three")) Then
+                            Action2 = dtData.Rows(0)("BMNU_Action_Name_Three").ToString
                         End If
                         Return CType(dtData.Rows(0)("BMNU_FundsReq").ToString, Short)
 
                     Case "S"
 
-                        If Not IsDBNull(dtData.Rows(0)("SMNU_user_log_id").ToString()) Then
+                        If Not IsDBNull(dtData.Rows(0)("SMNU_user_log_id")) Then
                             Integer.TryParse(dtData.Rows(0)("SMNU_user_log_id").ToString(), LogID)
                         End If
-                        If Not IsDBNull(dtData.Rows(0)("SMNU_Action_Name_One").ToString()) Then
+                        If Not IsDBNull(dtData.Rows(0)("SMNU_Action_Name_One")) Then
                             LoadName = dtData.Rows(0)("SMNU_Action_Name_One").ToString
                         End If
-                        If Not IsDBNull(dtData.Rows(0)("SMNU_Action_Name_Two").ToString()) Then
+                        If Not IsDBNull(dtData.Rows(0)("SMNU_Action_Name_Two")) Then
                             Action1 = dtData.Rows(0)("SMNU_Action_Name_Two").ToString
                         End If
-                        If Not IsDBNull(dtData.Rows(0)("SMNU_Action_Name_Three").ToString()) Then
-                            Action1 = dtData.Rows(0)("SMNU_Action_Name_Three").ToString
+                        If Not IsDBNull(dtData.Rows(0)("SMNU_Action_Name_Three")) Then
+                            Action2 = dtData.Rows(0)("SMNU_Action_Name_Three").ToString
                         End If
                         Return CType(dtData.Rows(0)("SMNU_FundsReq").ToString, Short)
 
@@ -444,6 +444,7 @@ Partial Friend Class MainMenuFrm
                 Exit Sub
             End If
 
+            LoadName = Nothing ' Not the last action's name: the caption stands in when the row has none.
             Req = checkMenusMDBValues(code, LogID, Action1, Action2, LoadName)
 
             ' With no LoadName from the menu tables, the item's caption is used.
