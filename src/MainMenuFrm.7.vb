@@ -207,7 +207,7 @@ Partial Class MainMenuFrm
                                         ' PerformClick re-enters MenuItemClick for each module
                                         ' item, so an open module is restored rather than launched
                                         ' twice.
-                                        If item.Tag IsNot Nothing AndAlso TypeOf item.Tag Is TrendsMenuItem AndAlso CType(item.Tag, TrendsMenuItem).ActionNameOne.ToLower().EndsWith(".dll") Then item.PerformClick()
+                                        If item.Tag IsNot Nothing AndAlso TypeOf item.Tag Is TrendsMenuItem AndAlso CType(item.Tag, TrendsMenuItem).ActionNameOne IsNot Nothing AndAlso CType(item.Tag, TrendsMenuItem).ActionNameOne.ToLower().EndsWith(".dll") Then item.PerformClick()
                                     End If
 
                                     SplashFrm.CloseSplash()
@@ -316,7 +316,7 @@ Partial Class MainMenuFrm
                                                     sSearchAction = dt.Rows(0)("TMNU_Action_Name_One").ToString
                                                 End If
                                             Else
-                                                MsgBox("No Action Found For " & sItemClickedTag.ActionNameOne, MsgBoxStyle.Exclamation, "Trends")
+                                                MsgBox("No Action Found For " & sItemClickedTag.Text, MsgBoxStyle.Exclamation, "Trends")
                                                 Exit Sub
                                             End If
 
@@ -373,7 +373,7 @@ Partial Class MainMenuFrm
                                     Else
                                         ' For bottom buttons, the action type is not checked. Any
                                         ' found row yields an action name.
-                                        MsgBox("No Action Found For " & sSearchCode, MsgBoxStyle.Exclamation, "Trends")
+                                        MsgBox("No Action Found For " & sItemClickedTag.Text, MsgBoxStyle.Exclamation, "Trends")
                                         Exit Sub
                                     End If
                                     sSearchActionCode = "B" & sItemClickedTag.NumericKey
