@@ -83,6 +83,7 @@ Partial Friend Class MainMenuFrm
                 Application.DoEvents()
                 Return True
             End If
+            OpenModulesFlowLayoutPanel.Controls.Remove(moduleButton)
         Catch ex As Exception
             Console.WriteLine("Error adding module button: " & ex.Message)
         End Try
@@ -99,8 +100,8 @@ Partial Friend Class MainMenuFrm
         moduleButton.Text = System.Text.RegularExpressions.Regex.Replace(menuItem.Text, "&([\w])", "$1")
         moduleButton.Name = $"{moduleName}{If(menuItem.ActionNameTwo <> "", "~" & menuItem.ActionNameTwo, "")}"
         moduleButton.AutoSize = True
-        ' The button stays disabled until its module loads. If loading fails, it is left on the
-        ' bar disabled, since nothing here removes it.
+        ' The button stays disabled until its module loads. If loading fails, the caller removes
+        ' it from the bar.
         moduleButton.Enabled = False
         ' With a 2-pixel margin on each side, the button's outer height matches btnMain, e.g. 30
         ' gives 26 + 2 + 2.
