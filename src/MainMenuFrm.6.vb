@@ -97,7 +97,7 @@ Partial Class MainMenuFrm
             Application.DoEvents()
 
         Catch ex As Exception
-            Console.WriteLine($"Error in DLLControl, removing button for: {DLLName}")
+            logger.Here().Error(ex, $"Error in DLLControl for: {DLLName}")
             If Initialize Then
                 SplashFrm.CloseSplash()
             End If
