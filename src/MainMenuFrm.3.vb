@@ -553,7 +553,7 @@ Partial Friend Class MainMenuFrm
         If menuProxy.Label2Value <> "" Then
             Select Case menuProxy.Label2Value
                 Case "Menu"
-                    Debugger.Break()
+                    If Debugger.IsAttached Then Debugger.Break()
                     menuProxy.Label2Value = ""
                 Case "ButtBar"
                     menuProxy.Label2Value = ""
@@ -572,12 +572,12 @@ Partial Friend Class MainMenuFrm
 
                                 If Not GlobalVars.BadShutDown Then modSettings.SaveSettingDB("Trends", "Settings", "BadShutdown", CStr(False))
                                 logOnForm.Tag = "FrmMain"
-                                Debugger.Break()
+                                If Debugger.IsAttached Then Debugger.Break()
                                 Close()
-                                logOnForm.Show()
+                                logOnForm.ShowDialog()
                             End Using
 
-                            Debugger.Break()
+                            If Debugger.IsAttached Then Debugger.Break()
                             Return
                         Case Else
                             menuProxy.Label2Value = ""
