@@ -16,7 +16,7 @@ Public NotInheritable Class Module1
 
     Public Shared Function GetFileSize(ByRef eFileName As String) As Long
         Dim eFileInfo As New System.IO.FileInfo(eFileName)
-        If eFileInfo Is Nothing Then Return 0
+        If Not eFileInfo.Exists Then Return 0
         Return eFileInfo.Length
     End Function
 
@@ -94,10 +94,11 @@ Public NotInheritable Class Module1
         Dim updatedeClient As String = WrkDir & "\CYBELIO Server Client.exe.cybelio"
         Dim runningClient As String = WrkDir & "\CYBELIO Server Client.exe"
         ' Only instances in the current Windows session are killed, so other sessions keep theirs.
-        ' Kill failures are ignored.
+        ' Kill failures are ignored. Each killed instance is waited for, so its file is free to go.
         For Each proc In (From p In Process.GetProcessesByName("CYBELIO Server Client") Where p.SessionId = Process.GetCurrentProcess().SessionId)
             Try
                 proc.Kill()
+                proc.WaitForExit()
             Catch ex As Exception
                 'dont do anything.
             End Try
@@ -157,6 +158,7 @@ Public NotInheritable Class Module1
         Dim TrendsEXE As Boolean
         Dim TrendsUpdate As Boolean
         Dim files_done As Boolean
+        Dim CopyTries As Integer
 
         ' TrendsEXE is read and then always reset to False. Every non-cloud start that finds False
         ' shows the bypass warning, so the flag must be set again before each start.
@@ -220,12 +222,16 @@ EndTrend:
         Exit Sub
 MainErr:
         Logger.Here().Information(Err.Number & " > " & Err.Description)
-        ' Only error 75 retries the copy. Any other error is logged and the sub ends, so neither
-        ' the restart nor the login screen runs.
-        If Err.Number = 75 Then
-            Err.Clear()
-            GoTo NextCopyTry
+        ' Only error 75 (the file still locked) retries the copy, a second apart, ten times at
+        ' most. Any other error, or the last try, is logged and the login screen runs on the
+        ' Trends.exe already in place.
+        CopyTries += 1
+        If Err.Number = 75 And CopyTries < 10 Then
+            Threading.Thread.Sleep(1000)
+            Resume NextCopyTry
         End If
+        On Error GoTo 0
+        Resume EndTrend
     End Sub
 
     Private Shared Sub EnsureServerSet()

@@ -75,6 +75,21 @@ Public Class StartTests
         End Try
     End Sub
 
+    ''' <summary>Job 4: a copy of the newer Trends.exe that fails (here not on a locked file) goes on to the login.</summary>
+    <Fact>
+    Public Sub AFailedCopyOfTrendsExeGoesOnToTheLogin()
+        Dim server = Path.Combine(Path.GetTempPath(), "trends-server-" & Guid.NewGuid().ToString("N"))
+        ' A folder where the new Trends.exe should be cannot be copied.
+        Directory.CreateDirectory(Path.Combine(server, "AUTOUPDATE", "EXECUTABLES", "Trends.exe"))
+        Dim bl = FreshCatalog(ExampleData())
+        bl.DataAccess.ExecuteCommand("UPDATE SYS_INFO SET SYSI_Database_Path = @Path", {"@Path", server})
+        Try
+            Assert.Contains("[LogOnFrm]", SignInOrNot(bl))
+        Finally
+            Directory.Delete(server, True)
+        End Try
+    End Sub
+
     ''' <summary>
     ''' Job 28: closing the splash screen returns when an exit has already taken it away (the update
     ''' at sign-in exits while the splash is up) instead of waiting for it for ever.
@@ -173,7 +188,7 @@ Public Class StartTests
         Assert.True(sessionKept)
         Using reader As New StreamReader(New FileStream(logFile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
             reader.BaseStream.Seek(logged, SeekOrigin.Begin)
-            Assert.Contains("MainMenu.SuperFrm.FillAmounts", reader.ReadToEnd())
+            Assert.Contains("MainMenu.SuperFrm.FillCboFunds", reader.ReadToEnd())
         End Using
     End Sub
 
