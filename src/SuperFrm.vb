@@ -55,10 +55,12 @@ Partial Friend Class SuperFrm
             ' do not query.
             IsFormLoaded = True
         Catch ex As Exception
+            logger.Here().Error(ex, "Unable to pull budget information.")
             MessageBox.Show("Unable to pull budget information.")
         End Try
 
-        FillAmounts()
+        ' With no year to show (no budget rows, or the years failed to load) there is nothing to sum.
+        If cboBudgetYear.SelectedIndex >= 0 Then FillAmounts()
     End Sub
 
     Private Sub FillCboFunds()
@@ -124,7 +126,10 @@ Partial Friend Class SuperFrm
                     cboFund.SelectedIndex = 1
                     cboFund.Enabled = False
                 Else
+                    ' A fund the new year lacks leaves no selection, so "All" is taken instead.
+                    cboFund.Enabled = True
                     cboFund.SelectedValue = FundValue
+                    If cboFund.SelectedIndex < 0 Then cboFund.SelectedIndex = 0
                 End If
                 FillAmounts()
             End If
@@ -158,7 +163,8 @@ Partial Friend Class SuperFrm
             PayrollWhereClause = " AND (Cast(DMV5_Number as Integer) > 99 AND Cast(DMV5_Number as Integer) < 300)"
         End If
 
-        Sql = "SELECT SUM(Budg_Amount) as BudgAmt, SUM(BUDG_reqamt) as ReqAmt, SUM(BUDG_encamt) as EncAmt, SUM(BUDG_waramt) as WarAmt FROM Budg_Info WHERE BUDG_year = @BudgetYear" & FundWhereClause & PayrollWhereClause
+        ' With no matching rows each SUM is NULL, so ISNULL turns it into 0.
+        Sql = "SELECT ISNULL(SUM(Budg_Amount), 0) as BudgAmt, ISNULL(SUM(BUDG_reqamt), 0) as ReqAmt, ISNULL(SUM(BUDG_encamt), 0) as EncAmt, ISNULL(SUM(BUDG_waramt), 0) as WarAmt FROM Budg_Info WHERE BUDG_year = @BudgetYear" & FundWhereClause & PayrollWhereClause
 
         Using da = New DataAccess(logger)
             ' The reader reads the in-memory table, so it stays usable after the data access

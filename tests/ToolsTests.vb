@@ -65,6 +65,18 @@ Public Class ToolsTests
                 f.CreateControl()
                 grid.DataSource = result
                 exported = grid.ToTabDelimited(True)
+                ' A Guid cell goes to the clipboard as text, and a grid with nothing in it leaves the clipboard alone.
+                Dim ids As New DataTable
+                ids.Columns.Add("id", GetType(Guid))
+                ids.Rows.Add(Guid.Empty)
+                grid.DataSource = ids
+                grid.ExportToClipboard(True)
+                Assert.Equal($"id{vbLf}{Guid.Empty}", Clipboard.GetText().Trim().Replace(vbCr, ""))
+                grid.Rows(0).ExportToClipboardCurrentRow()
+                Assert.Equal(Guid.Empty.ToString(), Clipboard.GetText())
+                ids.Rows.Clear()
+                grid.ExportToClipboard()
+                Assert.Equal(Guid.Empty.ToString(), Clipboard.GetText())
             End Using
             Assert.Equal($"SYSI_name{vbTab}SYSI_city{vbCrLf}Example Public Schools{vbTab}Elsewhere{vbCrLf}", exported.Replace(vbLf, vbCrLf).Replace(vbCr & vbCrLf, vbCrLf))
 
@@ -85,7 +97,7 @@ Public Class ToolsTests
     <Fact>
     Public Sub ScrambleRenamesEmployeesAndWhatFollowsThem()
         Dim bl = FreshCatalog(ExampleData().Concat({
-            "UPDATE EMPL_Recs SET EMPL_sex = 'M', EMPL_mi = 'Q', EMPL_ssn = '123-45-6789', VEND_id_num = 1",
+            "UPDATE EMPL_Recs SET EMPL_sex = 'M', EMPL_mi = NULL, EMPL_ssn = '123-45-6789', VEND_id_num = 1",
             "INSERT INTO EMPL_Recs (EMPL_fname, EMPL_lname, EMPL_mi, EMPL_sex, EMPL_ssn, VEND_id_num) VALUES ('PAT', 'OLD', 'R', 'F', '987654321', 2)",
             "INSERT INTO vend_info (VEND_name, ORIG_code) VALUES ('USER, DEMO', 'PR')",
             "INSERT INTO vend_info (VEND_name, ORIG_code) VALUES ('OLD, PAT', 'PR')",
@@ -230,6 +242,8 @@ Public Class ToolsTests
     <Fact>
     Public Sub SuperintendentScreenTotalsAndMeters()
         Dim bl = FreshCatalog(ExampleData().Concat({Support,
+            Budget(2025, "11", "150", 10, 0, 0, 0),
+            Budget(2025, "31", "150", 20, 0, 0, 0),
             Budget(2026, "11", "300", 500, 0, 0, 0),
             Budget(2027, "11", "300", 1000, 100, 200, 300),
             Budget(2027, "11", "150", 200, 0, 0, 0),
@@ -245,9 +259,21 @@ Public Class ToolsTests
                      super.cboFund.SelectedIndex = 1
                      super.chkIncludeAP.CheckState = CheckState.Unchecked
                      read()
+                     ' Fund 21 has no payroll objects; 2025 lacks fund 21; 2026 has one fund, 2027 two.
+                     super.cboFund.SelectedIndex = 2
+                     read()
+                     For Each pick In {0, 1, 2}
+                         super.cboBudgetYear.SelectedIndex = pick
+                         read()
+                         seen.Add($"fund box {super.cboFund.Enabled}")
+                     Next
                  End Sub)
         Assert.Equal({"2027/All: 1,300.00 150.00 250.00 350.00 = 550.00 green 58 red 0",
                       "2027/21: 100.00 50.00 50.00 50.00 = -50.00 green 100 red 67",
-                      "2027/11: 200.00 0.00 0.00 0.00 = 200.00 green 100 red 0"}, seen)
+                      "2027/11: 200.00 0.00 0.00 0.00 = 200.00 green 100 red 0",
+                      "2027/21: 0.00 0.00 0.00 0.00 = 0.00 green 100 red 100",
+                      "2025/All: 30.00 0.00 0.00 0.00 = 30.00 green 100 red 0", "fund box True",
+                      "2026/11: 0.00 0.00 0.00 0.00 = 0.00 green 100 red 100", "fund box False",
+                      "2027/11: 200.00 0.00 0.00 0.00 = 200.00 green 100 red 0", "fund box True"}, seen)
     End Sub
 End Class
