@@ -22,7 +22,7 @@ Module DataGridViewExtensions
             Dim delimiter = vbTab
             ' Nothing and DBNull become empty fields, so each cell keeps its own tab slot; cells
             ' "a", Nothing and " b" give "a", tab, tab, "b".
-            Dim text = String.Join(delimiter, Array.ConvertAll(row.Cells.Cast(Of DataGridViewCell).ToArray(), Function(c As DataGridViewCell) If(c.Value Is Nothing OrElse IsDBNull(c.Value), "", CStr(c.Value).Trim())))
+            Dim text = String.Join(delimiter, Array.ConvertAll(row.Cells.Cast(Of DataGridViewCell).ToArray(), Function(c As DataGridViewCell) If(c.Value Is Nothing OrElse IsDBNull(c.Value), "", GuidsToString(c.Value).Trim())))
             ' Clipboard access must run on an STA thread, such as the UI thread.
             Clipboard.SetText(text)
         End If
@@ -44,7 +44,7 @@ Module DataGridViewExtensions
                    Where Not CType(row, DataGridViewRow).IsNewRow
                    Select New With {
                            row,
-                           .RowItem = String.Join(vbTab, Array.ConvertAll(CType(row, DataGridViewRow).Cells.Cast(Of DataGridViewCell).ToArray(), Function(c As DataGridViewCell) If(c.Value Is Nothing OrElse IsDBNull(c.Value), "", CStr(c.Value).Trim())))
+                           .RowItem = String.Join(vbTab, Array.ConvertAll(CType(row, DataGridViewRow).Cells.Cast(Of DataGridViewCell).ToArray(), Function(c As DataGridViewCell) If(c.Value Is Nothing OrElse IsDBNull(c.Value), "", GuidsToString(c.Value).Trim())))
                    }
 
         Dim rowList = rows.Select(Function(b) b.RowItem).ToList
@@ -61,8 +61,8 @@ Module DataGridViewExtensions
         Next
 
         ' With no data rows and no header the text is empty, and Clipboard.SetText rejects empty
-        ' text with ArgumentNullException.
-        Clipboard.SetText(L.ToString())
+        ' text with ArgumentNullException, so the clipboard is then left unchanged.
+        If L.Length > 0 Then Clipboard.SetText(L.ToString())
 
     End Sub
 

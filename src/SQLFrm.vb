@@ -150,8 +150,8 @@ Friend Class SQLFrm
         Dim strContents As String
 
         Try
-            ' With SysIdNum 999 no dialog is shown. strExportDir, the export folder from settings,
-            ' is then used unchanged as the path to write.
+            ' With SysIdNum 999 no dialog is shown. The file is then written under its default
+            ' name in strExportDir, the export folder from settings.
             If GlobalVars.SysIdNum <> 999 Then
                 ' Always display choose dialog if user is not in development mode
                 Dim savedlg As New SaveFileDialog()
@@ -170,6 +170,8 @@ Friend Class SQLFrm
                 Else
                     Return
                 End If
+            Else
+                strExportDir = System.IO.Path.Combine(strExportDir, "TrendsSQL_GRID.txt")
             End If
             ' The export always reads dgvQuery, which holds every row of the last SELECT. Filters
             ' or sorting applied in flxResults do not affect the file.
@@ -343,7 +345,7 @@ Friend Class SQLFrm
                         End Using
 
                         ' Add the table fields to the dictionary
-                        tableFieldsDict.Add(tableName, fieldList)
+                        tableFieldsDict(tableName) = fieldList
                     Next
                 End Using
             End Using
@@ -895,7 +897,7 @@ Friend Class SQLFrm
 
 
 
-                                update vend_info set vend_name = (select empl_lname + ', ' + empl_fname + ' ' + empl_mi from empl_recs where empl_recs.vend_id_num = vend_info.vend_id_num)
+                                update vend_info set vend_name = (select empl_lname + ', ' + empl_fname + ' ' + isnull(empl_mi, '') from empl_recs where empl_recs.vend_id_num = vend_info.vend_id_num)
                                 where ORIG_code = 'PR' and vend_id_num in (select VEND_id_num from empl_recs);
 
 
@@ -1152,16 +1154,17 @@ Friend Class SQLFrm
             Cursor.Current = Cursors.WaitCursor
 
             Dim sqlResult As DataTable
-            Dim queryText As String = Trim(control.Content.Text)
+            Dim queryText As String = control.Content.Text
             ' Check if there's a selected text in the queryText
             Dim selStart As Integer = control.SelectionStart()
             Dim selLength As Integer = control.SelectionLength()
             ' The selection is used only when it lies wholly inside queryText; otherwise the whole
-            ' editor text runs. Line breaks inside a selection become spaces.
+            ' editor text runs. Line breaks inside a selection are kept, so a -- comment ends with
+            ' its line.
             If selStart >= 0 AndAlso selStart < queryText.Length AndAlso selLength > 0 AndAlso selStart + selLength <= queryText.Length Then
                 ' If there is a selected text and its bounds are within the full text length,
                 ' get the selected text from queryText based on selStart and selLength values
-                queryText = (queryText.Substring(selStart, selLength)).Replace(vbCr, " ").Replace(vbLf, " ")
+                queryText = queryText.Substring(selStart, selLength)
             End If
             ' Trim the final queryText
             queryText = queryText.Trim()
