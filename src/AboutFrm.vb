@@ -54,7 +54,7 @@ Friend Class AboutFrm
                     lblNightlyBackup.Text = CDate(dataReader.Item("sysi_fwusername")).ToString("MMM dd, yyyy hh:mm tt")
                     lblNightlyBackup.Visible = True
                 End If
-                If CDate(dataReader.Item("sysi_last_offsite")) > #1/16/2013# Then
+                If Not IsDBNull(dataReader.Item("sysi_last_offsite")) AndAlso CDate(dataReader.Item("sysi_last_offsite")) > #1/16/2013# Then
                     lblOffsiteBackup.Text = CDate(dataReader.Item("sysi_last_offsite")).ToString("MMM dd, yyyy hh:mm tt")
                     lblOffsiteBackup.Visible = True
                 End If

@@ -39,14 +39,14 @@ Friend Class SplashFrm
         Dim FormH As Integer = Me.Height
 
         ' Integer division. On a 1920x1080 screen with a 437x203 form: LocX = 741, LocY = 438,
-        ' then 288 after the shift up.
+        ' then 288 after the shift up that ShowSplash(True) asks for.
         Dim LocX As Integer = (ScreenW - FormW) \ 2
         Dim LocY As Integer = (ScreenH - FormH) \ 2
 
         'Move it up
         Dim adj As Integer = 150
         ' On a screen under 503 pixels high, LocY goes negative and the top is clipped.
-        LocY = LocY - adj
+        If _AdjTop Then LocY = LocY - adj
 
         ' Without Manual, Location is ignored when the form is shown.
         Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual

@@ -79,10 +79,12 @@ Public Class UpdateClass
 
             Next
 
+            ' bResult stays False once any script fails, so an early failure is still reported.
             For Each filePath As String In lstFiles
-                bResult = ApplySQLScript(filePath)
+                Dim applied As Boolean = ApplySQLScript(filePath)
+                bResult = bResult And applied
                 File.Delete(filePath)
-                logger.Here.Information($"Script applied({bResult}): " & filePath)
+                logger.Here.Information($"Script applied({applied}): " & filePath)
             Next
 
             If Not bResult Then
@@ -98,10 +100,10 @@ Public Class UpdateClass
     Private Function ApplySQLScript(ByVal scriptPath As String) As Boolean
         Dim fileDate As Date = File.GetCreationTime(scriptPath)
         Try
-            Dim sr As StreamReader = New StreamReader(scriptPath)
-
-            Dim query As String = sr.ReadToEnd
-            sr.Close()
+            Dim query As String
+            Using sr As StreamReader = New StreamReader(scriptPath)
+                query = sr.ReadToEnd
+            End Using
             Dim result = ApplyQuery(query)
             Return result
         Catch ex As Exception

@@ -224,10 +224,15 @@ Public Class BackupTests
     <Fact>
     Public Sub QueryScriptIsAppliedAtSignIn()
         Dim bl = FreshCatalog(ExampleData())
+        ' An earlier script that fails is reported although the last one succeeds.
+        Dim failing = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Query_Prod-3_Inst-1_0000.txt")
+        File.WriteAllText(failing, "UPDATE No_Such_Table SET x = 1")
+        Threading.Thread.Sleep(1100)
         Dim script = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Query_Prod-3_Inst-1_0001.txt")
         File.WriteAllText(script, "UPDATE SYS_INFO SET SYSI_city = 'Scripted'")
-        LoginTests.SignIn(bl, "demo", "demo", Sub(f) If TypeOf f Is MainMenuFrm Then f.Close())
+        Dim shown = LoginTests.SignIn(bl, "demo", "demo", Sub(f) If TypeOf f Is MainMenuFrm Then f.Close())
         Assert.Equal("Scripted", Scalar(bl, "SELECT SYSI_city FROM SYS_INFO"))
         Assert.False(File.Exists(script))
+        Assert.Contains(shown, Function(t) t.Contains("An issue occurred applying a database script"))
     End Sub
 End Class

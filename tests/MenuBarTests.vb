@@ -391,13 +391,17 @@ Public Class MenuBarTests
         Dim bl = FreshCatalog(ExampleData().Concat({Support}).ToArray())
         Dim chm = Path.Combine(ProgramDir, "Trends2000.chm")
         File.WriteAllText(chm, "")
-        Dim about As String = "", forms As New List(Of String)
+        Dim about As New List(Of String), forms As New List(Of String)
         Dim shown As List(Of String)
         Try
             shown = OnBar(bl, "support", Sub(bar)
                                           ' The help file went missing after the menu was built.
                                           File.Delete(chm)
                                           Item(bar, "Trends Help").PerformClick()
+                                          Item(bar, "About Trends").PerformClick()
+                                          ' No offsite backup recorded yet: the screen still opens, showing the last update.
+                                          LoginTests.Pump(Function() Not Application.OpenForms.OfType(Of AboutFrm).Any())
+                                          bl.DataAccess.ExecuteCommand("UPDATE SYS_INFO SET SYSI_last_offsite = NULL")
                                           Item(bar, "About Trends").PerformClick()
                                           Item(bar, "Trends Update").PerformClick()
                                           Item(bar, "Setup Multi Factor Authentication").PerformClick()
@@ -407,14 +411,15 @@ Public Class MenuBarTests
                               Sub(f)
                                   forms.Add(f.GetType().Name)
                                   Dim a = TryCast(f, AboutFrm)
-                                  If a IsNot Nothing Then about = String.Join("|", a.lblSchoolName.Text, a.lblSchoolID.Text, a.lblNightlyBackup.Text, a.lblOffsiteBackup.Text)
+                                  If a IsNot Nothing Then about.Add(String.Join("|", a.lblSchoolName.Text, a.lblSchoolID.Text, a.lblNightlyBackup.Text, a.lblOffsiteBackup.Text, a.lblLastUpdate.Text <> "Last Update"))
                                   If Not IsMessageBox(f) Then f.Close()
                               End Sub)
         Finally
             File.Delete(chm)
         End Try
         Assert.True(shown.Any(Function(t) t.Contains("File does not exist in directory")), String.Join(" / ", shown))
-        Assert.Equal("EXAMPLE PUBLIC SCHOOLS|School Number: 1|Dec 13, 2026 11:00 PM|Dec 06, 2026 10:00 PM", about)
+        Assert.Equal({"EXAMPLE PUBLIC SCHOOLS|School Number: 1|Dec 13, 2026 11:00 PM|Dec 06, 2026 10:00 PM|True",
+                      "EXAMPLE PUBLIC SCHOOLS|School Number: 1|Dec 13, 2026 11:00 PM|Jan 27, 2020 13:18 PM|True"}, about)
         ' UpdateClient.exe is not beside the program: the update says so, and the update time is stamped.
         Assert.True(shown.Where(Function(t) t.StartsWith("Trends Update | ")).Count() >= 2, String.Join(" / ", shown))
         Assert.True(CDate(Scalar(bl, "SELECT SYSI_Last_FTP_Update FROM SYS_INFO")) > Now.AddMinutes(-5))
