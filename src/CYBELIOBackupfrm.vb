@@ -200,6 +200,8 @@ Friend Class CYBELIOBackupfrm
         ' Load runs during this Show, after BackupType and l_closeRestart are set. That way the
         ' timers are left alone and the labels match the backup type.
         Me.Show()
+        ' Load closes the form when the service check fails: then no request is sent.
+        If IsDisposed Then Exit Sub
         If l_closeRestart = 1 Then
             BackupViaService()
         ElseIf l_closeRestart = 2 Then

@@ -26,16 +26,16 @@ Public Class CybelioBackupService
 	Public Event RequestFinished()
 	''' <summary>
 	''' Maps a polled row to events. req_percent 0 reports 10. Percent 10 while not complete reports
-	''' 20 plus one point per full 4 seconds, so 60 s gives 35. Percent 100 with complete 1
-	''' finishes. Percent 10 with complete 1 is an issue. Still at 10 after 480000 ms (8 minutes) is
-	''' a timeout.
+	''' 20 plus one point per full 4 seconds, so 60 s gives 35, up to 100. Percent 100 with complete
+	''' 1 finishes. Percent 10 with complete 1 is an issue. Not finished after 480000 ms (8 minutes)
+	''' is a timeout.
 	''' </summary>
 	Private Sub TrackProgress(ByVal Progress As Integer, ByVal complete As Integer, ByVal time As Stopwatch) Handles Me.Requestprogress
 		If Progress = 0 And complete <> 1 Then
 			RaiseEvent ReportProgress(10, "Request sent to server.")
 		End If
 		If Progress = 10 And complete <> 1 Then
-			RaiseEvent ReportProgress(CInt((time.ElapsedMilliseconds \ 4000) + 20), "Request being processed.")
+			RaiseEvent ReportProgress(CInt(Math.Min((time.ElapsedMilliseconds \ 4000) + 20, 100)), "Request being processed.")
 		End If
 		If Progress = 100 And complete = 1 Then
 			RaiseEvent ReportProgress(100, "Request Finished.")
@@ -44,7 +44,7 @@ Public Class CybelioBackupService
 		If Progress = 10 And complete = 1 Then
 			RaiseEvent RequestIssue("There was an issue processing your request.")
 		End If
-		If Progress = 10 And complete <> 1 And time.ElapsedMilliseconds > 480000 Then
+		If l_RequestComplete = False And l_RequestError = False And time.ElapsedMilliseconds > 480000 Then
 			RaiseEvent RequestIssue("Request timed out.")
 		End If
 	End Sub
@@ -188,14 +188,15 @@ Public Class CybelioBackupService
 		sql &= " AND req_autoinc_key = " & ReqKey
 		ProcessTime.Start()
 		While (l_RequestComplete = False And l_RequestError = False)
-			Using dr = ServiceGetDataTable(sql).CreateDataReader()
-				If dr.Read() Then
+			Using dr = ServiceGetDataTable(sql)?.CreateDataReader()
+				If dr IsNot Nothing AndAlso dr.Read() Then
 					' On a failed parse TryParse sets reply to 0, which reports as "Request sent
 					' to server."
 					Integer.TryParse(dr("req_percent"), reply)
 					Integer.TryParse(dr("req_complete"), ReplyComplete)
-					RaiseEvent Requestprogress(reply, ReplyComplete, ProcessTime)
 				End If
+				' A missing row or a failed query keeps the last values, so the timeout still applies.
+				RaiseEvent Requestprogress(reply, ReplyComplete, ProcessTime)
 			End Using
 		End While
 	End Sub
@@ -209,6 +210,8 @@ Public Class CybelioBackupService
 		sql &= "VALUES (@RequestID, @ReqComment, @CatKey)"
 
 		ServiceExecuteCommand(sql, {"@RequestID", BackupType, "@ReqComment", BackupComment, "@CatKey", CatKey}, 30)
+		' A failed insert clears ServiceConnected: the highest key would be an earlier request's.
+		If Not l_ServiceConnected Then Return 0
 		'Return Results number
 		Return GetServiceRequestKey(CatKey)
 	End Function
@@ -217,8 +220,8 @@ Public Class CybelioBackupService
 		'Pull latest request key for entry. 
 		sql = "SELECT ISNULL(MAX(req_autoinc_key), -1) AS RequestId "
 		sql &= "FROM Requests WHERE cat_autoinc_key = " & CatKey
-		Using dr = ServiceGetDataTable(sql).CreateDataReader()
-			If dr.Read() Then
+		Using dr = ServiceGetDataTable(sql)?.CreateDataReader()
+			If dr IsNot Nothing AndAlso dr.Read() Then
 				Integer.TryParse(dr("RequestId"), RequestID)
 			End If
 		End Using
@@ -233,8 +236,8 @@ Public Class CybelioBackupService
 		' Stays at Date's default value when no row comes back or the value does not parse.
 		Dim ServerTime As Date
 		sql = "Select CYBELIO_DATETIME FROM ADPCSYSTEM"
-		Using dr = ServiceGetDataTable(sql).CreateDataReader()
-			If dr.Read() Then
+		Using dr = ServiceGetDataTable(sql)?.CreateDataReader()
+			If dr IsNot Nothing AndAlso dr.Read() Then
 				Date.TryParse(dr("CYBELIO_DATETIME"), ServerTime)
 			End If
 		End Using
@@ -242,8 +245,8 @@ Public Class CybelioBackupService
 	End Function
 	Public Function CheckCatalogExists(ByVal CatalogNumber As Integer) As Boolean
 		sql = "SELECT CAT_AUTOINC_KEY FROM CATALOGS WHERE CAT_AUTOINC_KEY = " & CatalogNumber
-		Using dr = ServiceGetDataTable(sql).CreateDataReader()
-			If dr.Read() Then
+		Using dr = ServiceGetDataTable(sql)?.CreateDataReader()
+			If dr IsNot Nothing AndAlso dr.Read() Then
 				Return True
 			Else
 				Return False

@@ -113,7 +113,8 @@ Public Class BackupTests
 
     ''' <summary>
     ''' The service check: without a heartbeat the form says the service is not running and sends
-    ''' no request.
+    ''' no request, from the menu or for the support unlock code's backup; with the service's
+    ''' database failing it says the service is offline.
     ''' </summary>
     <Fact>
     Public Sub ServiceNotRunningIsReported()
@@ -123,6 +124,23 @@ Public Class BackupTests
         GC.Collect()
         GC.WaitForPendingFinalizers()
         Assert.Contains(shown, Function(t) t.Contains("CYBELIO Backup service is not running."))
+        Assert.Equal(0, CInt(ServiceScalar(bl, "SELECT COUNT(*) FROM Requests r JOIN CATALOGS c ON c.CAT_AUTOINC_KEY = r.cat_autoinc_key WHERE c.CAT_NAME = '" & modSettings.GetSettingXml("Trends", "Settings", "WorkingDB", "") & "'")))
+        ' With the service's database failing, the backup that an accepted support unlock code asks
+        ' for at sign-in (set here as FrmReg sets it) says the service is offline and sends no
+        ' request: the form closes after its message and the login form comes back.
+        ServiceScalar(bl, "DROP TABLE ADPCSYSTEM")
+        Dim logOns = 0
+        shown = RunUi(Sub() Module1.NewMain(bl), Sub(f)
+                                                    Dim logOn = TryCast(f, LogOnFrm)
+                                                    If logOn Is Nothing Then Exit Sub
+                                                    logOns += 1
+                                                    If logOns > 1 Then logOn.Close() : Exit Sub
+                                                    GlobalVars.ImmediateAction = TrendsAction.INTENTIONALBACKUP
+                                                    logOn.txtC1Username.Text = "demo"
+                                                    logOn.txtC1Password.Text = "demo"
+                                                    logOn.btnC1Login.PerformClick()
+                                                End Sub, 90)
+        Assert.Contains(shown, Function(t) t.Contains("CYBELIO Backup service is offline."))
         Assert.Equal(0, CInt(ServiceScalar(bl, "SELECT COUNT(*) FROM Requests r JOIN CATALOGS c ON c.CAT_AUTOINC_KEY = r.cat_autoinc_key WHERE c.CAT_NAME = '" & modSettings.GetSettingXml("Trends", "Settings", "WorkingDB", "") & "'")))
     End Sub
 
