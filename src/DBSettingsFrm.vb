@@ -57,10 +57,10 @@ Friend Class DBSettingsFrm
 		Dim sql As String
         Using DAL As New DataAccess(logger)
             sql = "SELECT * FROM SYS_INFO"
-            rsSettings = DAL.GetDataTable(sql, Nothing, 120).CreateDataReader()
-            ' Only the first SYS_INFO row is read. With no row, the globals keep their earlier
-            ' values.
-            If rsSettings.Read() Then
+            rsSettings = DAL.GetDataTable(sql, Nothing, 120)?.CreateDataReader()
+            ' Only the first SYS_INFO row is read. With no row (or no answer), the globals keep their
+            ' earlier values.
+            If rsSettings IsNot Nothing AndAlso rsSettings.Read() Then
                 TrendsGlobals.GlobalVars.ServerPath = CStr(rsSettings("Sysi_Database_Path"))
                 TrendsGlobals.GlobalVars.ServerName = CStr(rsSettings("SYSI_Server_Name"))
             End If
@@ -70,7 +70,7 @@ Friend Class DBSettingsFrm
             SaveSettingDB("Trends", "Settings", "ServerPath", If(TrendsGlobals.GlobalVars.ServerPath, ""))
             SaveSettingXml("Trends", "Settings", "ServerNM", If(TrendsGlobals.GlobalVars.ServerName, ""))
 
-            Label2.Text = TrendsGlobals.GlobalVars.ServerPath.ToUpper()
+            Label2.Text = If(TrendsGlobals.GlobalVars.ServerPath, "").ToUpper()
 
             txtServerName.Text = srvname.Trim()
             txtServerName.Tag = srvname.Trim()
@@ -112,7 +112,7 @@ Friend Class DBSettingsFrm
                 Application.OpenForms("MainMenuFrm").Close()
 
                 Using frmLogon As New LogOnFrm(businessLogic)
-                    frmLogon.Show()
+                    frmLogon.ShowDialog()
                 End Using
             End If
 

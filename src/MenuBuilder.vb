@@ -247,11 +247,11 @@ Public Module MenuBuilder
 
                 menuItems.Add(New TrendsMenuItem("Accounts Payable Setup", Enums.BtmMenus.AccountsPayableSetup, Enums.MidMenus.SystemSetup, 0, 998005, 2, False, AccountsPayableSetupIcon, 0, 1, "TrendsDimSetup.dll", "", "", Nothing))
 
-                ' DateTime.Parse uses the current culture. Read month-first, this window runs from
-                ' 1 March 00:00 to 1 September 00:00 of the current year. The comparison below is
-                ' inclusive, so only the first instant of 1 September still counts.
-                Dim startDate As DateTime = DateTime.Parse($"3/01/{DateTime.Now.Year}")
-                Dim endDate As DateTime = DateTime.Parse($"9/01/{DateTime.Now.Year}")
+                ' This window runs from 1 March 00:00 to 1 September 00:00 of the current year. The
+                ' comparison below is inclusive, so only the first instant of 1 September still
+                ' counts.
+                Dim startDate As DateTime = New DateTime(DateTime.Now.Year, 3, 1)
+                Dim endDate As DateTime = New DateTime(DateTime.Now.Year, 9, 1)
 
                 If ((GlobalVars.UserProfile >= 1) And (DateTime.Now >= startDate) And (DateTime.Now <= endDate)) Then
 
@@ -347,10 +347,10 @@ Public Module MenuBuilder
             menuItems.Add(New TrendsMenuItem("System Setup", Enums.MidMenus.SystemSetup, Enums.TopMenus.Utilities, 0, 0, 1, False, SystemSetupIcon, 0, 0, "SystemSetup", "", "", ""))
             menuItems.Add(New TrendsMenuItem("Accounts Payable Setup", Enums.BtmMenus.AccountsPayableSetup, Enums.MidMenus.SystemSetup, 0, 998005, 2, False, AccountsPayableSetupIcon, 0, 1, "TrendsDimSetup.dll", "", "", Nothing))
 
-            ' Here the window is 1 January 00:00 to 1 August 00:00 when read month-first. The
+            ' Here the window is 1 January 00:00 to 1 August 00:00. The
             ' Rollover entry also needs the testing marker file.
-            Dim startDate As DateTime = DateTime.Parse($"1/1/{DateTime.Now.Year}")
-            Dim endDate As DateTime = DateTime.Parse($"8/01/{DateTime.Now.Year}")
+            Dim startDate As DateTime = New DateTime(DateTime.Now.Year, 1, 1)
+            Dim endDate As DateTime = New DateTime(DateTime.Now.Year, 8, 1)
 
             If ((GlobalVars.UserProfile >= 1) And (DateTime.Now >= startDate) And (DateTime.Now <= endDate) And IsTestingMenu) Then
                 ' Here the Rollover entry and its separator are added before Trends System Setup,

@@ -169,7 +169,7 @@ Public Class SettingsForm
             ' The cached name changes only after the update returns without an exception.
             GlobalVars.SysFriendlyName = txtMenuButtonText.Text
         Catch ex As Exception
-
+            MsgBox("The friendly name could not be saved." & vbNewLine & vbNewLine & ex.Message, MsgBoxStyle.Exclamation, "Trends")
         End Try
 
     End Sub

@@ -32,7 +32,7 @@ Public Class TrendsMenuItems
                                   Optional CallBack As Action = Nothing) As Integer
 
         Items.Add(New TrendsMenuItem With {.Text = sCaption, .NumericKey = lItemData, .Code = sKey, .ParentIndex = lParentIndex, .IconSize = lIconSize, .IconKey = lIconKey, .CheckBox = bCheckBox})
-
+        Return Items.Count - 1
 
     End Function
 

@@ -166,7 +166,7 @@ Public Class UserPermission
                 End Using
             End Using
         Catch ex As Exception
-            Logger.Here().Error("Error getting Menu Access dataset.", ex)
+            Logger.Here().Error(ex, "Error getting Menu Access dataset.")
         End Try
 
         Return returnVAlue
@@ -309,7 +309,7 @@ Public Class UserPermission
         Catch ex As Exception
             ' Returns the items accepted before the failure. The globals keep any True set in the
             ' loop and are not reset.
-            Logger.Here().Error("Error Removing Menu Items based on permissions datasets.", ex)
+            Logger.Here().Error(ex, "Error Removing Menu Items based on permissions datasets.")
             Return returnVAlue
         End Try
 
@@ -338,7 +338,7 @@ Public Class UserPermission
             ' Set only when the whole list was built without an exception.
             TrendsGlobals.GlobalVars.MICRlic = True
         Catch ex As Exception
-            Logger.Here().Error("Error building TrendsMenuPermissionItem list.", ex)
+            Logger.Here().Error(ex, "Error building TrendsMenuPermissionItem list.")
             Return
         End Try
     End Sub
