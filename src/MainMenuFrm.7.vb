@@ -36,7 +36,6 @@ Partial Class MainMenuFrm
             '******************************************************************************
 
             Dim x As Integer
-            Dim sSearchCode As String
             Dim SqlStr As String
             Dim sItemClickedTag As TrendsMenuItem
 
