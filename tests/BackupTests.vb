@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 
-''' <summary>Backups, restore and updates (job 32): CYBELIOBackupfrm, CybelioBackupService and UpdateClass with their stand-ins.</summary>
+''' <summary>Backups, restore and updates: CYBELIOBackupfrm, CybelioBackupService and UpdateClass with their stand-ins.</summary>
 Public Class BackupTests
     Friend Const Support As String = "INSERT INTO passwrds (PASS_autoinc_key, PASS_name, PASS_password, EMPL_autoinc_key) VALUES (32, 'support', 'support', 1)"
 
@@ -63,7 +63,7 @@ Public Class BackupTests
     End Function
 
     ''' <summary>
-    ''' Job 32: Perform Local Backup sends a workstation request to the running service, shows its
+    ''' Perform Local Backup sends a workstation request to the running service, shows its
     ''' progress, says "Backup Completed!" and a copy of the catalog's file is in the backup folder.
     ''' </summary>
     <Fact>
@@ -79,7 +79,7 @@ Public Class BackupTests
     End Sub
 
     ''' <summary>
-    ''' Job 32: Send Offsite Backup sends an offsite request, the service's copy goes to its offsite
+    ''' Send Offsite Backup sends an offsite request, the service's copy goes to its offsite
     ''' folder and the system's last offsite time (shown by About) is stamped.
     ''' </summary>
     <Fact>
@@ -93,7 +93,7 @@ Public Class BackupTests
     End Sub
 
     ''' <summary>
-    ''' Job 27: Exit Trends while the backup window is open closes that window too and ends the
+    ''' Exit Trends while the backup window is open closes that window too and ends the
     ''' program, with no error box.
     ''' </summary>
     <Fact>
@@ -167,7 +167,7 @@ Public Class BackupTests
     End Function
 
     ''' <summary>
-    ''' Job 32: Restore Database starts the service client with the server, the catalog and the
+    ''' Restore Database starts the service client with the server, the catalog and the
     ''' system left locked, and the program ends. As the program ends its process, the menu is
     ''' clicked in a child run of this test.
     ''' </summary>
@@ -222,7 +222,7 @@ Public Class BackupTests
     End Sub
 
     ''' <summary>
-    ''' Job 32: Trends Update starts the update client beside the program with the product and the
+    ''' Trends Update starts the update client beside the program with the product and the
     ''' school, stamps the last update time and closes the program.
     ''' </summary>
     <Fact>
@@ -236,7 +236,7 @@ Public Class BackupTests
     End Sub
 
     ''' <summary>
-    ''' Job 32: a query script for this product and school left in the program's folder is applied
+    ''' A query script for this product and school left in the program's folder is applied
     ''' at the next sign-in, then deleted.
     ''' </summary>
     <Fact>

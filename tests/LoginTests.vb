@@ -1,7 +1,7 @@
 Imports System.Runtime.CompilerServices
 Imports System.Reflection
 
-''' <summary>The login screen (jobs 5-12), started as the program starts it (Module1.NewMain).</summary>
+''' <summary>The login screen, started as the program starts it (Module1.NewMain).</summary>
 Public Class LoginTests
 
     ''' <summary>

@@ -1,7 +1,7 @@
 Imports System.Reflection
 Imports System.Drawing
 
-''' <summary>The menu bar and the main menu (jobs 13-28), reached by signing in as the program starts.</summary>
+''' <summary>The menu bar and the main menu, reached by signing in as the program starts.</summary>
 Public Class MenuBarTests
 
     Private Const Support As String = "INSERT INTO passwrds (PASS_autoinc_key, PASS_name, PASS_password, EMPL_autoinc_key, PASS_grp_autoinc_key, PASS_acct_grp_autoinc_key, PASS_All_Acct_Codes, PASS_BackupConverter, PASS_UserBadLoginAttempts, PASS_UserLocked, MFA_Method) VALUES (32, 'support', 'support', 1, 0, 0, 0, 0, 0, 0, 0)"
@@ -181,7 +181,7 @@ Public Class MenuBarTests
     End Sub
 
     ''' <summary>
-    ''' Job 26: the bar's start-up sync (doSyncRoutines) links each account transaction without a budget
+    ''' The bar's start-up sync (doSyncRoutines) links each account transaction without a budget
     ''' to the budget row of its year whose code is its budgeted dimensions' values (a new row when none
     ''' has it), drops the budget rows it made that no account uses (a user's budget row stays), fills the
     ''' system year's empty job rows from the year before, drops the duplicate job details, and logs no error.
@@ -308,7 +308,7 @@ Public Class MenuBarTests
     End Sub
 
     ''' <summary>
-    ''' Job 26: the bar applies a dimension file that changed since the last update, here at
+    ''' The bar applies a dimension file that changed since the last update, here at
     ''' 21:15 after an update at 13:00 the same day. System 1 counts as an archive, which gets none.
     ''' </summary>
     <Fact>
@@ -331,7 +331,7 @@ Public Class MenuBarTests
     End Sub
 
     ''' <summary>
-    ''' Job 23: on every third tick of the bar's timer, the oldest unsent check register is written to
+    ''' On every third tick of the bar's timer, the oldest unsent check register is written to
     ''' the warrant file, uploaded by SFTP (the local sshd, as the account .ci/run makes) and flagged
     ''' sent.
     ''' </summary>
@@ -379,7 +379,7 @@ Public Class MenuBarTests
     End Sub
 
     ''' <summary>
-    ''' Job 18: File Locations shows the Trends, CYBELIO and treasury folders in Explorer (the
+    ''' File Locations shows the Trends, CYBELIO and treasury folders in Explorer (the
     ''' stand-in, found as on Windows in the folder the program starts in), making them if missing.
     ''' </summary>
     <Fact>
@@ -440,7 +440,7 @@ Public Class MenuBarTests
     End Sub
 
     ''' <summary>
-    ''' Job 24: the support administrator's crown lists the other users with their roles, after the
+    ''' The support administrator's crown lists the other users with their roles, after the
     ''' CYBELIO Admin row, for "Login With Selected User".
     ''' </summary>
     <Fact>
@@ -460,7 +460,7 @@ Public Class MenuBarTests
     End Sub
 
     ''' <summary>
-    ''' Jobs 9 and 24: "Login With Selected User" on the crown signs in as that user; the new bar
+    ''' "Login With Selected User" on the crown signs in as that user; the new bar
     ''' comes up, its menu opens on a click, and its Exit Trends ends the session.
     ''' </summary>
     <Fact>

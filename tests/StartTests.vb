@@ -1,4 +1,4 @@
-''' <summary>The program's start (jobs 1-4): Module1.NewMain as App.Run calls it.</summary>
+''' <summary>The program's start: Module1.NewMain as App.Run calls it.</summary>
 Public Class StartTests
 
     ''' <summary>Mono's InputBox is a plain Form holding one TextBox; this answers it.</summary>
@@ -75,7 +75,7 @@ Public Class StartTests
         End Try
     End Sub
 
-    ''' <summary>Job 4: a copy of the newer Trends.exe that fails (here not on a locked file) goes on to the login.</summary>
+    ''' <summary>A copy of the newer Trends.exe that fails (here not on a locked file) goes on to the login.</summary>
     <Fact>
     Public Sub AFailedCopyOfTrendsExeGoesOnToTheLogin()
         Dim server = Path.Combine(Path.GetTempPath(), "trends-server-" & Guid.NewGuid().ToString("N"))
@@ -91,7 +91,7 @@ Public Class StartTests
     End Sub
 
     ''' <summary>
-    ''' Job 28: closing the splash screen returns when an exit has already taken it away (the update
+    ''' Closing the splash screen returns when an exit has already taken it away (the update
     ''' at sign-in exits while the splash is up) instead of waiting for it for ever.
     ''' </summary>
     <Fact>
@@ -130,7 +130,7 @@ Public Class StartTests
         End Using
     End Function
 
-    ''' <summary>Job 27: a shutdown from the bar (a lockdown, set in the database) ends the program's process.</summary>
+    ''' <summary>A shutdown from the bar (a lockdown, set in the database) ends the program's process.</summary>
     <Fact>
     Public Sub ProgramEndsWhenTheBarShutsDown()
         Dim bl = FreshCatalog(ExampleData())
@@ -138,7 +138,7 @@ Public Class StartTests
     End Sub
 
     ''' <summary>
-    ''' Job 6: with the last update more than 7 days old, the sign-in starts the update client and
+    ''' With the last update more than 7 days old, the sign-in starts the update client and
     ''' the program ends, instead of waiting for the splash screen that its exit took away.
     ''' </summary>
     <Fact>
@@ -152,7 +152,7 @@ Public Class StartTests
     End Sub
 
     ''' <summary>
-    ''' Job 31: the Superintendent Screen's Load fails with no budget rows; the error is logged and
+    ''' The Superintendent Screen's Load fails with no budget rows; the error is logged and
     ''' the program goes on, its session kept, until the bar's Exit Trends ends it.
     ''' </summary>
     <Fact>

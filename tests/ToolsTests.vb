@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports System.Text.RegularExpressions
 
-''' <summary>The tools (jobs 29-31): SQL tool, User Status, Superintendent screen.</summary>
+''' <summary>The tools: SQL tool, User Status, Superintendent screen.</summary>
 Public Class ToolsTests
     Private Const Support As String = "INSERT INTO passwrds (PASS_autoinc_key, PASS_name, PASS_password, EMPL_autoinc_key) VALUES (32, 'support', 'support', 1)"
 
@@ -35,7 +35,7 @@ Public Class ToolsTests
 
     Private Const Duplicate As String = "INSERT INTO Trtmt_Eyear_Prat (TReyPR_Fisyr, EMPL_autoinc_key, PRAT_autoinc_key, TReyer_autoinc_key, TReyPR_Type, TReyPR_Hours) VALUES (2027, 1, 1, 1, 'A', 8)"
 
-    ''' <summary>Job 29: the SQL tool's table list, columns, statements, export and maintenance.</summary>
+    ''' <summary>The SQL tool's table list, columns, statements, export and maintenance.</summary>
     <Fact>
     Public Sub SqlToolStatementsRunOnTheServer()
         Dim bl = FreshCatalog(ExampleData().Concat({Duplicate, Duplicate, Duplicate, Duplicate.Replace("'A'", "'B'")}).ToArray())
@@ -90,7 +90,7 @@ Public Class ToolsTests
     End Sub
 
     ''' <summary>
-    ''' Job 29: Scramble, run as SQLFrm runs it, swaps the SSN digits in pairs, gives each employee new
+    ''' Scramble, run as SQLFrm runs it, swaps the SSN digits in pairs, gives each employee new
     ''' names from the lists of their sex, rebuilds the payroll vendors and check payees from them and
     ''' sets school number 1 in every table that has one.
     ''' </summary>
@@ -199,7 +199,7 @@ Public Class ToolsTests
     End Function
 
     ''' <summary>
-    ''' Job 30: User Status lists the signed-in users, cleans records older than a day and gives a
+    ''' User Status lists the signed-in users, cleans records older than a day and gives a
     ''' ticked user's session the log-off code (45) that user's bar reads.
     ''' </summary>
     <Fact>
@@ -235,7 +235,7 @@ Public Class ToolsTests
     End Function
 
     ''' <summary>
-    ''' Job 31: the Superintendent screen opens on the latest year with all funds, shows the four
+    ''' The Superintendent screen opens on the latest year with all funds, shows the four
     ''' totals and the balance, and its meters follow the chosen fund (green: share used; red: the
     ''' budget's share of an overspent amount); unticking AP leaves the payroll objects (100-299).
     ''' </summary>
