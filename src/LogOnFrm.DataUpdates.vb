@@ -296,17 +296,17 @@ Partial Class LogOnFrm
             txtC1Username.Text = txtC1Username.Tag.ToString
             txtC1Password.Text = txtC1Password.Tag.ToString
 
-            Dim tempGrp As String = Label1.Tag.ToString
+            Dim tagText As String = Label1.Tag.ToString
             Dim tempVal As Integer = GlobalVars.UserGrpID
             ' Integer.TryParse writes 0 when the Tag is not a whole number, so in that case the
             ' group ID becomes 0 and does not keep its previous value.
-            Integer.TryParse(tempGrp, tempVal)
+            Integer.TryParse(tagText, tempVal)
             GlobalVars.UserGrpID = tempVal
 
-            tempGrp = C1PictureBox1.Tag.ToString
+            tagText = C1PictureBox1.Tag.ToString
             tempVal = GlobalVars.UserID
             ' The same rule applies here: a non-numeric Tag sets UserID to 0.
-            Integer.TryParse(tempGrp, tempVal)
+            Integer.TryParse(tagText, tempVal)
             GlobalVars.UserID = tempVal
 
             btnC1Login.PerformClick()

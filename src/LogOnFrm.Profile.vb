@@ -253,31 +253,31 @@ Partial Friend Class LogOnFrm
     Private Sub FillRegSettings()
 
         Dim strQuery As String
-        Dim aDapter As DataTableReader
+        Dim reader As DataTableReader
 
         Using dbAccess = New DataAccess(logger)
 
             strQuery = "Select * from SYS_INFO"
-            aDapter = dbAccess.GetDataTable(strQuery, Nothing, 120).CreateDataReader()
+            reader = dbAccess.GetDataTable(strQuery, Nothing, 120).CreateDataReader()
 
-            If aDapter.Read Then
+            If reader.Read Then
 
-                GlobalVars.SysIdName = aDapter.Item("sysi_name").ToString()
+                GlobalVars.SysIdName = reader.Item("sysi_name").ToString()
                 GlobalVars.SystemSMTPFrom = GlobalVars.SysIdName
 
-                Dim sysIdNum As String = aDapter("SYSI_id_num")
+                Dim sysIdNum As String = reader("SYSI_id_num")
                 Dim intSysId = 0
                 ' TryParse leaves 0 when the column text is not numeric; the fiscal year and
                 ' engine type below work the same way.
                 Int32.TryParse(sysIdNum, intSysId)
                 GlobalVars.SysIdNum = intSysId
 
-                Dim sysFiscalYear As String = aDapter("SYSI_fisyr")
+                Dim sysFiscalYear As String = reader("SYSI_fisyr")
                 Dim shortSysFiscalYear As Short = 0
                 Int16.TryParse(sysFiscalYear, shortSysFiscalYear)
                 GlobalVars.SysFiscalYear = shortSysFiscalYear
 
-                Dim sqlEngine As String = aDapter("sysi_engine_type")
+                Dim sqlEngine As String = reader("sysi_engine_type")
                 Dim sqlEngineType As Short = 0
                 Int16.TryParse(sqlEngine, sqlEngineType)
                 GlobalVars.SqlEngineType = sqlEngineType
@@ -304,17 +304,17 @@ Partial Friend Class LogOnFrm
 
         Dim LastUpdate As Date
         Dim query As String
-        Dim aDapter As DataTableReader
+        Dim reader As DataTableReader
 
 
         Using dbAccess = New DataAccess(logger)
 
             query = "Select * from SYS_INFO"
-            aDapter = dbAccess.GetDataTable(query, Nothing, 120).CreateDataReader()
+            reader = dbAccess.GetDataTable(query, Nothing, 120).CreateDataReader()
 
-            If aDapter.Read Then
+            If reader.Read Then
 
-                LastUpdate = Date.Parse(aDapter.Item("Sysi_Last_FTP_Update").ToString())
+                LastUpdate = Date.Parse(reader.Item("Sysi_Last_FTP_Update").ToString())
                 ' Counts day boundaries crossed; a last update 10 days ago gives 10, which passes
                 ' the more-than-7 test.
                 GlobalVars.TotFTPDays = DateDiff(DateInterval.Day, LastUpdate, Date.Now)

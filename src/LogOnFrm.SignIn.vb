@@ -210,7 +210,7 @@ Partial Friend Class LogOnFrm
             End If
 
             ' User Has Been Authenticated. Save Login Name And Current Month To Registry For Future Login
-            Dim LoginmyBirthdayCheck As Date
+            Dim birthDate As Date
             GlobalVars.HasAllFunds = False
 
             selectSQL = "Select PASS_All_Acct_Codes, PASS_autoinc_key, PASS_Grp_Autoinc_key, pass_backupconverter, EMPL_LName, EMPL_FName, EMPV_Birth_Date from EMPL_Recs, passwrds, EMPL_Private where EMPL_Recs.EMPL_autoinc_key = Passwrds.EMPL_autoinc_key and EMPL_Recs.EMPL_autoinc_key = EMPL_Private.EMPL_autoinc_key AND Pass_Name = @Pass_Name"
@@ -225,8 +225,8 @@ Partial Friend Class LogOnFrm
                 Boolean.TryParse(CStr(CBool(DR("PASS_All_Acct_Codes"))), GlobalVars.HasAllFunds)
                 If Not IsDBNull(DR("empv_birth_date")) Then
 
-                    Date.TryParse(CStr(CDate(DR("empv_birth_date"))), LoginmyBirthdayCheck)
-                    myBirthdayCheck = LoginmyBirthdayCheck.ToString("M")
+                    Date.TryParse(CStr(CDate(DR("empv_birth_date"))), birthDate)
+                    myBirthdayCheck = birthDate.ToString("M")
                 End If
                 If myBirthdayCheck <> "" Then
                     If Now.ToString("M") = myBirthdayCheck Then
