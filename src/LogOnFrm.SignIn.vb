@@ -440,7 +440,7 @@ Partial Friend Class LogOnFrm
 
                         SaveSettingDB("Trends", "Settings", "PayInProgress", "0")
                     End If
-                    GlobalVars.ImmediateAction = 0
+                    GlobalVars.ImmediateAction = TrendsAction.NONE
                     FileClose()
                     checkSQLVersion()
                     checkProgrammabilitySQL()
