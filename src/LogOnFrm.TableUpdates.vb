@@ -337,8 +337,7 @@ Partial Friend Class LogOnFrm
            "or prin_Supl_tax = 10"
             ' Read is true if any row still holds the marker in either column. Both columns are
             ' then rewritten on every row, including a column that was already set.
-            Dim countRsp = da.GetDataTable(ssql, Nothing, 120).CreateDataReader.Read()
-            If (countRsp = True) Then
+            If (da.GetDataTable(ssql, Nothing, 120).CreateDataReader.Read() = True) Then
                 ' Special payroll is 1 when SysIdNum appears in SpecialPayrollSchools, and 0
                 ' otherwise.
                 If (GlobalVars.SpecialPayrollSchools.Where(Function(s) s.Equals(GlobalVars.SysIdNum)).Count > 0) Then
