@@ -342,7 +342,7 @@ Public Class TdsReader
     Private Function Money(len As Integer) As Double
         If len = 4 Then Return Int() / 10000.0
         Dim high = CLng(Int())
-        Dim low = CLng(CUInt(Int() And &HFFFFFFFFL))
+        Dim low = Int() And &HFFFFFFFFL
         Return ((high << 32) Or low) / 10000.0
     End Function
 
@@ -352,7 +352,7 @@ Public Class TdsReader
             Return SqlValues.Format(New Date(1900, 1, 1).AddDays(days).AddMinutes(minutes))
         End If
         Dim d = Int()
-        Dim ticks = CLng(CUInt(Int() And &HFFFFFFFFL))
+        Dim ticks = Int() And &HFFFFFFFFL
         Return SqlValues.Format(New Date(1900, 1, 1).AddDays(d).AddMilliseconds(Math.Round(ticks / 0.3)))
     End Function
 
