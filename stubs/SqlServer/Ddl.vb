@@ -206,9 +206,8 @@ Partial Public Class Session
         End While
         Dim idx = toks(k + 1).Text
         Dim tn = TableName(toks, k + 3)
-        Dim closeAt As Integer
-        Dim cols = SplitTop(toks, tn.Item2 + 1, Close(toks, tn.Item2)).Select(Function(r) Translator.Quote(toks(r(0)).Text) & If(r(1) > r(0) + 1, " " & toks(r(0) + 1).Text, "")).ToList()
-        closeAt = Close(toks, tn.Item2)
+        Dim closeAt = Close(toks, tn.Item2)
+        Dim cols = SplitTop(toks, tn.Item2 + 1, closeAt).Select(Function(r) Translator.Quote(toks(r(0)).Text) & If(r(1) > r(0) + 1, " " & toks(r(0) + 1).Text, "")).ToList()
         Dim where = ""
         Dim w = closeAt + 1
         If w < toks.Count AndAlso toks(w).IsWord("INCLUDE") Then w = Close(toks, w + 1) + 1
