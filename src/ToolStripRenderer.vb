@@ -167,8 +167,7 @@ Public Class MenuStripRenderer
    Protected Overrides Sub OnRenderMenuItemBackground(e As ToolStripItemRenderEventArgs)
       Dim bounds As New Rectangle(Point.Empty, e.Item.Size)
       If e.Item.Selected Then
-         Dim colorItemSelected As Color = Me.Highlight
-         Using brush As New SolidBrush(colorItemSelected)
+         Using brush As New SolidBrush(Me.Highlight)
             e.Graphics.FillRectangle(brush, bounds)
          End Using
       Else

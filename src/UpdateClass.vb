@@ -74,8 +74,7 @@ Public Class UpdateClass
         Try
             Dim foundFiles = d.EnumerateFiles(srcFilePattern).OrderBy(Function(f) f.CreationTime).Select(Function(f) f.Name)
             For Each fs As String In foundFiles
-                Dim fq As String = Path.Combine(d.FullName, fs)
-                lstFiles.Add(fq)
+                lstFiles.Add(Path.Combine(d.FullName, fs))
 
             Next
 
@@ -104,8 +103,7 @@ Public Class UpdateClass
             Using sr As StreamReader = New StreamReader(scriptPath)
                 query = sr.ReadToEnd
             End Using
-            Dim result = ApplyQuery(query)
-            Return result
+            Return ApplyQuery(query)
         Catch ex As Exception
             logger.Here.Error(ex, "ApplySQLScript.")
         End Try

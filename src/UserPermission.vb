@@ -352,16 +352,13 @@ Public Class UserPermission
         Dim returnVAlue As String
 
         If middle = 0 Then
-            Dim result As TopLevelMenus = CType(top, TopLevelMenus)
             ' An undefined value gives Nothing from Enum.GetName, so that entry matches no menu
             ' item.
-            returnVAlue = System.Enum.GetName(GetType(TopLevelMenus), result)
+            returnVAlue = System.Enum.GetName(GetType(TopLevelMenus), CType(top, TopLevelMenus))
         ElseIf bottom = 0 Then
-            Dim result1 As MiddleLevelMenus = CType(middle, MiddleLevelMenus)
-            returnVAlue = System.Enum.GetName(GetType(MiddleLevelMenus), result1)
+            returnVAlue = System.Enum.GetName(GetType(MiddleLevelMenus), CType(middle, MiddleLevelMenus))
         Else
-            Dim result2 As BottomLevelMenus = CType(bottom, BottomLevelMenus)
-            returnVAlue = System.Enum.GetName(GetType(BottomLevelMenus), result2)
+            returnVAlue = System.Enum.GetName(GetType(BottomLevelMenus), CType(bottom, BottomLevelMenus))
         End If
 
         Return returnVAlue

@@ -14,9 +14,7 @@ Namespace Configuration
                 .WriteTo.Debug(LogEventLevel.Debug, "[{Timestamp:HH:mm:ss} {Level:u3}] {Message:lj}{NewLine}{Exception}") _
                 .WriteTo.File($"{System.Diagnostics.Process.GetCurrentProcess().ProcessName}_.log",
                              LogEventLevel.Error, templateFile)
-            Dim build = config.CreateLogger()
-
-            Return build
+            Return config.CreateLogger()
         End Function
 
     End Module
