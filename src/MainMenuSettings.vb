@@ -72,7 +72,7 @@ Public NotInheritable Class MainMenuSettings
 		HideDelay = CInt(GetSettingDB("Trends", "MenuSettings", "HideDelay", "30"))
 		HideIncrement = CInt(GetSettingDB("Trends", "MenuSettings", "HideIncrement", "2"))
 		NotificationFlash = CBool(GetSettingDB("Trends", "MenuSettings", "NotificationFlash", "True"))
-		NotificationIconColor = CStr(GetSettingDB("Trends", "MenuSettings", "NotificationIconColor", "Green"))
+		NotificationIconColor = GetSettingDB("Trends", "MenuSettings", "NotificationIconColor", "Green")
 		FlashIncrement = CInt(GetSettingDB("Trends", "MenuSettings", "FlashIncrement", "2"))
 		NotificationSound = CBool(GetSettingDB("Trends", "MenuSettings", "NotificationSound", "False"))
 		HideHeight = 3
