@@ -189,10 +189,10 @@ Public Class MenuStripRenderer
 
       Dim bounds As New Rectangle(location, size)
 
-      Using ForeColor = New Pen(Me.ForeColor, 2)
+      Using pen = New Pen(Me.ForeColor, 2)
 
          ' Draws a right-pointing chevron: top-left, then middle-right, then bottom-left.
-         e.Graphics.DrawLines(ForeColor, New Point() {
+         e.Graphics.DrawLines(pen, New Point() {
                      New Point(bounds.Left, bounds.Top),
                      New Point(bounds.Right, CInt(bounds.Top + (bounds.Height / 2.0))),
                      New Point(bounds.Left, bounds.Top + bounds.Height)
@@ -206,10 +206,10 @@ Public Class MenuStripRenderer
       ' Shrinks the box by 4 pixels on each side and 6 on top and bottom. A 16x16 image area
       ' becomes 8x4.
       bounds.Inflate(-4, -6)
-      Using ForeColor = New Pen(Me.ForeColor, 2)
+      Using pen = New Pen(Me.ForeColor, 2)
          ' Draws a tick: from left at mid-height, down to one third across at the bottom, then up
          ' to the top-right.
-         e.Graphics.DrawLines(ForeColor, New Point() {
+         e.Graphics.DrawLines(pen, New Point() {
                            New Point(bounds.Left, CInt(bounds.Bottom - (bounds.Height / 2.0))),
                            New Point(CInt(bounds.Left + (bounds.Width / 3.0)), bounds.Bottom),
                            New Point(bounds.Right, bounds.Top)
