@@ -224,7 +224,7 @@ Public Module MenuBuilder
 
 
                 If GlobalVars.UserProfile >= 1 Then
-                    menuItems.Add(New TrendsMenuItem("More Options", Enums.MidMenus.MoreOptions, Enums.TopMenus.Utilities, 0, 0, 9, False, OtherOptions, 0, 0, "Other", "", "", ""))
+                    menuItems.Add(New TrendsMenuItem("More Options", Enums.MidMenus.MoreOptions, Enums.TopMenus.Utilities, 0, 0, 9, False, OtherOptionsIcon, 0, 0, "Other", "", "", ""))
 
                     menuItems.Add(New TrendsMenuItem("Export Screen", Enums.MidMenus.DisplayCurrentUsers, Enums.MidMenus.MoreOptions, 0, 9600000, 3, False, ReportsIcon, 0, 1, "ExportScreen", "", "", ""))
 
@@ -329,7 +329,7 @@ Public Module MenuBuilder
             menuItems.Add(New TrendsMenuItem("Change Login Password", Enums.MidMenus.ChangeLoginPassword, Enums.TopMenus.Utilities, 0, 0, 6, False, ChangeLoginPasswordIcon, 0, 2, "ChgLoginPassFrm", "", "", ""))
 
             If GlobalVars.UserProfile >= 1 Then
-                menuItems.Add(New TrendsMenuItem("More Options", Enums.MidMenus.MoreOptions, Enums.TopMenus.Utilities, 0, 0, 3, False, OtherOptions, 0, 0, "Other", "", "", ""))
+                menuItems.Add(New TrendsMenuItem("More Options", Enums.MidMenus.MoreOptions, Enums.TopMenus.Utilities, 0, 0, 3, False, OtherOptionsIcon, 0, 0, "Other", "", "", ""))
                 menuItems.Add(New TrendsMenuItem("Export Screen", Enums.MidMenus.DisplayCurrentUsers, Enums.MidMenus.MoreOptions, 0, 9600000, 3, False, ReportsIcon, 0, 1, "ExportScreen", "", "", ""))
                 menuItems.Add(New TrendsMenuItem("User Status", Enums.MidMenus.DisplayCurrentUsers, Enums.MidMenus.MoreOptions, 0, 0, 4, False, PayrollReportsIcon, 0, 2, "FrmUserStatus", "", "", ""))
             End If
@@ -517,7 +517,7 @@ Public Module MenuBuilder
         End Get
 
     End Property
-    Private ReadOnly Property OtherOptions As String
+    Private ReadOnly Property OtherOptionsIcon As String
         Get
             If Themes.CurrentTheme.IconColor = Themes.ThemeIconColor.White Then Return "MenuVertical32White_32" Else Return "MenuVertical32Black_32"
 
