@@ -1111,11 +1111,11 @@ Friend Class SQLFrm
                        AND
                        ips.index_id = i.index_id
                     ORDER BY page_count DESC,avg_fragmentation_in_percent DESC;"
-            Using aR As DataAccess = New DataAccess(logger)
+            Using g_Data As DataAccess = New DataAccess(logger)
 
                 If queryText.ToLower.StartsWith("select") Then
                     lblTotalRecords.Text = "Fetching data..."
-                    sqlResult = aR.GetDataTable(queryText, Nothing, 1800)
+                    sqlResult = g_Data.GetDataTable(queryText, Nothing, 1800)
                     btnSaveResultsToFile.Enabled = sqlResult.Rows.Count > 0
 
                     dgvQuery.DataSource = Nothing
@@ -1134,7 +1134,7 @@ Friend Class SQLFrm
                     lblTotalRecords.Text = $"Total Records: {sqlResult.Rows.Count}"
                 Else
                     lblTotalRecords.Text = "Executing command..."
-                    aR.ExecuteCommand(queryText, Nothing, 1800)
+                    g_Data.ExecuteCommand(queryText, Nothing, 1800)
                     lblTotalRecords.Text = "Command executed successfully."
                 End If
             End Using
@@ -1173,7 +1173,7 @@ Friend Class SQLFrm
             ' sqlStatements comes from a plain text split: every ';' ends a statement, even one
             ' inside a quoted literal or a comment, and empty pieces are dropped. Example: "select
             ' 1; update t set x = 1; select 2" runs three statements in order.
-            Using aR As DataAccess = New DataAccess(logger)
+            Using g_Data As DataAccess = New DataAccess(logger)
 
                 ' Execute each SQL statement
                 For Each sqlStatement As String In sqlStatements
@@ -1187,7 +1187,7 @@ Friend Class SQLFrm
                         ' after "select 1; select 2" only the result of select 2 is shown. A later
                         ' non-SELECT changes the label but leaves the grid alone.
                         lblTotalRecords.Text = "Fetching data..."
-                        sqlResult = aR.GetDataTable(sqlStatement, Nothing, 1800)
+                        sqlResult = g_Data.GetDataTable(sqlStatement, Nothing, 1800)
                         ' A Nothing result leaves both grids as they were and only resets the
                         ' label.
                         If sqlResult IsNot Nothing Then
@@ -1217,7 +1217,7 @@ Friend Class SQLFrm
                         If Not String.IsNullOrWhiteSpace(sqlStatement) Then
                             lblTotalRecords.Text = "Executing command..."
                             ' This runs on its own connection, opened and closed for this one
-                            ' statement, not on aR. A USE, a SET option or a #temp table created
+                            ' statement, not on g_Data. A USE, a SET option or a #temp table created
                             ' by one non-SELECT statement does not carry into the next statement
                             ' or into the SELECTs.
                             Dim rowsAffected As Integer = ExecuteSqlAndReturnRowsAffected(sqlStatement, 1800)
