@@ -79,11 +79,11 @@ Friend Class CYBELIOBackupfrm
         End If
         If GlobalVars.ServiceCatalog > 0 Then
             service = New CybelioBackupService(businessLogic)
-            Dim isActive = CheckBackupService()
+            Dim serviceMessage = CheckBackupService()
             ' A non-empty message means the service is unreachable or stale, and the form closes
             ' from Load.
-            If isActive <> "" Then
-                MsgBox(isActive, vbInformation, "Trends")
+            If serviceMessage <> "" Then
+                MsgBox(serviceMessage, vbInformation, "Trends")
                 Me.Close()
             Else
                 SetupFormService()
@@ -266,17 +266,17 @@ Friend Class CYBELIOBackupfrm
     End Function
 
     Sub shellServiceClientInterface(ByVal unlocked As Boolean, Optional ByVal override As Boolean = False)
-        Dim m_EnableStr As String
-        Dim m_CloudStr As String
+        Dim clientPath As String
+        Dim clientArgs As String
 
-        Dim EnableInt As Int32
+        Dim LockedInt As Int32
         Dim CloudInt As Int32
 
         ' Locked is the inverse of unlocked: True sends 0.
         If unlocked = True Then
-            EnableInt = 0
+            LockedInt = 0
         Else
-            EnableInt = 1
+            LockedInt = 1
         End If
 
         If modSettings.IsOnCloud = True Then
@@ -286,21 +286,21 @@ Friend Class CYBELIOBackupfrm
         End If
         Dim servername As String = modSettings.GetSettingXml("Trends", "Settings", "ServerName", "")
         Dim trendsCatalog As String = modSettings.GetSettingXml("Trends", "Settings", "WorkingDB", "TrendsSQL")
-        m_EnableStr = Path.Combine(GlobalVars.WrkDir, "CYBELIO Server Client.exe")
+        clientPath = Path.Combine(GlobalVars.WrkDir, "CYBELIO Server Client.exe")
         ' Arguments are not quoted, e.g. "-Host:SRV -Catalog:TrendsSQL -Action:1 -Product:3
         ' -Locked:0 -Cloud:1". A server or catalog name with a space would split into separate
         ' arguments.
-        m_CloudStr = "-Host:" & servername
-        m_CloudStr = m_CloudStr & " -Catalog:" & trendsCatalog
-        m_CloudStr = m_CloudStr & " -Action:1"
-        m_CloudStr = m_CloudStr & " -Product:3"
-        m_CloudStr = m_CloudStr & " -Locked:" & EnableInt
-        m_CloudStr = m_CloudStr & " -Cloud:" & CloudInt
+        clientArgs = "-Host:" & servername
+        clientArgs = clientArgs & " -Catalog:" & trendsCatalog
+        clientArgs = clientArgs & " -Action:1"
+        clientArgs = clientArgs & " -Product:3"
+        clientArgs = clientArgs & " -Locked:" & LockedInt
+        clientArgs = clientArgs & " -Cloud:" & CloudInt
 
-        If System.IO.File.Exists(m_EnableStr) Then
+        If System.IO.File.Exists(clientPath) Then
             ' End stops the process at once, so no FormClosing or Closing handler runs after the
             ' client starts.
-            Process.Start(m_EnableStr, m_CloudStr)
+            Process.Start(clientPath, clientArgs)
             End
         Else
             MessageBox.Show("CYBELIO Server Client doesn't exist at given path, please run an update.")
