@@ -76,7 +76,7 @@ Public Class SettingsForm
 
         ' The menu caption is written only when a friendly name is set.
         If GlobalVars.SysFriendlyName <> "" Then
-            SaveSettingDB("Trends", "MenuSettings", "MenuButtonText", String.Format("{0}", GlobalVars.SysFriendlyName))
+            SaveSettingDB("Trends", "MenuSettings", "MenuButtonText", GlobalVars.SysFriendlyName)
         End If
 
         ' Requires an open form named MainMenuFrm.
