@@ -35,7 +35,6 @@ Friend Class DBSettingsFrm
 
     Function GetDBConnectSettings(ByRef ServerNM As String) As String
         TrendsGlobals.GlobalVars.ServerPath = GetSettingDB("Trends", "Settings", "ServerPath", "None")
-        Dim DBSetting As String = ""
         txtServerName.Text = ServerNM
         txtServerName.Tag = ServerNM
         txtServerName.Enabled = True
@@ -43,8 +42,7 @@ Friend Class DBSettingsFrm
 		Label2.Text = TrendsGlobals.GlobalVars.ServerPath.ToUpper()
 		ShowDialog()
         ' Returned even after Cancel. Only Tag ("99") tells the two cases apart.
-        DBSetting = Trim(txtServerName.Text)
-        Return DBSetting
+        Return Trim(txtServerName.Text)
     End Function
 
     Private Sub SetTheme()
