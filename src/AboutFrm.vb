@@ -16,7 +16,7 @@ Friend Class AboutFrm
         Me.businessLogic = businessLogic
         logger = businessLogic.Logger.ForContext(Of AboutFrm)()
     End Sub
-    Private Sub btnOK_Click(eventSender As Object, eventArgs As EventArgs) Handles btnClose.Click
+    Private Sub btnClose_Click(eventSender As Object, eventArgs As EventArgs) Handles btnClose.Click
         Me.Close()
     End Sub
 
