@@ -68,7 +68,7 @@ Public Class CybelioBackupService
 			result = l_ConnectionString
 		Else
 			serverName = modSettings.GetSettingXml("Trends", "Settings", "ServerName", "None")
-			result = String.Format(String.Format("Server={0}; Database={1}; User ID=sa; Password=YOUR_PASSWORD; Application Name=CYBELIOBackupService; Connect Timeout=30", serverName, serviceDBName))
+			result = String.Format("Server={0}; Database={1}; User ID=sa; Password=YOUR_PASSWORD; Application Name=CYBELIOBackupService; Connect Timeout=30", serverName, serviceDBName)
 		End If
 		Return result
 	End Function
