@@ -25,11 +25,11 @@ Friend Class CYBELIOBackupfrm
             ' BackupType 0 (workstation) maps to 1003 and 1 (offsite) to 1002. Anything else gives
             ' 0, which is then cast to RequestIds.
             If BackupType = 0 Then
-                Return 1003
+                Return CybelioBackupService.RequestIds.Workstation
             ElseIf BackupType = 1 Then
-                Return 1002
+                Return CybelioBackupService.RequestIds.offsite
             Else
-                Return 0
+                Return CybelioBackupService.RequestIds.None
             End If
         End Get
     End Property
