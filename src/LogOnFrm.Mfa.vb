@@ -21,7 +21,7 @@ Partial Friend Class LogOnFrm
         MFA_Method = 0
         GlobalVars.CYBELIOLoggedInAsUser = True
         If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then txtC1Password.Text = dt.Rows(0)("Pass_Password").ToString
-        btnOK_Click(btnC1Login, EventArgs.Empty)
+        btnC1Login_Click(btnC1Login, EventArgs.Empty)
     End Sub
 
     Private Sub LoadLastTheme()

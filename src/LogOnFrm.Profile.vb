@@ -222,7 +222,7 @@ Partial Friend Class LogOnFrm
         If (KeyAscii = 13) Then
             ' The handler is called directly, so Enter signs in even while the login button is
             ' disabled.
-            btnOK_Click(btnC1Login, New EventArgs())
+            btnC1Login_Click(btnC1Login, New EventArgs())
 
         End If
 

@@ -5,7 +5,7 @@ Imports CYBELIO.Winforms.CommonFormRoutines
 Partial Friend Class LogOnFrm
     Inherits System.Windows.Forms.Form
 
-    Private Sub btnOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnC1Login.Click
+    Private Sub btnC1Login_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnC1Login.Click
         Dim myBirthdayCheck As String = ""
         Using daDataAccess As New DataAccess(logger)
 

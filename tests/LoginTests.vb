@@ -50,7 +50,7 @@ Public Class LoginTests
 
     ''' <summary>
     ''' Under Mono, Application.Run ends on the quit message that closing its form posts; a DoEvents
-    ''' after the close (btnOK_Click) can take that message, and a later quit goes to the closed form's
+    ''' after the close (btnC1Login_Click) can take that message, and a later quit goes to the closed form's
     ''' window. A loop left so would take the next test's windows: it is ended a second after the login
     ''' form's action, and OnLogin's action then returns.
     ''' </summary>
