@@ -85,15 +85,14 @@ Partial Friend Class MainMenuFrm
                         MsgBox(strMsg, vbInformation, "Trends")
                     End If
                 Case 50, 12, 15, 18
-                    ' WM_SETHOTKEY is &H32, which is 50, so this only tests for code 50. User 32
-                    ' is exempt from codes 12, 15 and 18 but still shuts down on 50. Or does not
-                    ' short-circuit, so both sides are always evaluated.
-                    If (GlobalVars.UserID <> 32) Or cmdMod = WM_SETHOTKEY Then
+                    ' User 32 is exempt from codes 12, 15 and 18 but still shuts down on 50. Or
+                    ' does not short-circuit, so both sides are always evaluated.
+                    If (GlobalVars.UserID <> 32) Or cmdMod = 50 Then
                         modSettings.SaveSettingDB("Trends", "Settings", "SystemLockDown", CStr(True))
                         If Not GlobalVars.BadShutDown Then modSettings.SaveSettingDB("Trends", "Settings", "BadShutdown", CStr(False))
                         Dim strMsg = "A Trends System Lockdown Is Now In Effect." &
                                       vbCrLf & vbCrLf
-                        If cmdMod = WM_SETHOTKEY Then strMsg = strMsg & "A database restoration is about to be performed." & vbCrLf & vbCrLf
+                        If cmdMod = 50 Then strMsg = strMsg & "A database restoration is about to be performed." & vbCrLf & vbCrLf
                         strMsg = strMsg & "Trends Will Now Shut Down!"
                         ' The quit flag is set before the modal message box. If a tick runs while
                         ' the box is open, or the exit has not finished, the check at the top of
