@@ -332,7 +332,7 @@ Partial Friend Class MainMenuFrm
         End Try
     End Sub
 
-    Private Sub _menuProxy_ModuleClosed(ByRef moduleName As String) Handles menuProxy.ModuleClosed
+    Private Sub menuProxy_ModuleClosed(ByRef moduleName As String) Handles menuProxy.ModuleClosed
         ' The button key is the DLL name without "Trends" and ".dll", so "TrendsAbc.dll" becomes
         ' "Abc". Names containing "journal" override "change" because that check runs second.
         Dim closedModuleName As String = moduleName.Replace("Trends", "").Replace(".dll", "")
@@ -447,7 +447,7 @@ Partial Friend Class MainMenuFrm
         Try
             Dim moduleHandle As Integer = trendsMenuItem.HWnd
             Dim moduleActionName As String = trendsMenuItem.ActionNameOne.Replace("Trends", "").Replace(".dll", "")
-            ' The key format is the same one IsModuleRunning and _menuProxy_ModuleClosed use. For
+            ' The key format is the same one IsModuleRunning and menuProxy_ModuleClosed use. For
             ' example, ActionNameOne "TrendsAbc.dll" with ActionNameTwo "Xyz" gives "Abc~Xyz".
             Dim moduleText = $"{moduleActionName}{If(trendsMenuItem.ActionNameTwo <> "", "~" & trendsMenuItem.ActionNameTwo, "")}"
             ' Verify that the window handle is still valid
