@@ -42,7 +42,7 @@ Partial Friend Class MainMenuFrm
         Me.btnScrollRight.Left = Me.OpenModulesFlpContainer.Left + Me.OpenModulesFlpContainer.Width
     End Sub
 
-    Private ba As Short
+    Private transmitCallCount As Short
 
     Private Function Transmit_TreasuryFile() As Boolean
         Dim SQLStmt As String
@@ -86,10 +86,10 @@ Partial Friend Class MainMenuFrm
 
         ' Calls made as user ID 32 neither count nor transmit.
         If CYBELIO.Trends.Data.TrendsGlobals.GlobalVars.UserID <> 32 Then
-            ba += 1
+            transmitCallCount += 1
             ' Work is done only on every third call. Every outcome below resets the counter to 0,
             ' so the next attempt is again three calls away.
-            If ba >= 3 Then
+            If transmitCallCount >= 3 Then
                 Try
                     'Check to see if records are present before processing
                     SQLStmt = "SELECT TOP 1 * FROM Chk_Reg WHERE Ckrg_Treas_Ftp_Sw = 0 ORDER BY Ckrg_autoinc_key"
@@ -112,7 +112,7 @@ Partial Friend Class MainMenuFrm
                         Else
                             ' With nothing unsent, the function returns False and the counter
                             ' restarts.
-                            ba = 0
+                            transmitCallCount = 0
                             Exit Function
                         End If
                     End Using
@@ -244,7 +244,7 @@ Partial Friend Class MainMenuFrm
                     Application.DoEvents()
 
                 Catch ex As Exception
-                    ba = 0
+                    transmitCallCount = 0
                     logger.Here().Error(ex, "Error in method(Creation Side)")
                     FileClose(1)
                     Exit Function
@@ -274,10 +274,10 @@ Partial Friend Class MainMenuFrm
                     DataAccess.ExecuteCommand(SQLStmt, {"@chkReg", CStr(ChkReg)}, 600)
 
                 Catch ex As Exception
-                    ba = 0
+                    transmitCallCount = 0
                     logger.Here().Error(ex, "Error in method(FTP Side)")
                 Finally
-                    ba = 0
+                    transmitCallCount = 0
                     ' Any call that reaches this point returns True, whether or not the file was
                     ' uploaded.
                     Transmit_TreasuryFile = True
