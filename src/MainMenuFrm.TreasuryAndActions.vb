@@ -52,7 +52,7 @@ Partial Friend Class MainMenuFrm
         Dim chkAcctNum As String
         Dim chkPayee As String
         Dim chkVoid As String
-        Dim chkDirDep As String
+        Dim chkVoidFlag As String
         Dim chkDate As String
         Dim chkNum As String
         Dim chkAmt As Decimal
@@ -62,7 +62,7 @@ Partial Friend Class MainMenuFrm
         Dim FilePayee As String
         Dim FileEncNum As String
         Dim FileVoid As String
-        Dim FileDirDep As String
+        Dim FileVoidFlag As String
         Dim FileLine1 As String
         Dim FileLine2 As String
         Dim FileLine3 As String
@@ -71,7 +71,7 @@ Partial Friend Class MainMenuFrm
 
         Dim FileName As String = ""
         Dim FilePath As String = ""
-        Dim PathNA As String
+        Dim DirDepFlag As String
 
         Dim ChkReg As Short
 
@@ -95,7 +95,7 @@ Partial Friend Class MainMenuFrm
                     SQLStmt = "SELECT TOP 1 * FROM Chk_Reg WHERE Ckrg_Treas_Ftp_Sw = 0 ORDER BY Ckrg_autoinc_key"
                     trDT = DataAccess.GetDataTable(SQLStmt, Nothing, 600)
 
-                    Dim ckrgCommon As Integer
+                    Dim ckrgAutoincKey As Integer
                     Dim ckrgDateTime As Date
                     Dim ckrgTreasPasskey As Short
                     Dim ckrgTreasFtpSw As Short
@@ -104,7 +104,7 @@ Partial Friend Class MainMenuFrm
                     ' creation catch.
                     Using trDR As DataTableReader = DataAccess.GetDataTable(SQLStmt, Nothing, 600).CreateDataReader
                         If trDR.Read Then
-                            ckrgCommon = trDR("ckrg_autoinc_key").ToString
+                            ckrgAutoincKey = trDR("ckrg_autoinc_key").ToString
                             ChkReg = CType(trDR("CKRG_Common").ToString, Short)
                             ckrgDateTime = trDR("Ckrg_datetime").ToString
                             ckrgTreasPasskey = trDR("Ckrg_Treas_Passkey").ToString
@@ -189,17 +189,17 @@ Partial Friend Class MainMenuFrm
                                 End If
 
                                 If drACT("chks_void_sw").ToString = -1 Then
-                                    chkDirDep = "V"
+                                    chkVoidFlag = "V"
                                 Else
-                                    chkDirDep = " "
+                                    chkVoidFlag = " "
                                 End If
 
                                 ' The trailing "D" appears only for direct deposit, so those lines
                                 ' are one character longer.
                                 If drACT("Chks_Dirdep_Sw").ToString = -1 Then
-                                    PathNA = "D"
+                                    DirDepFlag = "D"
                                 Else
-                                    PathNA = ""
+                                    DirDepFlag = ""
                                 End If
 
                                 ' Alt Bank Record Specifier
@@ -219,8 +219,8 @@ Partial Friend Class MainMenuFrm
                                 FileLine1 = Strings.Left(chkAcctNum & Space(26), 26)
                                 ' End of Line Information 3 Character Fund Number
                                 FileLine2 = Strings.Right("000" & CYBELIO.Trends.Data.TrendsGlobals.GlobalVars.SysIdNum, 3)
-                                FileDirDep = chkDirDep
-                                FileLine = PathNA
+                                FileVoidFlag = chkVoidFlag
+                                FileLine = DirDepFlag
 
                                 ' Fixed-width record: 1 + 25 + 5 + 5 + 8 + 9 + 1 + 26 + 3 + 1 = 84
                                 ' characters, or 85 with the trailing "D". Zero-padded fields keep
@@ -229,7 +229,7 @@ Partial Friend Class MainMenuFrm
                                 ' 1234.56 gives "000123456"; amounts of 10,000,000.00 or more lose
                                 ' leading digits. The date is month, day and the last digit of the
                                 ' year, e.g. month 03, day 15, year ending in 4 gives "03154".
-                                FTPFileSpace = FileSpace35 + FilePayee + FileLine3 + FileEncNum + FileLine4 + FileLine5 + FileVoid + FileLine1 + FileLine2 + FileDirDep + FileLine
+                                FTPFileSpace = FileSpace35 + FilePayee + FileLine3 + FileEncNum + FileLine4 + FileLine5 + FileVoid + FileLine1 + FileLine2 + FileVoidFlag + FileLine
                                 PrintLine(1, FTPFileSpace)
 
                             End If
