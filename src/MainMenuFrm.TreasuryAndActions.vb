@@ -297,8 +297,7 @@ Partial Friend Class MainMenuFrm
         SQLStmt.Append("INNER JOIN passwrds ON passwrds.pass_autoinc_key = aprv_names.pass_autoinc_key ")
         SQLStmt.Append("INNER JOIN empl_recs ON empl_recs.empl_autoinc_key = passwrds.empl_autoinc_key ")
         SQLStmt.Append("WHERE aprv_level = 'A'")
-        Dim query As String = SQLStmt.ToString
-        Using dtApprovers As DataTable = DataAccess.GetDataTable(query, Nothing, 600)
+        Using dtApprovers As DataTable = DataAccess.GetDataTable(SQLStmt.ToString, Nothing, 600)
             Return dtApprovers.Rows.Count > 0
         End Using
     End Function
