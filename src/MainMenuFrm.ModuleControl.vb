@@ -254,8 +254,7 @@ Partial Class MainMenuFrm
     ''' </summary>
     Private Function CompareImages(img1 As Bitmap, img2 As Bitmap) As Boolean
         If img1 Is Nothing OrElse img2 Is Nothing Then Return False
-        Dim im1width As Integer = img1.Width - 1
-        For x As Integer = 0 To im1width
+        For x As Integer = 0 To img1.Width - 1
             For y As Integer = 0 To img2.Height - 1
                 If img1.GetPixel(x, y) <> img2.GetPixel(x, y) Then
                     Return False
