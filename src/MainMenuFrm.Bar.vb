@@ -339,9 +339,9 @@ Partial Friend Class MainMenuFrm
         If closedModuleName.ToLower.Contains("change") Then closedModuleName = "OCAScodes~Change"
         If closedModuleName.ToLower.Contains("journal") Then closedModuleName = "OCAScodes~Journal"
         ' The removal goes through InvokeIfRequired so it runs on the panel's thread.
-        OpenModulesFlowLayoutPanel.InvokeIfRequired(CType(Sub()
-                                                              OpenModulesFlowLayoutPanel.Controls.RemoveByKey(closedModuleName)
-                                                          End Sub, MethodInvoker))
+        OpenModulesFlowLayoutPanel.InvokeIfRequired(Sub()
+                                                        OpenModulesFlowLayoutPanel.Controls.RemoveByKey(closedModuleName)
+                                                    End Sub)
         ' The status row is cleared even when no button was removed.
         updateUserStatus(moduleName, False)
     End Sub

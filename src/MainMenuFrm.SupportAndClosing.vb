@@ -346,7 +346,7 @@ Partial Friend Class MainMenuFrm
     Private Function CloseOtherForms() As Boolean
         ' While InitSW is set, this returns False and the caller stops looping.
         If InitSW = True Then Exit Function
-        If (CType(TrendsGlobals.GlobalVars.AppExit, Boolean)) Then
+        If TrendsGlobals.GlobalVars.AppExit Then
             Return False
         End If
         ' Return as soon as one form is closed, so the changed OpenForms collection is not
