@@ -24,7 +24,7 @@ Partial Friend Class MainMenuFrm
                 Await New BoldCode(businessLogic).DimensionUpdateASYNC(fi.FullName, year, fi.LastAccessTime.ToString(), False, False)
             End If
         Catch ex As Exception
-            LoggerExtensions.Here(logger).Error(String.Format("An error occurred doing an auto dim update in DoDimUpdate in main menu form. {0}Error:{1}", vbCrLf & vbCrLf, ex.Message))
+            logger.Here().Error(String.Format("An error occurred doing an auto dim update in DoDimUpdate in main menu form. {0}Error:{1}", vbCrLf & vbCrLf, ex.Message))
         End Try
     End Sub
 #End Region
