@@ -437,8 +437,8 @@ Partial Class MainMenuFrm
 
 
                         Case "ExportScreen"
-                            Dim frmA As New Trends_Export.frmMain(businessLogic)
-                            frmA.Show()
+                            Dim exportForm As New Trends_Export.frmMain(businessLogic)
+                            exportForm.Show()
 
                         Case "ChgLoginPassFrm" 'Change Password.
                             ' The form is disposed when this block ends, after the password change
@@ -502,16 +502,16 @@ Partial Class MainMenuFrm
                             ' UserID is reset before the modal login so the new login sets it
                             ' again.
                             GlobalVars.UserID = 0 'new login so make sure it gets updated.
-                            Dim sscrFrmNm2 As New LogOnFrm(businessLogic)
-                            sscrFrmNm2.ShowDialog()
+                            Dim logOnForm As New LogOnFrm(businessLogic)
+                            logOnForm.ShowDialog()
 
                         Case "SuperFrm"
                             Dim superForm As New SuperFrm(businessLogic)
                             superForm.Show()
 
                         Case "FrmUserStatus"
-                            Dim POEEDFrm As New FrmUserStatus(businessLogic)
-                            POEEDFrm.Show()
+                            Dim userStatusForm As New FrmUserStatus(businessLogic)
+                            userStatusForm.Show()
 
                     End Select
 

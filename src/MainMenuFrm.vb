@@ -245,10 +245,10 @@ Partial Friend Class MainMenuFrm
             If GlobalVars.InstMFAMandatory = False And GlobalVars.PayrollProcessingAccess = True And GlobalVars.UserMFASetup = False And Not GlobalVars.School_ID = "568" Then
                 MessageBox.Show("Please set up Multi Factor Authentication (MFA) and restart Trends to regain access to the restricted payroll screens." & vbNewLine & vbNewLine & "You can access this setup screen by navigating to: " & vbNewLine & "Trends > Utilities > Setup Multi Factor Authentication" & vbNewLine & vbNewLine & "You will now be redirected to the MFA setup screen.", "Trends Security Manager")
 
-                Dim m_ChildFormNumber As New CYBELIO.Trends.Winforms.Forms.frmMFASetup(businessLogic)
+                Dim mfaFrm As New CYBELIO.Trends.Winforms.Forms.frmMFASetup(businessLogic)
 
                 ' The setup form is opened without blocking, so the main bar stays usable.
-                m_ChildFormNumber.Show()
+                mfaFrm.Show()
             End If
 
             ' When MFA is mandatory, every user without MFA is prompted, whatever their payroll
@@ -256,9 +256,9 @@ Partial Friend Class MainMenuFrm
             If GlobalVars.InstMFAMandatory = True And GlobalVars.UserMFASetup = False Then
                 MessageBox.Show("Please set up Multi Factor Authentication (MFA) and restart Trends to regain access to the restricted payroll screens." & vbNewLine & vbNewLine & "You can access this setup screen by navigating to: " & vbNewLine & "Trends > Utilities > Setup Multi Factor Authentication" & vbNewLine & vbNewLine & "You will now be redirected to the MFA setup screen. This requirement has been mandated by an administrator at your school.", "Trends Security Manager")
 
-                Dim m_ChildFormNumber As New CYBELIO.Trends.Winforms.Forms.frmMFASetup(businessLogic)
+                Dim mfaFrm As New CYBELIO.Trends.Winforms.Forms.frmMFASetup(businessLogic)
 
-                m_ChildFormNumber.Show()
+                mfaFrm.Show()
             End If
 
         Catch ex As Exception
