@@ -430,7 +430,7 @@ Partial Friend Class MainMenuFrm
 
     ' check to see if there are purchase orders that need to be done
     Private Function ChkPOStatus() As Boolean
-        Dim statusString As Boolean = False
+        Dim pendingApprovals As Boolean = False
         Dim SQLString As String
 
         SQLString = "Select APRQ_Status from Req_Info, Req_Aprv"
@@ -456,9 +456,9 @@ Partial Friend Class MainMenuFrm
             New String() {"@sysID", CStr(GlobalVars.SysIdNum),
                           "@UserApprover", CStr(GlobalVars.UserApprover)}, 600).CreateDataReader().Read() Then
             ' user has new purchase order to review - show the alert
-            statusString = True
+            pendingApprovals = True
         End If
-        Return statusString
+        Return pendingApprovals
     End Function
 
 #End Region 'checks for if user has reqs
