@@ -115,7 +115,7 @@ Partial Friend Class MainMenuFrm
             ' The combo text looks like "USER1 (Name: Last, First) -AP". Only the part before "("
             ' is passed on, so this gets "USER1". The admin row has no parenthesis, so its whole
             ' trimmed text is used.
-            Dim LF As New LogOnFrm(businessLogic, ExtractStringBeforePipe(Me.cboUsers.Text))
+            Dim LF As New LogOnFrm(businessLogic, ExtractStringBeforeParenthesis(Me.cboUsers.Text))
             ' Modal, as Log Off shows its login: Mono ties a modeless form's sign-in to this bar's
             ' loop, and the sign-in's disposal of this bar would end the new bar's loop with it.
             LF.ShowDialog()
@@ -124,7 +124,7 @@ Partial Friend Class MainMenuFrm
             MessageBox.Show(ex.Message)
         End Try
     End Sub
-    Public Function ExtractStringBeforePipe(inputString As String) As String
+    Public Function ExtractStringBeforeParenthesis(inputString As String) As String
         ' Find the position of the opening parenthesis
         Dim startPos As Integer = inputString.IndexOf("(")
 
