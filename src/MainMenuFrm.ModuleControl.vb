@@ -42,7 +42,7 @@ Partial Class MainMenuFrm
                 ' The key is DLLName in lower case with ".dll" removed, so "TrendsReqReviewer.dll"
                 ' becomes "trendsreqreviewer". A name that had "~" appended keeps that suffix and
                 ' matches only Case Else.
-                Select Case $"{DLLName.ToLower().Replace(".dll", "")}"
+                Select Case DLLName.ToLower().Replace(".dll", "")
                     Case "trendsnewpayrollauth"
                         If Not CanUserRunMod(ItemKey:=61) Then
                             MsgBox("A user is in payroll processing, please wait to get into Payroll Authorization screen.", vbInformation, "Trends Menu")
