@@ -85,15 +85,14 @@ Partial Friend Class MainMenuFrm
                         MsgBox(strMsg, vbInformation, "Trends")
                     End If
                 Case 50, 12, 15, 18
-                    ' WM_SETHOTKEY is &H32, which is 50, so this only tests for code 50. User 32
-                    ' is exempt from codes 12, 15 and 18 but still shuts down on 50. Or does not
-                    ' short-circuit, so both sides are always evaluated.
-                    If (GlobalVars.UserID <> 32) Or cmdMod = WM_SETHOTKEY Then
+                    ' User 32 is exempt from codes 12, 15 and 18 but still shuts down on 50. Or
+                    ' does not short-circuit, so both sides are always evaluated.
+                    If (GlobalVars.UserID <> 32) Or cmdMod = 50 Then
                         modSettings.SaveSettingDB("Trends", "Settings", "SystemLockDown", CStr(True))
                         If Not GlobalVars.BadShutDown Then modSettings.SaveSettingDB("Trends", "Settings", "BadShutdown", CStr(False))
                         Dim strMsg = "A Trends System Lockdown Is Now In Effect." &
                                       vbCrLf & vbCrLf
-                        If cmdMod = WM_SETHOTKEY Then strMsg = strMsg & "A database restoration is about to be performed." & vbCrLf & vbCrLf
+                        If cmdMod = 50 Then strMsg = strMsg & "A database restoration is about to be performed." & vbCrLf & vbCrLf
                         strMsg = strMsg & "Trends Will Now Shut Down!"
                         ' The quit flag is set before the modal message box. If a tick runs while
                         ' the box is open, or the exit has not finished, the check at the top of
@@ -333,16 +332,16 @@ Partial Friend Class MainMenuFrm
         End Try
     End Sub
 
-    Private Sub _menuProxy_ModuleClosed(ByRef moduleName As String) Handles menuProxy.ModuleClosed
+    Private Sub menuProxy_ModuleClosed(ByRef moduleName As String) Handles menuProxy.ModuleClosed
         ' The button key is the DLL name without "Trends" and ".dll", so "TrendsAbc.dll" becomes
         ' "Abc". Names containing "journal" override "change" because that check runs second.
         Dim closedModuleName As String = moduleName.Replace("Trends", "").Replace(".dll", "")
         If closedModuleName.ToLower.Contains("change") Then closedModuleName = "OCAScodes~Change"
         If closedModuleName.ToLower.Contains("journal") Then closedModuleName = "OCAScodes~Journal"
         ' The removal goes through InvokeIfRequired so it runs on the panel's thread.
-        OpenModulesFlowLayoutPanel.InvokeIfRequired(CType(Sub()
-                                                              OpenModulesFlowLayoutPanel.Controls.RemoveByKey(closedModuleName)
-                                                          End Sub, MethodInvoker))
+        OpenModulesFlowLayoutPanel.InvokeIfRequired(Sub()
+                                                        OpenModulesFlowLayoutPanel.Controls.RemoveByKey(closedModuleName)
+                                                    End Sub)
         ' The status row is cleared even when no button was removed.
         updateUserStatus(moduleName, False)
     End Sub
@@ -448,7 +447,7 @@ Partial Friend Class MainMenuFrm
         Try
             Dim moduleHandle As Integer = trendsMenuItem.HWnd
             Dim moduleActionName As String = trendsMenuItem.ActionNameOne.Replace("Trends", "").Replace(".dll", "")
-            ' The key format is the same one IsModuleRunning and _menuProxy_ModuleClosed use. For
+            ' The key format is the same one IsModuleRunning and menuProxy_ModuleClosed use. For
             ' example, ActionNameOne "TrendsAbc.dll" with ActionNameTwo "Xyz" gives "Abc~Xyz".
             Dim moduleText = $"{moduleActionName}{If(trendsMenuItem.ActionNameTwo <> "", "~" & trendsMenuItem.ActionNameTwo, "")}"
             ' Verify that the window handle is still valid

@@ -42,7 +42,7 @@ Partial Class MainMenuFrm
                 ' The key is DLLName in lower case with ".dll" removed, so "TrendsReqReviewer.dll"
                 ' becomes "trendsreqreviewer". A name that had "~" appended keeps that suffix and
                 ' matches only Case Else.
-                Select Case $"{DLLName.ToLower().Replace(".dll", "")}"
+                Select Case DLLName.ToLower().Replace(".dll", "")
                     Case "trendsnewpayrollauth"
                         If Not CanUserRunMod(ItemKey:=61) Then
                             MsgBox("A user is in payroll processing, please wait to get into Payroll Authorization screen.", vbInformation, "Trends Menu")
@@ -254,8 +254,7 @@ Partial Class MainMenuFrm
     ''' </summary>
     Private Function CompareImages(img1 As Bitmap, img2 As Bitmap) As Boolean
         If img1 Is Nothing OrElse img2 Is Nothing Then Return False
-        Dim im1width As Integer = img1.Width - 1
-        For x As Integer = 0 To im1width
+        For x As Integer = 0 To img1.Width - 1
             For y As Integer = 0 To img2.Height - 1
                 If img1.GetPixel(x, y) <> img2.GetPixel(x, y) Then
                     Return False

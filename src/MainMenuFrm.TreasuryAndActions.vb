@@ -42,7 +42,7 @@ Partial Friend Class MainMenuFrm
         Me.btnScrollRight.Left = Me.OpenModulesFlpContainer.Left + Me.OpenModulesFlpContainer.Width
     End Sub
 
-    Private ba As Short
+    Private transmitCallCount As Short
 
     Private Function Transmit_TreasuryFile() As Boolean
         Dim SQLStmt As String
@@ -52,7 +52,7 @@ Partial Friend Class MainMenuFrm
         Dim chkAcctNum As String
         Dim chkPayee As String
         Dim chkVoid As String
-        Dim chkDirDep As String
+        Dim chkVoidFlag As String
         Dim chkDate As String
         Dim chkNum As String
         Dim chkAmt As Decimal
@@ -62,7 +62,7 @@ Partial Friend Class MainMenuFrm
         Dim FilePayee As String
         Dim FileEncNum As String
         Dim FileVoid As String
-        Dim FileDirDep As String
+        Dim FileVoidFlag As String
         Dim FileLine1 As String
         Dim FileLine2 As String
         Dim FileLine3 As String
@@ -71,7 +71,7 @@ Partial Friend Class MainMenuFrm
 
         Dim FileName As String = ""
         Dim FilePath As String = ""
-        Dim PathNA As String
+        Dim DirDepFlag As String
 
         Dim ChkReg As Short
 
@@ -86,16 +86,16 @@ Partial Friend Class MainMenuFrm
 
         ' Calls made as user ID 32 neither count nor transmit.
         If CYBELIO.Trends.Data.TrendsGlobals.GlobalVars.UserID <> 32 Then
-            ba += 1
+            transmitCallCount += 1
             ' Work is done only on every third call. Every outcome below resets the counter to 0,
             ' so the next attempt is again three calls away.
-            If ba >= 3 Then
+            If transmitCallCount >= 3 Then
                 Try
                     'Check to see if records are present before processing
                     SQLStmt = "SELECT TOP 1 * FROM Chk_Reg WHERE Ckrg_Treas_Ftp_Sw = 0 ORDER BY Ckrg_autoinc_key"
                     trDT = DataAccess.GetDataTable(SQLStmt, Nothing, 600)
 
-                    Dim ckrgCommon As Integer
+                    Dim ckrgAutoincKey As Integer
                     Dim ckrgDateTime As Date
                     Dim ckrgTreasPasskey As Short
                     Dim ckrgTreasFtpSw As Short
@@ -104,7 +104,7 @@ Partial Friend Class MainMenuFrm
                     ' creation catch.
                     Using trDR As DataTableReader = DataAccess.GetDataTable(SQLStmt, Nothing, 600).CreateDataReader
                         If trDR.Read Then
-                            ckrgCommon = trDR("ckrg_autoinc_key").ToString
+                            ckrgAutoincKey = trDR("ckrg_autoinc_key").ToString
                             ChkReg = CType(trDR("CKRG_Common").ToString, Short)
                             ckrgDateTime = trDR("Ckrg_datetime").ToString
                             ckrgTreasPasskey = trDR("Ckrg_Treas_Passkey").ToString
@@ -112,7 +112,7 @@ Partial Friend Class MainMenuFrm
                         Else
                             ' With nothing unsent, the function returns False and the counter
                             ' restarts.
-                            ba = 0
+                            transmitCallCount = 0
                             Exit Function
                         End If
                     End Using
@@ -189,17 +189,17 @@ Partial Friend Class MainMenuFrm
                                 End If
 
                                 If drACT("chks_void_sw").ToString = -1 Then
-                                    chkDirDep = "V"
+                                    chkVoidFlag = "V"
                                 Else
-                                    chkDirDep = " "
+                                    chkVoidFlag = " "
                                 End If
 
                                 ' The trailing "D" appears only for direct deposit, so those lines
                                 ' are one character longer.
                                 If drACT("Chks_Dirdep_Sw").ToString = -1 Then
-                                    PathNA = "D"
+                                    DirDepFlag = "D"
                                 Else
-                                    PathNA = ""
+                                    DirDepFlag = ""
                                 End If
 
                                 ' Alt Bank Record Specifier
@@ -219,8 +219,8 @@ Partial Friend Class MainMenuFrm
                                 FileLine1 = Strings.Left(chkAcctNum & Space(26), 26)
                                 ' End of Line Information 3 Character Fund Number
                                 FileLine2 = Strings.Right("000" & CYBELIO.Trends.Data.TrendsGlobals.GlobalVars.SysIdNum, 3)
-                                FileDirDep = chkDirDep
-                                FileLine = PathNA
+                                FileVoidFlag = chkVoidFlag
+                                FileLine = DirDepFlag
 
                                 ' Fixed-width record: 1 + 25 + 5 + 5 + 8 + 9 + 1 + 26 + 3 + 1 = 84
                                 ' characters, or 85 with the trailing "D". Zero-padded fields keep
@@ -229,7 +229,7 @@ Partial Friend Class MainMenuFrm
                                 ' 1234.56 gives "000123456"; amounts of 10,000,000.00 or more lose
                                 ' leading digits. The date is month, day and the last digit of the
                                 ' year, e.g. month 03, day 15, year ending in 4 gives "03154".
-                                FTPFileSpace = FileSpace35 + FilePayee + FileLine3 + FileEncNum + FileLine4 + FileLine5 + FileVoid + FileLine1 + FileLine2 + FileDirDep + FileLine
+                                FTPFileSpace = FileSpace35 + FilePayee + FileLine3 + FileEncNum + FileLine4 + FileLine5 + FileVoid + FileLine1 + FileLine2 + FileVoidFlag + FileLine
                                 PrintLine(1, FTPFileSpace)
 
                             End If
@@ -244,7 +244,7 @@ Partial Friend Class MainMenuFrm
                     Application.DoEvents()
 
                 Catch ex As Exception
-                    ba = 0
+                    transmitCallCount = 0
                     logger.Here().Error(ex, "Error in method(Creation Side)")
                     FileClose(1)
                     Exit Function
@@ -274,10 +274,10 @@ Partial Friend Class MainMenuFrm
                     DataAccess.ExecuteCommand(SQLStmt, {"@chkReg", CStr(ChkReg)}, 600)
 
                 Catch ex As Exception
-                    ba = 0
+                    transmitCallCount = 0
                     logger.Here().Error(ex, "Error in method(FTP Side)")
                 Finally
-                    ba = 0
+                    transmitCallCount = 0
                     ' Any call that reaches this point returns True, whether or not the file was
                     ' uploaded.
                     Transmit_TreasuryFile = True
@@ -297,8 +297,7 @@ Partial Friend Class MainMenuFrm
         SQLStmt.Append("INNER JOIN passwrds ON passwrds.pass_autoinc_key = aprv_names.pass_autoinc_key ")
         SQLStmt.Append("INNER JOIN empl_recs ON empl_recs.empl_autoinc_key = passwrds.empl_autoinc_key ")
         SQLStmt.Append("WHERE aprv_level = 'A'")
-        Dim query As String = SQLStmt.ToString
-        Using dtApprovers As DataTable = DataAccess.GetDataTable(query, Nothing, 600)
+        Using dtApprovers As DataTable = DataAccess.GetDataTable(SQLStmt.ToString, Nothing, 600)
             Return dtApprovers.Rows.Count > 0
         End Using
     End Function
