@@ -2,8 +2,7 @@ Imports System.Runtime.CompilerServices
 Imports Serilog
 
 ''' <summary>
-''' In the global namespace, so every file reaches it, also as LoggerExtensions.Here(logger) in
-''' files that import Serilog (whose own LoggerExtensions would otherwise win).
+''' In the global namespace, so every file reaches it.
 ''' </summary>
 Public Module LoggerExtensions
     ''' <summary>
