@@ -211,7 +211,7 @@ Partial Class MainMenuFrm
             flashIncrement = 1
         End If
 
-        ' The sound plays only once. Nothing in this code resets notificationPlayed.
+        ' The sound plays once per alert; timerNotify_Tick resets notificationPlayed when nothing is pending.
         If notificationSound And Not notificationPlayed Then
             PlayNotification()
         End If
